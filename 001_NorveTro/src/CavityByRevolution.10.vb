@@ -15,7 +15,7 @@ Partial Public Class CavityByRevolution
     ''' inserts it as its own cavity. Returns False only when the face or insertion point cannot
     ''' be found.
     ''' </summary>
-    Private Function CreatePlaneOrificePlugOnCavityHI(ByRef oOrificePlugFormObj As frmSelectOrificeCavity, ByRef orificePlugCavity As Cavity, Optional ByRef dAngleBeta As Double = 0, Optional ByRef dAngleAlpha As Double = 0, Optional ByRef oEmbossText As EmbossText = Nothing) As Boolean
+    Private Function CreatePlaneOrificePlugOnCavityHI(ByRef oOrificePlugFormObj As FInsertOrificePlugOnCavity, ByRef orificePlugCavity As Cavity, Optional ByRef dAngleBeta As Double = 0, Optional ByRef dAngleAlpha As Double = 0, Optional ByRef oEmbossText As EmbossText = Nothing) As Boolean
         Dim selectedCavityFace As SolidWorks.Interop.sldworks.Face2 = Nothing
         Dim oPlacementPoint As SolidWorks.Interop.sldworks.MathPoint = Nothing
         Dim newCavSelectedEntity As SolidWorks.Interop.sldworks.Entity

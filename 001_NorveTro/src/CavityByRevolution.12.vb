@@ -6,7 +6,7 @@ Partial Public Class CavityByRevolution
     ''' and pinned to the selected one. With merge, the selected cavity or footprint is rebuilt with
     ''' the plug included. Either way the work is recorded as one undo step.
     ''' </summary>
-    Private Sub CreateOrificePlugOnCavity(ByRef oOrificePlugFormObj As FInsertOrificePlugOnCavity, ByRef orificePlugCavity As EvdaTix.Cavity, ByRef oface As SolidWorks.Interop.sldworks.Face2, ByRef oPoint As SolidWorks.Interop.sldworks.MathPoint, Optional ByRef dAngleBeta As Double = 0.0#, Optional ByRef dAngleAlpha As Double = 0.0#, Optional ByRef oFPColl As CynoNex.CCavityStructs = Nothing, Optional ByRef parentCavityStructure As CynoNex.CCavityStructure = Nothing, Optional ByRef CavityXDim As Double = 0.0#, Optional ByRef CavityYDim As Double = 0.0#)
+    Private Sub CreateOrificePlugOnCavity(ByRef oOrificePlugFormObj As FInsertOrificePlugOnCavity, ByRef orificePlugCavity As VESTManifold975.Cavity, ByRef oface As SolidWorks.Interop.sldworks.Face2, ByRef oPoint As SolidWorks.Interop.sldworks.MathPoint, Optional ByRef dAngleBeta As Double = 0.0#, Optional ByRef dAngleAlpha As Double = 0.0#, Optional ByRef oFPColl As VESTCavityStructure975.CCavityStructs = Nothing, Optional ByRef parentCavityStructure As VESTCavityStructure975.CCavityStructure = Nothing, Optional ByRef CavityXDim As Double = 0.0#, Optional ByRef CavityYDim As Double = 0.0#)
         Try
 
 
@@ -18,31 +18,31 @@ Partial Public Class CavityByRevolution
             Dim DsketchXform As SolidWorks.Interop.sldworks.MathTransform
             Dim orificeFeature As SolidWorks.Interop.sldworks.Feature
             Dim wallFeatCount As Short
-            Dim vObject As BellaNor.VirtualFootprint
+            Dim vObject As VESTVirtualFeature975.VirtualFootprint
             Dim swfeat As SolidWorks.Interop.sldworks.Feature
-            Dim CD As ElraLix.Extensions.classes.CavityData
+            Dim CD As VESTReadCavityData975.Extensions.classes.CavityData
             Dim r As Double
-            Dim coloringObj As SyteNo.Coloring
-            Dim tempFoot As String, footprintarray() As CynoNex.CCavityStructure
+            Dim coloringObj As VESTColorCavity975.Coloring
+            Dim tempFoot As String, footprintarray() As VESTCavityStructure975.CCavityStructure
             Dim i As Integer
-            Dim AngleStep As CynoNex.CCavityStructure.AddedOperation
-            Dim ObjParentCavStruct As CynoNex.CCavityStructure
+            Dim AngleStep As VESTCavityStructure975.CCavityStructure.AddedOperation
+            Dim ObjParentCavStruct As VESTCavityStructure975.CCavityStructure
             Dim tempexception, AEXCP2 As Exception
             Dim AH_PA_NetNo, AH_PA_SetNet_No, SetNet_No As Integer
             Dim AH_FOOTCOUNT As Integer
-            Dim ObjChildCavStruct As CynoNex.CCavityStructure
+            Dim ObjChildCavStruct As VESTCavityStructure975.CCavityStructure
             Dim ParentFeature As SolidWorks.Interop.sldworks.AdvancedHoleFeatureData
             Dim advarray() As SolidWorks.Interop.sldworks.AdvancedHoleElementData
             Dim offsetHoleFeature As SolidWorks.Interop.sldworks.Feature
             Dim result As Boolean
             Dim colAllCBAHFeature As Collection
             Dim allCavityData As Collection
-            Dim layoutVariables As ElraLix.Extensions.classes.LayoutVariables
-            Dim cavityObject As ElraLix.Extensions.classes.CavityData
+            Dim layoutVariables As VESTReadCavityData975.Extensions.classes.LayoutVariables
+            Dim cavityObject As VESTReadCavityData975.Extensions.classes.CavityData
             Dim childcount As Integer
             Dim childExcep As Exception
-            Dim Varutil As ElraLix.Extensions.classes.Utility
-            Dim FeatureCavityData As ElraLix.Extensions.classes.CavityData
+            Dim Varutil As VESTReadCavityData975.Extensions.classes.Utility
+            Dim FeatureCavityData As VESTReadCavityData975.Extensions.classes.CavityData
             Dim ExistingDisplaydimension As SolidWorks.Interop.sldworks.DisplayDimension
             Dim dDim As SolidWorks.Interop.sldworks.Dimension
             Dim axis As SolidWorks.Interop.sldworks.MathVector
@@ -67,8 +67,8 @@ Partial Public Class CavityByRevolution
 
             ' This returns before any undo recording starts, so there is nothing to close.
             If oface Is Nothing Then Exit Sub
-            Dim oStruct As New CynoNex.CCavityStructure
-            Dim oStructs As New CynoNex.CCavityStructs
+            Dim oStruct As New VESTCavityStructure975.CCavityStructure
+            Dim oStructs As New VESTCavityStructure975.CCavityStructs
             Dim swSketchPt As SolidWorks.Interop.sldworks.SketchPoint = Nothing
             Dim SwSketch As SolidWorks.Interop.sldworks.Sketch = Nothing
             Dim FootSwsketch As SolidWorks.Interop.sldworks.Sketch = Nothing
@@ -95,7 +95,7 @@ Partial Public Class CavityByRevolution
                     oStruct.Free1 = MOrificePlug.selectedCavityData.CavityID
                     oStruct.ComponentID = strComponentFootprintID
 
-                    vObject = New BellaNor.VirtualFootprint(swApp, partDoc, LengthUnit, oStruct, Nothing)
+                    vObject = New VESTVirtualFeature975.VirtualFootprint(swApp, partDoc, LengthUnit, oStruct, Nothing)
                     vObject.ComponetID = strComponentFootprintID
                     vObject.InsertCavity(oface, oPoint, , True)
                     swfeat = vObject.GetFeature
@@ -202,7 +202,7 @@ Partial Public Class CavityByRevolution
                     orificeFeature = partDoc.FeatureByName(strComponentFootprintID & "-" & oStruct.PortApplicationName)
 
                     If Not orificeFeature Is Nothing Then
-                        CD = New ElraLix.Extensions.classes.CavityData(swApp, orificeFeature, partDoc, LengthUnit)
+                        CD = New VESTReadCavityData975.Extensions.classes.CavityData(swApp, orificeFeature, partDoc, LengthUnit)
 
 
                         ' This is called for its loading effect; its result does not change the
@@ -467,7 +467,7 @@ Partial Public Class CavityByRevolution
                 If MOrificePlug.selectedCavityData.IsVirtual Then
                     If Not oStructs Is Nothing And oStruct.IsFootPrint Then
                         For AH_FOOTCOUNT = 1 To oStructs.Count
-                            ObjParentCavStruct = New CynoNex.CCavityStructure
+                            ObjParentCavStruct = New VESTCavityStructure975.CCavityStructure
                             ObjParentCavStruct = oStructs.Item(AH_FOOTCOUNT)
                             ObjParentCavStruct.FootPrintID = MOrificePlug.selectedCavityData.FootPrintID
 
@@ -488,7 +488,7 @@ Partial Public Class CavityByRevolution
                         oStruct.PortApplicationName = "CV"
                     End If
 
-                    vObject = New BellaNor.VirtualFootprint(swApp, partDoc, LengthUnit, oStruct, footprintarray)
+                    vObject = New VESTVirtualFeature975.VirtualFootprint(swApp, partDoc, LengthUnit, oStruct, footprintarray)
                     vObject.ComponetID = strComponentFootprintID
                     vObject.InsertCavity(oface, oPoint, evaluateCircleDia(oStruct.FPEnvelopeAngle), True)
                     swfeat = vObject.GetFeature
@@ -571,14 +571,14 @@ Partial Public Class CavityByRevolution
                             ' structure stored when a matching entry exists in oStructs. Otherwise
                             ' the plug structure is stored on the hole feature.
                             If MOrificePlug.selectedCavityData.IsFootPrint = True Then
-                                layoutVariables = New ElraLix.Extensions.classes.LayoutVariables(swApp, partDoc)
+                                layoutVariables = New VESTReadCavityData975.Extensions.classes.LayoutVariables(swApp, partDoc)
                                 allCavityData = layoutVariables.GetAllCavityDataCollection(swApp, partDoc)
                                 For Each cavityObject In allCavityData
                                     ' The inner loop leaves ObjChildCavStruct on the entry whose
                                     ' CavityID matches, case-insensitively, or Nothing when none
                                     ' does.
                                     For childcount = 1 To oStructs.Count
-                                        ObjChildCavStruct = New CynoNex.CCavityStructure
+                                        ObjChildCavStruct = New VESTCavityStructure975.CCavityStructure
                                         ObjChildCavStruct = oStructs.Item(childcount)
                                         If cavityObject.CavityID.ToUpperInvariant = ObjChildCavStruct.CavityID.ToUpperInvariant Then
                                             Exit For
@@ -611,9 +611,9 @@ Partial Public Class CavityByRevolution
                             ' parameter so it follows the modified hole.
                             colAllCBAHFeature = MOrificePlug.selectedCavityData.GetAllUnderCutsAttachedToCavity()
                             If colAllCBAHFeature.Count > 0 Then
-                                Varutil = New ElraLix.Extensions.classes.Utility
+                                Varutil = New VESTReadCavityData975.Extensions.classes.Utility
                                 For Each myfeature In colAllCBAHFeature
-                                    FeatureCavityData = New ElraLix.Extensions.classes.CavityData(swApp, myfeature, partDoc, LengthUnit)
+                                    FeatureCavityData = New VESTReadCavityData975.Extensions.classes.CavityData(swApp, myfeature, partDoc, LengthUnit)
                                     If FeatureCavityData.IsBulitInUC Then
                                         ExistingDisplaydimension = myfeature.GetFirstDisplayDimension
 
@@ -730,7 +730,7 @@ NEXTDIMENSION:
                 ' oStruct's, which may have been changed to "CV".
                 orificeFeature = partDoc.FeatureByName(strComponentFootprintID & "-" & MOrificePlug.selectedCavityData.PortApplicationName)
 
-                CD = New ElraLix.Extensions.classes.CavityData(swApp, orificeFeature, partDoc, LengthUnit)
+                CD = New VESTReadCavityData975.Extensions.classes.CavityData(swApp, orificeFeature, partDoc, LengthUnit)
 
                 If CD.PrepareCavityForRead Then
                 End If
@@ -756,7 +756,7 @@ NEXTDIMENSION:
                 partDoc.FeatureManager.EnableFeatureTreeWindow = False
                 oModelView.EnableGraphicsUpdate = False
 
-                coloringObj = New SyteNo.Coloring(swApp, partDoc, LengthUnit)
+                coloringObj = New VESTColorCavity975.Coloring(swApp, partDoc, LengthUnit)
 
                 coloringObj.ColorCavityWithCavityObject(orificeFeature)
                 coloringObj = Nothing

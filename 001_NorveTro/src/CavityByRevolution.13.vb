@@ -24,7 +24,7 @@ Partial Public Class CavityByRevolution
     ''' merged into its structure. It handles real, footprint and virtual parents, can stamp a
     ''' label, and records one undo step.
     ''' </summary>
-    Private Sub CreateOrificePlugOnCavityHI(ByRef oOrificePlugFormObj As frmSelectOrificeCavity, _
+    Private Sub CreateOrificePlugOnCavityHI(ByRef oOrificePlugFormObj As FInsertOrificePlugOnCavity, _
                                             ByRef orificePlugCavity As Cavity, _
                                             ByRef oface As Face2, _
                                             ByRef oPoint As MathPoint, _

@@ -4,7 +4,7 @@ Option Explicit On
 Imports VB = Microsoft.VisualBasic
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
-Imports ZaltaTorStructure975
+Imports VESTCavityStructure975
 
 Partial Public Class CavityByRevolution
 

@@ -222,7 +222,7 @@ Partial Public Class CavityByRevolution
                         If CutAndPaste = True Then
                             ' The slot's feature is deleted after its data has been copied into
                             ' oSlotCavity, so the copy stays usable.
-                            If DeleteCavityOrFootPrint(swApp, partDoc, SlotData.swFeature, True, True, True) Then
+                            If layoutVariables.DeleteCavityOrFootPrint(swApp, partDoc, SlotData.swFeature, True, True, True) Then
 
                             End If
                         End If

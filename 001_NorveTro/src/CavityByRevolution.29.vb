@@ -40,7 +40,7 @@ Partial Public Class CavityByRevolution
                         Dim UCCompID As String
                         ' A caller that already holds the parent cavity skips the lookup by GUID.
                         If ParentCavity Is Nothing Then
-                            oUCCavity = GetCavityDataWithGUID(swApp, partDoc, ParentCavityID)
+                            oUCCavity = layoutVariables.GetCavityDataWithGUID(swApp, partDoc, ParentCavityID)
                         Else
                             oUCCavity = ParentCavity
                         End If

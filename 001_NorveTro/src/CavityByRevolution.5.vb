@@ -1,8 +1,8 @@
-Imports WELRITOCavityStructure975
+Imports VESTCavityStructure975
 Imports SolidWorks.Interop.sldworks
 Imports System.Runtime.InteropServices
-Imports WELRITOReadCavityData975.Extensions.classes
-Imports WELRITOReadCavityData975.DrawingAnnotations
+Imports VESTReadCavityData975.Extensions.classes
+Imports VESTReadCavityData975.DrawingAnnotations
 
 Partial Public Class CavityByRevolution
 
@@ -35,15 +35,15 @@ Partial Public Class CavityByRevolution
         Dim isManifoldExist As Boolean = False
         Dim oFeat As Object = Nothing
         Dim arr() As CCavityStructure = Nothing
-        Dim oFPCavClass As WELRITOReadCavityData975.Extensions.classes.CavityData = Nothing
+        Dim oFPCavClass As VESTReadCavityData975.Extensions.classes.CavityData = Nothing
 
         ' The manifold data is read only to learn whether a valid manifold exists. The object
         ' itself is discarded right away.
         Dim string_manifoldObject = CommonFunctions.GetStoredManifoldDataHI(partDoc)
-        Dim oManifold As WELRITOManifold975.Manifold
+        Dim oManifold As VESTManifold975.Manifold
         Dim mEmbText As Collection
         If string_manifoldObject.Trim <> String.Empty Then
-            oManifold = New WELRITOManifold975.Manifold
+            oManifold = New VESTManifold975.Manifold
             If oManifold.ReadFromXMLString(string_manifoldObject.Trim) = True Then
                 isManifoldExist = True
             End If
@@ -79,14 +79,14 @@ Partial Public Class CavityByRevolution
         Dim oColOriCav As Collection = layoutVariables.GetAllOrificeCavityCollection(swApp, partDoc, LengthUnit)
 
         'Read Cavity data
-        Dim oCavClass = New WELRITOReadCavityData975.Extensions.classes.CavityData(swApp, oCav, partDoc, LengthUnit)
+        Dim oCavClass = New VESTReadCavityData975.Extensions.classes.CavityData(swApp, oCav, partDoc, LengthUnit)
 
         If oCavClass.PrepareCavityForRead = True Then
             If oCavClass.IsFootPrint = True Then
                 Dim oVirFPCol As Collection = Nothing
                 oCavClass.GetAllCavitiesOfFootprint(oVirFPCol)
 
-                Dim oCavClass1 As WELRITOReadCavityData975.Extensions.classes.CavityData = Nothing
+                Dim oCavClass1 As VESTReadCavityData975.Extensions.classes.CavityData = Nothing
 
                 If oVirFPCol.Count > 0 Then
 
@@ -108,7 +108,7 @@ Partial Public Class CavityByRevolution
 
                             For Each oSketchFace As Face2 In colOfSketches
 
-                                oCavClass1 = New WELRITOReadCavityData975.Extensions.classes.CavityData(oSketchFace, swApp, LengthUnit, partDoc)
+                                oCavClass1 = New VESTReadCavityData975.Extensions.classes.CavityData(oSketchFace, swApp, LengthUnit, partDoc)
 
                                 If oCavClass1.PrepareCavityForRead = True Then
 
@@ -148,7 +148,7 @@ Partial Public Class CavityByRevolution
                                         ' last member examined stays in oFPCavClass.
                                         If oFPCavClass Is Nothing Then
                                             For Each oVCav2 As Feature In oVirFPCol
-                                                oFPCavClass = New WELRITOReadCavityData975.Extensions.classes.CavityData(swApp, oVCav2, partDoc, LengthUnit)
+                                                oFPCavClass = New VESTReadCavityData975.Extensions.classes.CavityData(swApp, oVCav2, partDoc, LengthUnit)
                                                 If oFPCavClass.PrepareCavityForRead = True Then
                                                     If oFPCavClass.CavityID = oFPCavClass.FootPrintID Then
                                                         Exit For
@@ -159,8 +159,8 @@ Partial Public Class CavityByRevolution
                                     End If
 
                                     For Each oFeatObj As Feature In colUC
-                                        Dim oCavClass5 As New WELRITOReadCavityData975.Extensions.classes.CavityData(swApp, oFeatObj, partDoc, LengthUnit)
-                                        Dim oUCObj As New WELRITOManifold975.CUnderCut
+                                        Dim oCavClass5 As New VESTReadCavityData975.Extensions.classes.CavityData(swApp, oFeatObj, partDoc, LengthUnit)
+                                        Dim oUCObj As New VESTManifold975.CUnderCut
                                         oCavClass5.PopulateCavityObject(oUCObj)
                                         ' Only active undercuts and slots are carried over. Free9
                                         ' keeps the source cavity ID with each of them.
@@ -171,16 +171,16 @@ Partial Public Class CavityByRevolution
                                         End If
                                     Next
 
-                                    For Each oCavClass5 As WELRITOReadCavityData975.Extensions.classes.CavityData In colOr
-                                        Dim oOrObj As New WELRITOManifold975.CORing
+                                    For Each oCavClass5 As VESTReadCavityData975.Extensions.classes.CavityData In colOr
+                                        Dim oOrObj As New VESTManifold975.CORing
                                         oCavClass5.PopulateCavityObject(oOrObj)
                                         oOrObj.IsBuiltInOR = oCavClass5.IsBulitInOR
                                         colVirOr.Add(oOrObj)
                                     Next
 
                                     For Each oFeatSk As Feature In colOScetch
-                                        Dim oCavClass5 As New WELRITOReadCavityData975.Extensions.classes.CavityData(swApp, oFeatSk, partDoc, LengthUnit)
-                                        Dim oSlotObj As New WELRITOManifold975.CSlot
+                                        Dim oCavClass5 As New VESTReadCavityData975.Extensions.classes.CavityData(swApp, oFeatSk, partDoc, LengthUnit)
+                                        Dim oSlotObj As New VESTManifold975.CSlot
                                         oCavClass5.PopulateCavityObject(oSlotObj)
                                         If oCavClass5.IsActiveCavity = True Then
                                             oSlotObj.Free9 = oCavClass5.CavityID
@@ -199,7 +199,7 @@ Partial Public Class CavityByRevolution
                                         End If
 
                                         If Not oColOriCav Is Nothing Then
-                                            For Each oFeatureCV As WELRITOReadCavityData975.Extensions.classes.CavityData In oColOriCav
+                                            For Each oFeatureCV As VESTReadCavityData975.Extensions.classes.CavityData In oColOriCav
                                                 ' Orifices belong to a cavity when their Free1
                                                 ' matches its CavityID, compared trimmed and
                                                 ' case-insensitively here.
@@ -227,7 +227,7 @@ Partial Public Class CavityByRevolution
 
 
                         Else
-                            oCavClass1 = New WELRITOReadCavityData975.Extensions.classes.CavityData(swApp, oVCav, partDoc, LengthUnit)
+                            oCavClass1 = New VESTReadCavityData975.Extensions.classes.CavityData(swApp, oVCav, partDoc, LengthUnit)
 
                             ' The Contains check skips a port application already handled.
                             ' Collection.Add throws on a duplicate key, so without this check a
@@ -259,7 +259,7 @@ Partial Public Class CavityByRevolution
 
                                     If oFPCavClass Is Nothing Then
                                         For Each oVCav2 As Feature In oVirFPCol
-                                            oFPCavClass = New WELRITOReadCavityData975.Extensions.classes.CavityData(swApp, oVCav2, partDoc, LengthUnit)
+                                            oFPCavClass = New VESTReadCavityData975.Extensions.classes.CavityData(swApp, oVCav2, partDoc, LengthUnit)
                                             If oFPCavClass.PrepareCavityForRead = True Then
                                                 If oFPCavClass.CavityID = oFPCavClass.FootPrintID Then
                                                     Exit For
@@ -270,8 +270,8 @@ Partial Public Class CavityByRevolution
                                 End If
 
                                 For Each oFeatObj As Feature In colUC
-                                    Dim oCavClass5 As New WELRITOReadCavityData975.Extensions.classes.CavityData(swApp, oFeatObj, partDoc, LengthUnit)
-                                    Dim oUCObj As New WELRITOManifold975.CUnderCut
+                                    Dim oCavClass5 As New VESTReadCavityData975.Extensions.classes.CavityData(swApp, oFeatObj, partDoc, LengthUnit)
+                                    Dim oUCObj As New VESTManifold975.CUnderCut
                                     oCavClass5.PopulateCavityObject(oUCObj)
                                     If oCavClass5.IsActiveCavity = True Then
                                         oUCObj.Free9 = oCavClass5.CavityID
@@ -280,16 +280,16 @@ Partial Public Class CavityByRevolution
                                     End If
                                 Next
 
-                                For Each oCavClass5 As WELRITOReadCavityData975.Extensions.classes.CavityData In colOr
-                                    Dim oOrObj As New WELRITOManifold975.CORing
+                                For Each oCavClass5 As VESTReadCavityData975.Extensions.classes.CavityData In colOr
+                                    Dim oOrObj As New VESTManifold975.CORing
                                     oCavClass5.PopulateCavityObject(oOrObj)
                                     oOrObj.IsBuiltInOR = oCavClass5.IsBulitInOR
                                     colVirOr.Add(oOrObj)
                                 Next
 
                                 For Each oFeatSk As Feature In colOScetch
-                                    Dim oCavClass5 As New WELRITOReadCavityData975.Extensions.classes.CavityData(swApp, oFeatSk, partDoc, LengthUnit)
-                                    Dim oSlotObj As New WELRITOManifold975.CSlot
+                                    Dim oCavClass5 As New VESTReadCavityData975.Extensions.classes.CavityData(swApp, oFeatSk, partDoc, LengthUnit)
+                                    Dim oSlotObj As New VESTManifold975.CSlot
                                     oCavClass5.PopulateCavityObject(oSlotObj)
                                     If oCavClass5.IsActiveCavity = True Then
                                         oSlotObj.Free9 = oCavClass5.CavityID
@@ -306,7 +306,7 @@ Partial Public Class CavityByRevolution
                                     End If
 
                                     If Not oColOriCav Is Nothing Then
-                                        For Each oFeatureCV As WELRITOReadCavityData975.Extensions.classes.CavityData In oColOriCav
+                                        For Each oFeatureCV As VESTReadCavityData975.Extensions.classes.CavityData In oColOriCav
                                             If oFeatureCV.Free1.ToUpperInvariant.Trim = oCavClass1.CavityID.ToUpperInvariant.Trim Then
                                                 Dim objstructure As New CCavityStructure
 
@@ -357,8 +357,8 @@ Partial Public Class CavityByRevolution
                 End If
 
                 For Each oFeatObj As Feature In colUC
-                    Dim oCavClass5 As New WELRITOReadCavityData975.Extensions.classes.CavityData(swApp, oFeatObj, partDoc, LengthUnit)
-                    Dim oUCObj As New WELRITOManifold975.CUnderCut
+                    Dim oCavClass5 As New VESTReadCavityData975.Extensions.classes.CavityData(swApp, oFeatObj, partDoc, LengthUnit)
+                    Dim oUCObj As New VESTManifold975.CUnderCut
                     If oCavClass5.IsActiveCavity = True Then
                         oCavClass5.PopulateCavityObject(oUCObj)
                         oUCObj.Free9 = oCavClass5.CavityID
@@ -375,8 +375,8 @@ Partial Public Class CavityByRevolution
                     End If
                 Next
 
-                For Each oCavClass5 As WELRITOReadCavityData975.Extensions.classes.CavityData In colOr
-                    Dim oOrObj As New WELRITOManifold975.CORing
+                For Each oCavClass5 As VESTReadCavityData975.Extensions.classes.CavityData In colOr
+                    Dim oOrObj As New VESTManifold975.CORing
                     oCavClass5.PopulateCavityObject(oOrObj)
                     oOrObj.IsBuiltInOR = oCavClass5.IsBulitInOR
                     colVirOr.Add(oOrObj)
@@ -384,8 +384,8 @@ Partial Public Class CavityByRevolution
                 Next
 
                 For Each oFeatSk As Feature In colOScetch
-                    Dim oCavClass5 As New WELRITOReadCavityData975.Extensions.classes.CavityData(swApp, oFeatSk, partDoc, LengthUnit)
-                    Dim oSlotObj As New WELRITOManifold975.CSlot
+                    Dim oCavClass5 As New VESTReadCavityData975.Extensions.classes.CavityData(swApp, oFeatSk, partDoc, LengthUnit)
+                    Dim oSlotObj As New VESTManifold975.CSlot
                     oCavClass5.PopulateCavityObject(oSlotObj)
                     ' The slot's own IsActive flag decides here, read after PopulateCavityObject
                     ' has filled it.
@@ -406,7 +406,7 @@ Partial Public Class CavityByRevolution
                     End If
 
                     If Not oColOriCav Is Nothing Then
-                        For Each oFeatureCV As WELRITOReadCavityData975.Extensions.classes.CavityData In oColOriCav
+                        For Each oFeatureCV As VESTReadCavityData975.Extensions.classes.CavityData In oColOriCav
                             ' Here Free1 must equal the CavityID exactly, including case and
                             ' spaces.
                             If oFeatureCV.Free1 = oCavClass.CavityID Then
@@ -436,7 +436,7 @@ Partial Public Class CavityByRevolution
         ' and, being ByRef, handed back to the caller.
         If oCavityStruct Is Nothing Then
 
-            Dim oCavClass11 As New WELRITOReadCavityData975.Extensions.classes.CavityData(swApp, oCav, partDoc, LengthUnit)
+            Dim oCavClass11 As New VESTReadCavityData975.Extensions.classes.CavityData(swApp, oCav, partDoc, LengthUnit)
             If oCavClass11.PrepareCavityForRead = True Then
                 oCavityStruct = New CCavityStructure
 
@@ -580,7 +580,7 @@ Partial Public Class CavityByRevolution
 
                 ' A single cavity is inserted with no member array, while the footprint path
                 ' passes arr.
-                Dim oVirFoot As New WELRITOVirtualFeature975.VirtualFootprint(swApp, partDoc, LengthUnit, oCavityStruct, Nothing)
+                Dim oVirFoot As New VESTVirtualFeature975.VirtualFootprint(swApp, partDoc, LengthUnit, oCavityStruct, Nothing)
                 If oVirFoot IsNot Nothing Then
                     oVirFoot.ComponetID = strComponentFootprintID
                     oVirFoot.InsertCavity(oface, oPoint, FootPrintRotation, True, True)
@@ -730,12 +730,12 @@ Partial Public Class CavityByRevolution
 
                 Try
                     If oFeat IsNot Nothing Then
-                        Dim oLayoutVar As New WELRITOReadCavityData975.Extensions.classes.LayoutVariables(swApp, partDoc)
+                        Dim oLayoutVar As New VESTReadCavityData975.Extensions.classes.LayoutVariables(swApp, partDoc)
                         If oFeat.GetErrorCode <> 0 Then
                             oLayoutVar.ShiftCavityCenterOrIncreaseiaToResolveFeatureError(swApp, partDoc, oFeat, oFeat.Name, False)
 
                             'Color cavity failedCavityByRevolution
-                            Dim oColoring As New WELRITOColorCavity975.Coloring(swApp, partDoc, LengthUnit)
+                            Dim oColoring As New VESTColorCavity975.Coloring(swApp, partDoc, LengthUnit)
                             If oColoring.ColorCavityWithCavityObject(oFeat, "", Nothing, Nothing, True) Then
                             End If
 
@@ -744,7 +744,7 @@ Partial Public Class CavityByRevolution
                             Dim FailedFeatName As String = oLayoutVar.GetFeatureFailedInBlock(swApp, partDoc, IsFeatureSuppressed)
                             If Not FailedFeatName Is Nothing And FailedFeatName <> "" Then
                                 oLayoutVar.ShiftCavityCenterOrIncreaseiaToResolveFeatureError(swApp, partDoc, oFeat, FailedFeatName, IsFeatureSuppressed)
-                                Dim oColoring As New WELRITOColorCavity975.Coloring(swApp, partDoc, LengthUnit)
+                                Dim oColoring As New VESTColorCavity975.Coloring(swApp, partDoc, LengthUnit)
                                 If oColoring.ColorCavityWithCavityObject(oFeat, "", Nothing, Nothing, True) Then
                                 End If
                             End If
@@ -901,7 +901,7 @@ Partial Public Class CavityByRevolution
                 oCavityStruct.FootPrintID = oCavityStruct.CavityID
                 oCavityStruct.ComponentID = strComponentFootprintID
 
-                Dim oVirFoot As New WELRITOVirtualFeature975.VirtualFootprint(swApp, partDoc, LengthUnit, oCavityStruct, arr)
+                Dim oVirFoot As New VESTVirtualFeature975.VirtualFootprint(swApp, partDoc, LengthUnit, oCavityStruct, arr)
                 If oVirFoot IsNot Nothing Then
                     oVirFoot.ComponetID = strComponentFootprintID
                     oVirFoot.InsertCavity(oface, oPoint, FootPrintRotation, True, True)
@@ -1061,7 +1061,7 @@ Partial Public Class CavityByRevolution
 
                 Try
                     If oFeat IsNot Nothing Then
-                        Dim oLayoutVar As New WELRITOReadCavityData975.Extensions.classes.LayoutVariables(swApp, partDoc)
+                        Dim oLayoutVar As New VESTReadCavityData975.Extensions.classes.LayoutVariables(swApp, partDoc)
                         If oFeat.GetErrorCode <> 0 Then
                             oLayoutVar.ShiftCavityCenterOrIncreaseiaToResolveFeatureError(swApp, partDoc, oFeat, oFeat.Name, False)
 
@@ -1069,7 +1069,7 @@ Partial Public Class CavityByRevolution
                             ' document here. Only hole wizard (AdvHoleWzd) features are coloured
                             ' on failure.
                             If swApp.ActiveDoc.FeatureByName(oFeat.swFeature.Name).GetTypeName.Trim.ToUpperInvariant = "AdvHoleWzd".ToUpperInvariant Then
-                                Dim oColoring As New WELRITOColorCavity975.Coloring(swApp, partDoc, LengthUnit)
+                                Dim oColoring As New VESTColorCavity975.Coloring(swApp, partDoc, LengthUnit)
                                 If oColoring.ColorCavityWithCavityObject(oFeat, "", Nothing, Nothing, True) Then
                                 End If
                             End If
@@ -1080,7 +1080,7 @@ Partial Public Class CavityByRevolution
                                 oLayoutVar.ShiftCavityCenterOrIncreaseiaToResolveFeatureError(swApp, partDoc, oFeat, FailedFeatName, IsFeatureSuppressed)
 
                                 If swApp.ActiveDoc.FeatureByName(oFeat.swFeature.Name).GetTypeName.Trim.ToUpperInvariant = "AdvHoleWzd".ToUpperInvariant Then
-                                    Dim oColoring As New WELRITOColorCavity975.Coloring(swApp, partDoc, LengthUnit)
+                                    Dim oColoring As New VESTColorCavity975.Coloring(swApp, partDoc, LengthUnit)
                                     If oColoring.ColorCavityWithCavityObject(oFeat, "", Nothing, Nothing, True) Then
                                     End If
                                 End If
@@ -1167,7 +1167,7 @@ Partial Public Class CavityByRevolution
                 ' Free9 carries the envelope data. If it is Nothing it is treated as empty, and no
                 ' envelope is created.
                 If oCavityStruct.Free9 <> String.Empty Then
-                    Dim objCreateEnvelope As New WELRITOAssyEnvelope975.CreateEnvelope(swApp, partDoc, LengthUnit)
+                    Dim objCreateEnvelope As New VESTAssyEnvelope975.CreateEnvelope(swApp, partDoc, LengthUnit)
 
                     objCreateEnvelope.CreateEnvelope(oFeat, oCavityStruct.Free9, False, True)
 
@@ -1199,11 +1199,11 @@ Partial Public Class CavityByRevolution
             ' Catch also skips recording the change identifier below.
             If oFeat.GetErrorCode2(bIsFeatureCorrectlyCreated) <> 0 Then
                 If bIsFeatureCorrectlyCreated = False Then
-                    Dim oLayoutVar As New WELRITOReadCavityData975.Extensions.classes.LayoutVariables(swApp, partDoc)
+                    Dim oLayoutVar As New VESTReadCavityData975.Extensions.classes.LayoutVariables(swApp, partDoc)
                     oLayoutVar.ShiftCavityCenterPointToResolveFeatureError(oFeat, LengthUnit)
                     oLayoutVar = Nothing
                     'Color cavity failedCavityByRevolution
-                    Dim oColoring As New WELRITOColorCavity975.Coloring(swApp, partDoc, LengthUnit)
+                    Dim oColoring As New VESTColorCavity975.Coloring(swApp, partDoc, LengthUnit)
                     oColoring.ColorCavityWithCavityObject(oFeat, "", Nothing, Nothing, True)
                     oColoring = Nothing
                 End If

@@ -93,7 +93,7 @@ Partial Public Class CavityByRevolution
     ''' Unlike InsertOrificePlugOnCavity, this checks no document type, ID or cavity type. It only
     ''' parses the angles and builds the plug.
     ''' </summary>
-    Friend Function InsertOrificePlugOnCavityHI(ByRef oOrificePlugFormObj As frmSelectOrificeCavity, ByRef orificePlugCavity As VESTManifold975.Cavity, Optional ByRef dAngleBeta As Double = 0, Optional ByRef dAngleAlpha As Double = 0, Optional ByRef oEmbossText As VESTManifold975.EmbossText = Nothing) As Boolean
+    Friend Function InsertOrificePlugOnCavityHI(ByRef oOrificePlugFormObj As FInsertOrificePlugOnCavity, ByRef orificePlugCavity As VESTManifold975.Cavity, Optional ByRef dAngleBeta As Double = 0, Optional ByRef dAngleAlpha As Double = 0, Optional ByRef oEmbossText As VESTManifold975.EmbossText = Nothing) As Boolean
 
         'if angle alpha and beta are blank then make them 0
         If (Not Trim(selectedCavityData.AngleAlpha) = "") Then

@@ -8,12 +8,12 @@ Imports Microsoft.VisualBasic
 Imports System
 Imports System.Math
 Imports System.Data.OleDb
-Imports CynoNex.CCavityStructure
-Imports BellaNor.CVirtualFeature
-Imports BelnoDex
+Imports VESTCavityStructure975.CCavityStructure
+Imports VESTVirtualFeature975.CVirtualFeature
+Imports VESTDatabaseutility975
 Imports System.Runtime.InteropServices
 
-Imports EvdaTix.CManifold
+Imports VESTManifold975.CManifold
 
 Partial Public Class CavityByRevolution
 
@@ -22,7 +22,7 @@ Partial Public Class CavityByRevolution
     ''' oRefpt, and dimensions each drawn point against oRefpt. Face "C" mirrors the outline through
     ''' oRefpt; any other value draws it as stored.
     ''' </summary>
-    Private Function CreateEnvelope(ByRef oCavstruct As CynoNex.CCavityStructure, ByRef oRefpt As SketchPoint, Optional ByVal Face As String = "A") As Boolean
+    Private Function CreateEnvelope(ByRef oCavstruct As VESTCavityStructure975.CCavityStructure, ByRef oRefpt As SketchPoint, Optional ByVal Face As String = "A") As Boolean
         'This function Will Set the Envelope
         'Create Envelope
         Dim EnvelopeString As String

@@ -165,10 +165,10 @@ Partial Public Module CommonFunctions
                             If (HasParameter) Then
                                 HasParameter = ShowTrailingZero = 1
                                 If (HasParameter) Then
-                                    pName = Format(Math.Round(GetSlotWidth(PartDocumentObj, oCavityData), Decimalvalue), FormattedString)
+                                    pName = Format(Math.Round(CDbl(GetSlotWidth(PartDocumentObj, oCavityData)), Decimalvalue), FormattedString)
 
                                 Else
-                                    pName = Math.Round(GetSlotWidth(PartDocumentObj, oCavityData), Decimalvalue)
+                                    pName = Math.Round(CDbl(GetSlotWidth(PartDocumentObj, oCavityData)), Decimalvalue)
                                 End If
 
                                 mReturnDim = InValue.Replace("$WIDTH", pName)

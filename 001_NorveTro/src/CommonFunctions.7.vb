@@ -2,13 +2,13 @@ Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
 Imports SolidWorks.Interop.swpublished
 Imports Microsoft
-Imports WELRITOCavityGraphics975
+Imports VESTCavityGraphics975
 Imports System.Runtime.InteropServices
-Imports WELRITOCavityStructure975
-Imports WELRITOReadCavityData975
-Imports WELRITOReadCavityData975.Extensions.classes
-Imports WELRITOAssyEnvelope975
-Imports WELRITOOringGroove975
+Imports VESTCavityStructure975
+Imports VESTReadCavityData975
+Imports VESTReadCavityData975.Extensions.classes
+Imports VESTAssyEnvelope975
+Imports VESTOringGroove975
 Imports System.IO
 
 Partial Public Module CommonFunctions
@@ -19,7 +19,7 @@ Partial Public Module CommonFunctions
     ''' values. Text without any token is returned unchanged, and an empty cell returns "".
     ''' </summary>
     Private Function GetUndercutDimValuesFromMultipleParameter(ByVal InvAppObj As SldWorks, ByVal PartDocumentObj As ModelDoc2,
-                                                               ByRef Diameter As String, ByRef oCavityData As WELRITOReadCavityData975.Extensions.classes.CavityData,
+                                                               ByRef Diameter As String, ByRef oCavityData As VESTReadCavityData975.Extensions.classes.CavityData,
                                                                ByVal IsDiaColumn As Boolean, ByVal IsDepthColumn As Boolean, ByVal DecimalValue As Short,
                                                                ByVal LengthUnit As swLengthUnit_e, Optional ByVal TrailingZero As Short = 0, Optional ByVal FormattedString As String = "####0.000") As String
         Dim sStr, BrStr As String
@@ -155,11 +155,11 @@ Partial Public Module CommonFunctions
     ''' <summary>
     ''' Height is read from the Circle0Angle field and parsed like a size string.
     ''' </summary>
-    Private Function GetUndercutHeight(ByVal UCData As WELRITOReadCavityData975.Extensions.classes.CavityData) As Double
+    Private Function GetUndercutHeight(ByVal UCData As VESTReadCavityData975.Extensions.classes.CavityData) As Double
         'based from ReadUndercutData() of classUndercut.vb file
         Return EvaluateToDoubleT(UCData.Circle0Angle)
     End Function
-    Private Function GetUndercutDepth(ByVal UCData As WELRITOReadCavityData975.Extensions.classes.CavityData) As Double
+    Private Function GetUndercutDepth(ByVal UCData As VESTReadCavityData975.Extensions.classes.CavityData) As Double
         'based from ReadUndercutData() of classUndercut.vb file
         Return EvaluateToDoubleT(UCData.Circle0Depth)
     End Function
@@ -168,11 +168,11 @@ Partial Public Module CommonFunctions
     ''' The undercut feature's first sub-feature is its sketch, and the second must be an Attribute.
     ''' When the second sub-feature is something else the function returns 0.
     ''' </summary>
-    Function GetUnderOffset(ByVal UCData As WELRITOReadCavityData975.Extensions.classes.CavityData, ByVal LengthUnit As swLengthUnit_e) As Double
+    Function GetUnderOffset(ByVal UCData As VESTReadCavityData975.Extensions.classes.CavityData, ByVal LengthUnit As swLengthUnit_e) As Double
         'Add in 9.5.1 as per SVN project no 383 on 14/08/2018
         'based from GetUndercutDimValues() of commonfunctions.vb file
         Dim UCPart As Feature = UCData.swFeature
-        Dim UtilObj As New WELRITOReadCavityData975.Extensions.classes.Utility
+        Dim UtilObj As New VESTReadCavityData975.Extensions.classes.Utility
         Dim UnderOffset As Double
         Dim sStr As String
         Dim ipos As Short
@@ -242,7 +242,7 @@ Partial Public Module CommonFunctions
     ''' this cavity's ID. This lets a sketch shared by several undercuts be matched to the cavity
     ''' that owns it.
     ''' </summary>
-    Public Function GetSelectionSketch(ByVal oCavity As WELRITOReadCavityData975.Extensions.classes.CavityData, ByRef oSketch As Sketch) As Boolean
+    Public Function GetSelectionSketch(ByVal oCavity As VESTReadCavityData975.Extensions.classes.CavityData, ByRef oSketch As Sketch) As Boolean
         'Date-13/July/2018
         'If Sketch used twice for two or more Undercuts on same cavity, then sketck will get selected only for first selected undercut. So for other Undercut/s, Sketch is hidden
         'Parent Feature of Sketch is ProfileFeature and first SubFeature is attribute which is having REFFEATUREID value and Id of first parent cavity

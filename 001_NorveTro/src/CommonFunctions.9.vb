@@ -43,7 +43,7 @@ Partial Public Module CommonFunctions
     ''' Writes NewMachID into HoleMachiningID on every face of the group that has the same footprint
     ''' and the same CavityID. CavityID must not be Nothing.
     ''' </summary>
-    Public Sub UpdateBHMachIDForGroupBH(ByRef oApplication As sldworks.SldWorks, ByRef oCavityFeature As SolidWorks.Interop.sldworks.Feature, _
+    Public Sub UpdateBHMachIDForGroupBH(ByRef oApplication As SolidWorks.Interop.sldworks.SldWorks, ByRef oCavityFeature As SolidWorks.Interop.sldworks.Feature, _
                                         ByVal NewMachID As String, ByVal CavityID As String)
         Dim RetBoolean As Boolean
         Dim myCol As New Collection
@@ -167,8 +167,8 @@ myconteff:
     ''' The document must have an active view, because ActiveView returns Nothing otherwise and the
     ''' call throws.
     ''' </summary>
-    Public Sub UpdatedSolidworksGraphicRedraw(ByVal swModel As sldworks.ModelDoc2)
-        Dim modelview As sldworks.ModelView
+    Public Sub UpdatedSolidworksGraphicRedraw(ByVal swModel As SolidWorks.Interop.sldworks.ModelDoc2)
+        Dim modelview As SolidWorks.Interop.sldworks.ModelView
 
         modelview = swModel.ActiveView
         modelview.GraphicsRedraw(Nothing)
@@ -226,7 +226,7 @@ myconteff:
     ''' trimming and ignoring case. It returns False for a Nothing face, a face with no group
     ''' attribute or a face with no footprint parameter.
     ''' </summary>
-    Public Function IsBHFaceHasOwnerFeatureofSameFP(ByRef oApplication As sldworks.SldWorks, ByRef oCavityFeature As SolidWorks.Interop.sldworks.Feature, ByVal oFace As SolidWorks.Interop.sldworks.Face2) As Boolean
+    Public Function IsBHFaceHasOwnerFeatureofSameFP(ByRef oApplication As SolidWorks.Interop.sldworks.SldWorks, ByRef oCavityFeature As SolidWorks.Interop.sldworks.Feature, ByVal oFace As SolidWorks.Interop.sldworks.Face2) As Boolean
         Dim RetBoolean As Boolean
         Dim myCol As New Collection
         Dim oAttDef As SolidWorks.Interop.sldworks.AttributeDef
@@ -297,7 +297,7 @@ myconteff:
     ''' Returns the trimmed HoleCavityID of the face. It returns Nothing when the face is Nothing or
     ''' has no group attribute or HoleCavityID parameter, so callers must allow for Nothing.
     ''' </summary>
-    Public Function GetCavityIDFromBHFace(ByRef oApplication As sldworks.SldWorks, ByVal oFace As SolidWorks.Interop.sldworks.Face2) As String
+    Public Function GetCavityIDFromBHFace(ByRef oApplication As SolidWorks.Interop.sldworks.SldWorks, ByVal oFace As SolidWorks.Interop.sldworks.Face2) As String
         Dim RetBoolean As Boolean
         Dim myCol As New Collection
         Dim oAttDef As SolidWorks.Interop.sldworks.AttributeDef

@@ -1,6 +1,6 @@
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
-Imports WELRITOReadCavityData975.Extensions.classes
+Imports VESTReadCavityData975.Extensions.classes
 
 
 Partial Public Module CommonFunctions
@@ -10,11 +10,11 @@ Partial Public Module CommonFunctions
     ''' Parameter names on the part-level attribute. VirtualPartAttributeRemoveCavID reads their
     ''' values as ";"-separated ID lists.
     ''' </summary>
-    Public Const ATTB_VESTVIRTUALCAVITIES = "WELRITOVirtualCavities"
-    Public Const ATTB_VESTVIRTUALENVELOPES = "WELRITOVirtualEnvelopes"
-    Public Const ATTB_VESTVIRTUALSLOTS = "WELRITOVirtualSlots"
-    Public Const ATTB_VESTVIRTUALUNDERCUTS = "WELRITOVirtualUCs"
-    Public Const ATTB_VESTVIRTUALORING = "WELRITOVirtualOrings"
+    ' Public Const ATTB_VESTVIRTUALCAVITIES = "WELRITOVirtualCavities"
+    ' Public Const ATTB_VESTVIRTUALENVELOPES = "WELRITOVirtualEnvelopes"
+    ' Public Const ATTB_VESTVIRTUALSLOTS = "WELRITOVirtualSlots"
+    ' Public Const ATTB_VESTVIRTUALUNDERCUTS = "WELRITOVirtualUCs"
+    ' Public Const ATTB_VESTVIRTUALORING = "WELRITOVirtualOrings"
 
 #End Region
 
@@ -334,7 +334,7 @@ Partial Public Module CommonFunctions
                 ' The Lite flag switches the structure parameter between "VirtualCavityStructureL"
                 ' and ATTB_VIRTUALCAVITYSTRUCTURE. Readers must pass the name that matches the
                 ' flag, or GetParameter finds nothing.
-                If WELRITOReadCavityData975.Extensions.classes.CavityData.IsMDToolsLite Then
+                If VESTReadCavityData975.Extensions.classes.CavityData.IsMDToolsLite Then
                     oYNAttribute = AttribiuteDefinition.AddParameter("VirtualCavityStructureL", swParamType_e.swParamTypeString, 0.0#, swAttributeBarType_e.swAttributeBarNone)
                 Else
                     oYNAttribute = AttribiuteDefinition.AddParameter(ATTB_VIRTUALCAVITYSTRUCTURE, swParamType_e.swParamTypeString, 0.0#, swAttributeBarType_e.swAttributeBarNone)
@@ -349,7 +349,7 @@ Partial Public Module CommonFunctions
                 oYNAttribute = AttribiuteDefinition.Register
                 SelectAttribute = AttribiuteDefinition.CreateInstance5(oModel, selectEnt, VESTMDToolsATTB, 1, swAttributeCreateOption_e.swAttributeCreate_AllowUndo + swAttributeCreateOption_e.swAttributeCreate_SkipInstanceValidation)
 
-                If WELRITOReadCavityData975.Extensions.classes.CavityData.IsMDToolsLite Then
+                If VESTReadCavityData975.Extensions.classes.CavityData.IsMDToolsLite Then
                     ATTBParamter = SelectAttribute.GetParameter("VirtualCavityStructureL")
                 Else
                     ATTBParamter = SelectAttribute.GetParameter(ATTB_VIRTUALCAVITYSTRUCTURE)
@@ -368,14 +368,14 @@ Partial Public Module CommonFunctions
                 ATTBParamter = SelectAttribute.GetParameter(ATTB_ENTITYTYPE)
                 oYNAttribute = ATTBParamter.SetStringValue2("", swInConfigurationOpts_e.swThisConfiguration, "")
             Else
-                If WELRITOReadCavityData975.Extensions.classes.CavityData.IsMDToolsLite Then
+                If VESTReadCavityData975.Extensions.classes.CavityData.IsMDToolsLite Then
                     ATTBParamter = SelectAttribute.GetParameter("VirtualCavityStructureL")
                 Else
                     ATTBParamter = SelectAttribute.GetParameter(ATTB_VIRTUALCAVITYSTRUCTURE)
                 End If
                 If ATTBParamter Is Nothing Then
                     oYNAttribute = SelectAttribute.Delete(True)
-                    If WELRITOReadCavityData975.Extensions.classes.CavityData.IsMDToolsLite Then
+                    If VESTReadCavityData975.Extensions.classes.CavityData.IsMDToolsLite Then
                         oYNAttribute = AttribiuteDefinition.AddParameter("VirtualCavityStructureL", swParamType_e.swParamTypeString, 0.0#, swAttributeBarType_e.swAttributeBarNone)
                     Else
                         oYNAttribute = AttribiuteDefinition.AddParameter(ATTB_VIRTUALCAVITYSTRUCTURE, swParamType_e.swParamTypeString, 0.0#, swAttributeBarType_e.swAttributeBarNone)
@@ -390,7 +390,7 @@ Partial Public Module CommonFunctions
                     oYNAttribute = AttribiuteDefinition.Register
                     SelectAttribute = AttribiuteDefinition.CreateInstance5(oModel, selectEnt, VESTMDToolsATTB, 1, swAttributeCreateOption_e.swAttributeCreate_AllowUndo + swAttributeCreateOption_e.swAttributeCreate_SkipInstanceValidation)
 
-                    If WELRITOReadCavityData975.Extensions.classes.CavityData.IsMDToolsLite Then
+                    If VESTReadCavityData975.Extensions.classes.CavityData.IsMDToolsLite Then
                         ATTBParamter = SelectAttribute.GetParameter("VirtualCavityStructureL")
                     Else
                         ATTBParamter = SelectAttribute.GetParameter(ATTB_VIRTUALCAVITYSTRUCTURE)

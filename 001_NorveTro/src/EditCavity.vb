@@ -180,7 +180,7 @@ Partial Public Class EditCavity
         Dim strCavityName, strLibName As String
         Dim oMultipleLib As frmMultipleLib
         Dim strUnit As String
-        Dim oOrificeForm As frmSelectOrificeCavity
+        Dim oOrificeForm As FInsertOrificePlugOnCavity
         Dim oInsertForm As frmInsertCavity
         Try
             ' Cleared first so any early exit or caught exception reports failure. Only the
@@ -230,7 +230,7 @@ Partial Public Class EditCavity
                 ' Only single-port orifices use the orifice form. All other cavities use the
                 ' insert form.
                 If oCavity(0).IsOrifice And oCavity(0).NumberOfPorts = 1 Then
-                    oOrificeForm = frmSelectOrificeCavity.GetInstance(swApp, model, LengthUnit)
+                    oOrificeForm = FInsertOrificePlugOnCavity.GetInstance(swApp, model, LengthUnit)
                     If oOrificeForm IsNot Nothing Then
                         oOrificeForm.PopulateOrificeValue(strCavityName, strLibName, oCavity, success, UseLibraryData, AttachedStampingText)
                         oOrificeForm.ShowForm()

@@ -2,14 +2,14 @@ Imports SolidWorks.Interop.swconst
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swcommands
 Imports System.Runtime.InteropServices
-Imports SelsaVio
-Imports DordeTia
-Imports QuaraNia
-Imports BellaNor
+Imports VESTCavityBrowser975
+Imports VESTORingGroove975
+Imports VESTCreateSlot975
+Imports VESTVirtualFeature975
 Imports CyvaVex
-Imports BelnoDex
-Imports ElraLix.Extensions.classes
-Imports CyviLia
+Imports VESTDatabaseutility975
+Imports VESTReadCavityData975.Extensions.classes
+Imports VestLocalization
 Imports System.Windows.Forms
 
 <ProgId("EditCavity_NET.EditCavity")>
@@ -22,39 +22,39 @@ Partial Public Class EditCavity
 	Dim IsInitialised As Boolean = False
 	Dim objResManager As ResManager
 
-	Public Sub New(ByVal Value As SldWorks, ByVal oDocument As ModelDoc2, ByVal strAccessCode As String, Optional ByVal isDeleteFromBrowser As Boolean = False)
-		' Both arguments must be set and the document must be a part. Otherwise IsInitialised
-		' stays False and every command below exits at once.
-		If Not Value Is Nothing And Not oDocument Is Nothing Then
-			' Check that the current document is a part document.
-			If oDocument.GetType() = swDocumentTypes_e.swDocPART Then
-				objResManager = New ResManager
-				swApp = Value
-				model = oDocument
-				FaccessCode = strAccessCode
-				IsVirtualCavity = LayoutVariables.IsVirtualMode(swApp, model, False)
-				' A delete started from the browser skips IsOperationAllowed, so deleting
-				' still works when the access check would refuse other commands.
-				If isDeleteFromBrowser Then
-					oLayoutVariables = New LayoutVariables(swApp, model)
-					LengthUnit = oLayoutVariables.getMDToolsUnitOfMeasurement(swApp, model, True)
-					IsInitialised = True
-				Else
-					If IsOperationAllowed(swApp, strAccessCode) Then
-						oLayoutVariables = New LayoutVariables(swApp, model)
-						LengthUnit = oLayoutVariables.getMDToolsUnitOfMeasurement(swApp, model, True)
-						IsInitialised = True
-					Else
-						IsInitialised = False
-					End If
-				End If
-			Else
-				IsInitialised = False
-			End If
-		End If
-	End Sub
+' 	Public Sub New(ByVal Value As SldWorks, ByVal oDocument As ModelDoc2, ByVal strAccessCode As String, Optional ByVal isDeleteFromBrowser As Boolean = False)
+' 		' Both arguments must be set and the document must be a part. Otherwise IsInitialised
+' 		' stays False and every command below exits at once.
+' 		If Not Value Is Nothing And Not oDocument Is Nothing Then
+' 			' Check that the current document is a part document.
+' 			If oDocument.GetType() = swDocumentTypes_e.swDocPART Then
+' 				objResManager = New ResManager
+' 				swApp = Value
+' 				model = oDocument
+' 				FaccessCode = strAccessCode
+' 				IsVirtualCavity = LayoutVariables.IsVirtualMode(swApp, model, False)
+' 				' A delete started from the browser skips IsOperationAllowed, so deleting
+' 				' still works when the access check would refuse other commands.
+' 				If isDeleteFromBrowser Then
+' 					oLayoutVariables = New LayoutVariables(swApp, model)
+' 					LengthUnit = oLayoutVariables.getMDToolsUnitOfMeasurement(swApp, model, True)
+' 					IsInitialised = True
+' 				Else
+' 					If IsOperationAllowed(swApp, strAccessCode) Then
+' 						oLayoutVariables = New LayoutVariables(swApp, model)
+' 						LengthUnit = oLayoutVariables.getMDToolsUnitOfMeasurement(swApp, model, True)
+' 						IsInitialised = True
+' 					Else
+' 						IsInitialised = False
+' 					End If
+' 				End If
+' 			Else
+' 				IsInitialised = False
+' 			End If
+' 		End If
+' 	End Sub
 
-	Public Sub New(ByVal Value As SldWorks, ByVal oDocument As ModelDoc2, ByVal strAccessCode As String, ByVal isDeleteFromBrowser As Boolean, Optional ByVal CheckLessThanAllowedCavitiesCount As Boolean = False)
+	Public Sub New(ByVal Value As SldWorks, ByVal oDocument As ModelDoc2, ByVal strAccessCode As String, Optional ByVal isDeleteFromBrowser As Boolean = False, Optional ByVal CheckLessThanAllowedCavitiesCount As Boolean = False)
 		If Not Value Is Nothing And Not oDocument Is Nothing Then
 			' Check that the current document is a part document.
 			If oDocument.GetType() = swDocumentTypes_e.swDocPART Then

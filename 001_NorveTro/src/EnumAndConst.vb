@@ -34,6 +34,20 @@ Module EnumAndConst
         E = 5
         F = 6
     End Enum
+
+    ''' <summary>
+    ''' Block faces as bits of a preferred-face mask (as IsOnPreferredFace and PreferredFaces read it):
+    ''' Top 1, Front 2, Bottom 4, Left 8, Right 16, Back 32; ALL is every face.
+    ''' </summary>
+    Public Enum FaceNum
+        TOP = 1
+        FRONT = 2
+        BOTTOM = 4
+        LEFT = 8
+        RIGHT = 16
+        Rear = 32
+        ALL = 63
+    End Enum
 #End Region
 
     'MsgBox Constants

@@ -537,7 +537,7 @@ LoadError:
             InsertCavity.IsOffsetHole = True
 
             ' On failure the form is shown again so the user can retry with the same inputs.
-            If InsertCavity.InsertOrificePlugOnCavity(Me, orificePlugCavity, 0, 0) Then
+            If If(orificeFromSchematic, InsertCavity.InsertOrificePlugOnCavityHI(Me, orificePlugCavity, 0, 0, schematicEmbossText), InsertCavity.InsertOrificePlugOnCavity(Me, orificePlugCavity, 0, 0)) Then
 
                 Try
                     ' The add-in is looked up by this ProgID. A failure here is ignored because

@@ -21,6 +21,7 @@ Module MOrificePlug
 
     Public Const NONETNAME As String = ""
     Public selectedFeature As Object
+    Public selectedCavityData As classes.CavityData
     Public NetNameColl As Collection
     Public AngleHoleFeature As SolidWorks.Interop.sldworks.Feature
     Public SelectedFaceSch As SolidWorks.Interop.sldworks.Face2

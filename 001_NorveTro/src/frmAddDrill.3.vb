@@ -87,7 +87,7 @@ Partial Public Class frmAddDrill
         ' Depth must be strictly below MaxDrillDepth and strictly above MinDrillDepth. A zero
         ' limit skips that check.
         If MaxDrillDepth <> 0.0# Then
-            If drillDepth() < MaxDrillDepth Then
+            If drillDepth < MaxDrillDepth Then
             Else
                 MsgBox(resManager.GetString("DrillDepthShouldBeLessThan") & CStr(System.Math.Round(MaxDrillDepth, 3)) & resManager.GetString("AS4"), MsgBoxStyle.Information, "MDTools")
                 Me.Visible = True
@@ -96,7 +96,7 @@ Partial Public Class frmAddDrill
             End If
         End If
         If MinDrillDepth <> 0.0# Then
-            If drillDepth() > MinDrillDepth Then
+            If drillDepth > MinDrillDepth Then
             Else
                 MsgBox(resManager.GetString("DrillDepthShouldBeGreaterThan") & CStr(System.Math.Round(MinDrillDepth, 3)) & resManager.GetString("AS4"), MsgBoxStyle.Information, "MDTools")
                 Me.Visible = True
@@ -106,7 +106,7 @@ Partial Public Class frmAddDrill
         End If
         ' The 10000 cap is applied in internal units. The message converts it back to the user's
         ' length unit.
-        If oUtil.ChangeValueInInternalUnit(drillDepth(), LengthUnit) >= 10000 Then
+        If oUtil.ChangeValueInInternalUnit(drillDepth, LengthUnit) >= 10000 Then
             MsgBox(resManager.GetString("DrillDepthShouldBeLessThan") & CStr(System.Math.Round(oUtil.GetValueFromInternalUnit(10000.0#, LengthUnit), 3)) & resManager.GetString("AS4"), MsgBoxStyle.Information, "MDTools")
             Me.Visible = True
             TextDepth.Focus()
@@ -203,19 +203,19 @@ Partial Public Class frmAddDrill
         ' lastCircle or slot 12.
         Dim iNewStepIndex As Integer
         If secondlastCircle <> 0 Then
-            If drillDia() > lastCircleDia Then
+            If drillDia > lastCircleDia Then
                 iNewStepIndex = secondlastCircle + 1
             Else
                 iNewStepIndex = lastCircle
             End If
         ElseIf lastCircle = 0 Then
-            If drillDia() > lastCircleDia Then
+            If drillDia > lastCircleDia Then
                 iNewStepIndex = secondlastCircle
             Else
                 iNewStepIndex = 12
             End If
         Else
-            If drillDia() > lastCircleDia Then
+            If drillDia > lastCircleDia Then
                 iNewStepIndex = secondlastCircle + 1
             Else
                 iNewStepIndex = 12
@@ -239,11 +239,11 @@ Partial Public Class frmAddDrill
             End If
         End If
         If secondlastCircle <> 0 Then
-            If drillDia() > lastCircleDia Then
-                oCavstruct.SetCircleDia(secondlastCircle + 1, drillDia())
+            If drillDia > lastCircleDia Then
+                oCavstruct.SetCircleDia(secondlastCircle + 1, drillDia)
                 ' Depth is stored relative to circle 0. For example, depth 20 plus offset 5 with a
                 ' circle 0 depth of 3 gives 22.
-                oCavstruct.SetCircleDepth(secondlastCircle + 1, drillDepth() + offsetDepth - oCavstruct.GetCircleDepth(0))
+                oCavstruct.SetCircleDepth(secondlastCircle + 1, drillDepth + offsetDepth - oCavstruct.GetCircleDepth(0))
                 oCavstruct.SetCircleAngle(secondlastCircle + 1, drillAngle)
             Else
                 ' For a narrower drill, the old last circle moves up to secondlastCircle + 1 and
@@ -253,37 +253,37 @@ Partial Public Class frmAddDrill
                 oCavstruct.SetCircleAngle(secondlastCircle + 1, oCavstruct.GetCircleAngle(lastCircle))
 
                 oCavstruct.SetCircleDia(lastCircle, drillDia)
-                oCavstruct.SetCircleDepth(lastCircle, drillDepth() + offsetDepth)
+                oCavstruct.SetCircleDepth(lastCircle, drillDepth + offsetDepth)
                 oCavstruct.SetCircleAngle(lastCircle, drillAngle)
             End If
         ElseIf lastCircle = 0 Then
-            If drillDia() > lastCircleDia Then
+            If drillDia > lastCircleDia Then
                 ' When lastCircle is 0, slot 12 holds the final step. For a wider drill, the
                 ' circle at secondlastCircle moves to 12 and the drill takes its place.
                 oCavstruct.SetCircleDia(12, oCavstruct.GetCircleDia(secondlastCircle))
                 oCavstruct.SetCircleDepth(12, oCavstruct.GetCircleDepth(secondlastCircle))
                 oCavstruct.SetCircleAngle(12, oCavstruct.GetCircleAngle(secondlastCircle))
 
-                oCavstruct.SetCircleDia(secondlastCircle, drillDia())
-                oCavstruct.SetCircleDepth(secondlastCircle, drillDepth() + offsetDepth)
+                oCavstruct.SetCircleDia(secondlastCircle, drillDia)
+                oCavstruct.SetCircleDepth(secondlastCircle, drillDepth + offsetDepth)
                 oCavstruct.SetCircleAngle(secondlastCircle, drillAngle)
             Else
                 oCavstruct.SetCircleDia(12, drillDia)
-                oCavstruct.SetCircleDepth(12, drillDepth() + offsetDepth)
+                oCavstruct.SetCircleDepth(12, drillDepth + offsetDepth)
                 oCavstruct.SetCircleAngle(12, drillAngle)
             End If
         Else
-            If drillDia() > lastCircleDia Then
-                oCavstruct.SetCircleDia(secondlastCircle + 1, drillDia())
-                oCavstruct.SetCircleDepth(secondlastCircle + 1, drillDepth() + offsetDepth - oCavstruct.GetCircleDepth(0))
+            If drillDia > lastCircleDia Then
+                oCavstruct.SetCircleDia(secondlastCircle + 1, drillDia)
+                oCavstruct.SetCircleDepth(secondlastCircle + 1, drillDepth + offsetDepth - oCavstruct.GetCircleDepth(0))
                 oCavstruct.SetCircleAngle(secondlastCircle + 1, drillAngle)
             Else
                 oCavstruct.SetCircleDia(secondlastCircle + 1, oCavstruct.GetCircleDia(lastCircle))
                 oCavstruct.SetCircleDepth(secondlastCircle + 1, oCavstruct.GetCircleDepth(lastCircle) - oCavstruct.GetCircleDepth(0))
                 oCavstruct.SetCircleAngle(secondlastCircle + 1, oCavstruct.GetCircleAngle(lastCircle))
 
-                oCavstruct.SetCircleDia(12, drillDia())
-                oCavstruct.SetCircleDepth(12, drillDepth() + offsetDepth)
+                oCavstruct.SetCircleDia(12, drillDia)
+                oCavstruct.SetCircleDepth(12, drillDepth + offsetDepth)
                 oCavstruct.SetCircleAngle(12, drillAngle)
             End If
         End If

@@ -157,7 +157,7 @@ Partial Public Class frmAddModifyCavity
             Try
                cavityXSectionControl.EraseDrawing()
                cavityXSectionControl.CavityToDraw = cavity
-               Dim CurrentNetColl As Collection = getNets()
+               Dim CurrentNetColl As VESTManifold975.Net() = getNets()
                cavityXSectionControl.Nets = CurrentNetColl
                ' Ports are numbered from 1, so row 0 dimensions port 1.
                cavityXSectionControl.DimensionPort(dataGridNetInfo.CurrentCell.RowIndex + 1, True)

@@ -3,7 +3,7 @@ Imports System.Drawing
 Imports NorveTro.MOrificePlug
 Imports CavityXSectionControl975.Extensions
 Imports CavityXSectionControl975
-Imports WELRITOReadCavityData975.Extensions.classes
+Imports VESTReadCavityData975.Extensions.classes
 Imports SolidWorks.Interop.sldworks
 Imports System.ComponentModel
 

@@ -946,7 +946,7 @@ ExitSub:
                     Next
                 End If
             End If
-            VESTReadCavityData975.DrawingAnnotations.StoreChangeIdentifier(swApp, partDoc, idCavityMoved, bCreateCavity, blockDepth, bFillet, False, bEmbossTextDepthChanged, bSnapOff, bEmbossTextAdded, False)
+            VESTReadCavityData975.DrawingAnnotations.StoreChangeIdentifier(swApp, partDoc, VESTReadCavityData975.DrawingAnnotations.eChangeInPart.piCavityMove, bCreateCavity, blockDepth, bFillet, False, bEmbossTextDepthChanged, bSnapOff, bEmbossTextAdded, False)
 
             transform1 = Nothing
             vPnt1 = Nothing

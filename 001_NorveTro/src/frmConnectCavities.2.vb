@@ -1,10 +1,10 @@
-Imports WELRITOLocalization.WELRITOLocal
+Imports VESTLocalization.WELRITOLocal
 
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swpublished
 Imports SolidWorks.Interop.swconst
-Imports WELRITOCavityBrowser975
-Imports WELRITOReadCavityData975.Extensions.classes
+Imports VESTCavityBrowser975
+Imports VESTReadCavityData975.Extensions.classes
 
 Partial Friend Class frmConnectCavities
 	'form for connecting cavities

@@ -50,7 +50,7 @@ Partial Friend Class frmConnectCavities
                     oGraphics = Nothing
                 Catch ex As Exception
                 End Try
-                oGraphics = New CreateGraphics(swApp, partDoc, LengthUnit)
+                oGraphics = New VESTCavityGraphics975.CreateGraphics(swApp, partDoc, LengthUnit)
                 oGraphics.CreateGraphicsFromData(oCavDataConnCavity, Nothing, Nothing, Nothing, Nothing, False, False)
                 ' Identity rotation and scale 1, translated by new centre minus old centre. A
                 ' centre at (0,0,0) moved to (0.01,0,0) shifts the preview 0.01 along X only.

@@ -1093,9 +1093,9 @@ Partial Friend Class frmConnectCavities
                             ' Free6 = "1" selects GetMaxOptimumXPortDrillDia. Any other value uses
                             ' the nominal-velocity method.
                             If oCavDataConnCavity.Free6 = "1" Then
-                                dOptimumDia = GetMaxOptimumXPortDrillDia(CavObj1, CavObj2, CType(IIf(ComboConnectingCavity1Port.SelectedItem Is Nothing, 1, ComboConnectingCavity1Port.SelectedItem), Integer), CType(IIf(ComboConnectingCavity2Port.SelectedItem Is Nothing, 1, ComboConnectingCavity2Port.SelectedItem), Integer), chkEEDiaOpt.Checked, LengthUnit, objEEOpt, MaxEEOrificeDia, False)
+                                dOptimumDia = Insert_Construction_Holes.GetMaxOptimumXPortDrillDia(CavObj1, CavObj2, CType(IIf(ComboConnectingCavity1Port.SelectedItem Is Nothing, 1, ComboConnectingCavity1Port.SelectedItem), Integer), CType(IIf(ComboConnectingCavity2Port.SelectedItem Is Nothing, 1, ComboConnectingCavity2Port.SelectedItem), Integer), chkEEDiaOpt.Checked, LengthUnit, objEEOpt, MaxEEOrificeDia, False)
                             Else
-                                dOptimumDia = GetMaxOptimumDiaByNominalVelocity(CavObj1, CavObj2, CType(IIf(ComboConnectingCavity1Port.SelectedItem Is Nothing, 1, ComboConnectingCavity1Port.SelectedItem), Integer), CType(IIf(ComboConnectingCavity2Port.SelectedItem Is Nothing, 1, ComboConnectingCavity2Port.SelectedItem), Integer), chkEEDiaOpt.Checked, LengthUnit, objEEOpt, MaxEEOrificeDia)
+                                dOptimumDia = Insert_Construction_Holes.GetMaxOptimumDiaByNominalVelocity(CavObj1, CavObj2, CType(IIf(ComboConnectingCavity1Port.SelectedItem Is Nothing, 1, ComboConnectingCavity1Port.SelectedItem), Integer), CType(IIf(ComboConnectingCavity2Port.SelectedItem Is Nothing, 1, ComboConnectingCavity2Port.SelectedItem), Integer), chkEEDiaOpt.Checked, LengthUnit, objEEOpt, MaxEEOrificeDia)
                             End If
                             ' A non-positive optimum jumps to SetDia with the standard tool pick
                             ' still enabled.

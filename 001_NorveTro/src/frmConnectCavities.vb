@@ -2,21 +2,21 @@ Option Strict Off
 Option Explicit On
 
 Imports System
-Imports BrataVo
-Imports SelsaVio
-Imports CynoNex
+Imports VESTCavityGraphics975
+Imports VESTCavityBrowser975
+Imports VESTCavityStructure975
 Imports NorveTro.mdlFunctions
 Imports VelnoRio
-Imports SelsaVio.mdlSubs
-Imports SelsaVio.mdlCavityProp
-Imports ElraLix.Extensions.classes
-Imports BelnoDex
-Imports ElraLix
+Imports VESTCavityBrowser975.mdlSubs
+Imports VESTCavityBrowser975.mdlCavityProp
+Imports VESTReadCavityData975.Extensions.classes
+Imports VESTDatabaseutility975
+Imports VESTReadCavityData975
 
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
 
-Imports CyviLia
+Imports VestLocalization
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Friend Class frmConnectCavities

@@ -119,25 +119,25 @@ Partial Public Class frmCopyCavity
 
 
 #Region "New Code to Copy Cavity"
-    Public Sub ExecuteCopyCavity()
-        ' These shared values take the drill depth, diameter and port 1 net name before CopyCavity
-        ' runs.
-        NewCavityDepth = oCavityStruct.GetDrillDepth
-        NewCavityDia = oCavityStruct.GetDrillDia
-        NewCavityNetname = oCavityStruct.GetPortNetName(1)
-        oFacePoint = oPointToInsert
-        oface = oFaceToInsert
-        Try
-            ' This re-resolves the cavity by name in the active part. If the lookup throws, the
-            ' earlier reference is kept. If oCav is Nothing, the call throws and is ignored.
-            oCav = oPartDoc.FeatureByName(oCav.Name)
-        Catch ex As Exception
-
-        End Try
-        CopyCavity(swApp, partDoc, oCav, oPointToInsert, oFaceToInsert, LengthUnit, Trim(txtComponentID.Text), False, oCavityStruct, oCavityStructColl, True)
-        UpdateConnectingCavities(swApp, partDoc, LengthUnit)
-        Me.Close()
-    End Sub
+'     Public Sub ExecuteCopyCavity()
+'         ' These shared values take the drill depth, diameter and port 1 net name before CopyCavity
+'         ' runs.
+'         NewCavityDepth = oCavityStruct.GetDrillDepth
+'         NewCavityDia = oCavityStruct.GetDrillDia
+'         NewCavityNetname = oCavityStruct.GetPortNetName(1)
+'         oFacePoint = oPointToInsert
+'         oface = oFaceToInsert
+'         Try
+'             ' This re-resolves the cavity by name in the active part. If the lookup throws, the
+'             ' earlier reference is kept. If oCav is Nothing, the call throws and is ignored.
+'             oCav = oPartDoc.FeatureByName(oCav.Name)
+'         Catch ex As Exception
+' 
+'         End Try
+'         CopyCavity(swApp, partDoc, oCav, oPointToInsert, oFaceToInsert, LengthUnit, Trim(txtComponentID.Text), False, oCavityStruct, oCavityStructColl, True)
+'         UpdateConnectingCavities(swApp, partDoc, LengthUnit)
+'         Me.Close()
+'     End Sub
 #End Region
     ''' <summary>
     ''' Same as the parameterless version, but the caller decides whether the attached slot is
@@ -797,7 +797,7 @@ Partial Public Class frmCopyCavity
         Me.Height = ChangeValueAccordingToDPI(239)
     End Sub
     Private Function ChangeValueAccordingToDPI(Value As Double) As Double
-        Return CavityData.ChangeDimValueAccordingToDPI(Value, Me)
+        Return VESTReadCavityData975.Extensions.classes.CavityData.ChangeDimValueAccordingToDPI(Value, Me)
     End Function
 #End Region
 

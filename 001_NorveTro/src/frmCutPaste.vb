@@ -3,11 +3,11 @@ Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
 Imports System.Runtime.InteropServices
 Imports System.Runtime.InteropServices.Marshal
-Imports WELRITOCavityStructure975
-Imports WELRITOCavityStructure975.CavityConstants
-Imports WELRITOReadCavityData975
-Imports WELRITOReadCavityData975.Extensions.classes
-Imports WELRITODatabaseutility975
+Imports VESTCavityStructure975
+Imports VESTCavityStructure975.CavityConstants
+Imports VESTReadCavityData975
+Imports VESTReadCavityData975.Extensions.classes
+Imports VESTDatabaseutility975
 
 #End Region
 
@@ -20,7 +20,7 @@ Public Class frmCutPaste
 
     Private Shared myInstance As frmCutPaste
     Private FAccessCode As String
-    Private Shared resManager As WelritoLocalization.ResManager
+    Private Shared resManager As VESTLocalization.ResManager
 #End Region
 
 #Region "$$ SolidWorks Variables"
@@ -74,7 +74,7 @@ Public Class frmCutPaste
 
         InitializeComponent()
 
-        If resManager Is Nothing Then resManager = New WelritoLocalization.ResManager
+        If resManager Is Nothing Then resManager = New VESTLocalization.ResManager
         resManager.UpdateFromResourceFile(Me.Controls, Me.Text)
         resManager.UpdateToolTipFromResourseFile(Me.Controls, ToolTip1)
 
@@ -572,7 +572,7 @@ Public Class frmCutPaste
     Private Sub frmCutPaste_MouseEnter(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.MouseEnter
         Me.Focus()
     End Sub
-    Public Shared Sub SetResourceManager(ByVal oResourceManager As WelritoLocalization.ResManager)
+    Public Shared Sub SetResourceManager(ByVal oResourceManager As VESTLocalization.ResManager)
         resManager = oResourceManager
     End Sub
 

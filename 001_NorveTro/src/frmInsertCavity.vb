@@ -1,14 +1,14 @@
 Option Explicit On
-Imports WELRITOReadCavityData975
-Imports WELRITOCavityStructure975
-Imports WELRITOManifold975
-Imports WELRITOVirtualFeature975
+Imports VESTReadCavityData975
+Imports VESTCavityStructure975
+Imports VESTManifold975
+Imports VESTVirtualFeature975
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
 
 Imports System.Math
 Imports System.Windows.Forms
-Imports WELRITOCavityGraphics975
+Imports VESTCavityGraphics975
 Imports Scripting
 
 Partial Public Class frmInsertCavity
@@ -24,9 +24,9 @@ Partial Public Class frmInsertCavity
     Private cavityStructures As CCavityStructs
 
     Private Shared myInstance As frmInsertCavity
-    Private cavityLibrary As WELRITODatabaseutility975.CavityLibrary
-    Private oEmbossText As WELRITOManifold975.EmbossText = Nothing
-    Private Shared resManager As WelritoLocalization.ResManager
+    Private cavityLibrary As VESTDatabaseutility975.CavityLibrary
+    Private oEmbossText As VESTManifold975.EmbossText = Nothing
+    Private Shared resManager As VESTLocalization.ResManager
 
     ''' <summary>
     ''' The cast needs a part document. Other document types fail here.
@@ -36,10 +36,10 @@ Partial Public Class frmInsertCavity
         InitializeComponent()
         swApp = value
         partDoc = CType(oDocument, PartDoc)
-        layoutVariable = New WELRITOReadCavityData975.Extensions.classes.LayoutVariables(swApp, Nothing)
-        utility = New WELRITOReadCavityData975.Extensions.classes.Utility
-        cavityStruct = New WELRITOCavityStructure975.CCavityStructure
-        cavityStructures = New WELRITOCavityStructure975.CCavityStructs
+        layoutVariable = New VESTReadCavityData975.Extensions.classes.LayoutVariables(swApp, Nothing)
+        utility = New VESTReadCavityData975.Extensions.classes.Utility
+        cavityStruct = New VESTCavityStructure975.CCavityStructure
+        cavityStructures = New VESTCavityStructure975.CCavityStructs
 
         lengthUnit = nLengthUnit
     End Sub
@@ -114,7 +114,7 @@ Partial Public Class frmInsertCavity
                     MsgBox("The Library path could not be found.", MsgBoxStyle.Information, "MDTools")
                     Exit Sub
                 End If
-                cavityLibrary = New WELRITODatabaseutility975.CavityLibrary(cavInsertedDrillLibPathName, LengthUnitstr)
+                cavityLibrary = New VESTDatabaseutility975.CavityLibrary(cavInsertedDrillLibPathName, LengthUnitstr)
             Catch exp As Exception
                 MsgBox("Invalid library path." & vbCrLf & "Please specify the correct library path.", MsgBoxStyle.Critical, "MDTools")
                 Exit Sub
@@ -176,14 +176,14 @@ Partial Public Class frmInsertCavity
 
     Public Function isDatabaseFileExist(ByVal libraryPath As String) As Boolean
         Dim scriptObject As Scripting.FileSystemObject
-        scriptObject = CType(Activator.CreateInstance(Type.GetTypeFromCLSID(New Guid("0D43FE01-F093-11CF-8940-00A0C9054228"))), Scripting.FileSystemObject)
+        scriptObject = CType(CreateObject("Scripting.FileSystemObject"), Scripting.FileSystemObject)
         isDatabaseFileExist = scriptObject.FileExists(libraryPath)
         scriptObject = Nothing
     End Function
 
     Public Function isFolderExist(ByVal folderPath As String) As Boolean
         Dim scriptObject As Scripting.FileSystemObject
-        scriptObject = CType(Activator.CreateInstance(Type.GetTypeFromCLSID(New Guid("0D43FE01-F093-11CF-8940-00A0C9054228"))), Scripting.FileSystemObject)
+        scriptObject = CType(CreateObject("Scripting.FileSystemObject"), Scripting.FileSystemObject)
         isFolderExist = scriptObject.FolderExists(folderPath)
         scriptObject = Nothing
     End Function
@@ -234,7 +234,7 @@ Partial Public Class frmInsertCavity
     ''' component ID.
     ''' </summary>
     Private Sub lstCavityName_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles lstCavityName.SelectedIndexChanged
-        Dim oCavity As WELRITOManifold975.Cavity, oCavityList() As WELRITOManifold975.Cavity
+        Dim oCavity As VESTManifold975.Cavity, oCavityList() As VESTManifold975.Cavity
         UpdateNetNameFeilds()
         Try
             oCavity = cavityLibrary.GetSelectedCavity(lstLibraryName.SelectedItem.ToString, lstCavityName.SelectedItem.ToString, oCavityList)
@@ -293,7 +293,7 @@ Partial Public Class frmInsertCavity
     ''' is reopened when cavityLibrary is Nothing and is closed again on both exits.
     ''' </summary>
     Public Sub CollectCavDiameterData(ByVal cavName As String, ByVal LibName As String)
-        Dim oCavity() As WELRITOManifold975.Cavity, oCavStruct As WELRITOManifold975.Cavity
+        Dim oCavity() As VESTManifold975.Cavity, oCavStruct As VESTManifold975.Cavity
         Dim cavInsertedDrillLibPathName As String
         If Not cavityStruct Is Nothing Then
             cavityStruct = Nothing
@@ -304,7 +304,7 @@ Partial Public Class frmInsertCavity
         End If
 
         Dim lIndex As Integer
-        Dim oNewStruct As WELRITOCavityStructure975.CCavityStructure
+        Dim oNewStruct As VESTCavityStructure975.CCavityStructure
         If cavityLibrary Is Nothing Then
             Try
                 cavInsertedDrillLibPathName = mdlInsertCavity.UnqualifyPath(layoutVariable.LibraryPath)
@@ -316,7 +316,7 @@ Partial Public Class frmInsertCavity
                 End If
                 ' Here the unit string is "INCH" or "MM", while the load handler uses "Inch" or
                 ' "MM".
-                cavityLibrary = New WELRITODatabaseutility975.CavityLibrary(cavInsertedDrillLibPathName, IIf(lengthUnit = swLengthUnit_e.swINCHES, "INCH", "MM").ToString)
+                cavityLibrary = New VESTDatabaseutility975.CavityLibrary(cavInsertedDrillLibPathName, IIf(lengthUnit = swLengthUnit_e.swINCHES, "INCH", "MM").ToString)
             Catch exp As Exception
                 MsgBox("Invalid library path." & vbCrLf & "Please specify the correct library path.", MsgBoxStyle.Critical, "MDTools")
                 Exit Sub
@@ -325,10 +325,10 @@ Partial Public Class frmInsertCavity
         ' oCavity is filled by reference with the cavities related to the selected one.
         oCavStruct = cavityLibrary.GetSelectedCavity(LibName, cavName, oCavity)
 
-        cavityStruct = New WELRITOCavityStructure975.CCavityStructure
+        cavityStruct = New VESTCavityStructure975.CCavityStructure
         CopyDataFromWELRITOCavity(oCavStruct, cavityStruct)
         cavityStruct.LibraryName = LibName
-        cavityStructures = New WELRITOCavityStructure975.CCavityStructs
+        cavityStructures = New VESTCavityStructure975.CCavityStructs
         ' With no related cavities, cavityStructures is left as an empty collection, not Nothing.
         If oCavity Is Nothing Then
 
@@ -341,7 +341,7 @@ Partial Public Class frmInsertCavity
         End If
 
         For lIndex = LBound(oCavity) To UBound(oCavity)
-            oNewStruct = New WELRITOCavityStructure975.CCavityStructure
+            oNewStruct = New VESTCavityStructure975.CCavityStructure
             CopyDataFromWELRITOCavity(oCavity(lIndex), oNewStruct)
             oNewStruct.LibraryName = LibName
 
@@ -361,7 +361,7 @@ Partial Public Class frmInsertCavity
     ''' skipped so the target keeps its defaults. Ranges are circles 0 to 12, ports 1 to 6 and
     ''' machining steps 1 to 7.
     ''' </summary>
-    Public Shared Sub CopyDataFromWELRITOCavity(ByVal welritoCavity As WELRITOManifold975.Cavity, ByRef CavityStruct As WELRITOCavityStructure975.CCavityStructure)
+    Public Shared Sub CopyDataFromWELRITOCavity(ByVal welritoCavity As VESTManifold975.Cavity, ByRef CavityStruct As VESTCavityStructure975.CCavityStructure)
 
         Dim lNum As Short
         CavityStruct.CavityID = EnumAndConst.GetGUID
@@ -528,8 +528,8 @@ Partial Public Class frmInsertCavity
             Next
 
             Dim strCavityType As String
-            Dim oCavity As WELRITOManifold975.Cavity
-            Dim oCavityList() As WELRITOManifold975.Cavity
+            Dim oCavity As VESTManifold975.Cavity
+            Dim oCavityList() As VESTManifold975.Cavity
             lIndex = 0
             oCavity = cavityLibrary.GetSelectedCavity(lstLibraryName.SelectedItem.ToString, lstCavityName.SelectedItem.ToString, oCavityList)
             strCavityType = oCavity.CavityType
@@ -678,7 +678,7 @@ Partial Public Class frmInsertCavity
     ''' schematic. Without it, everything is copied from the schematic objects and the footprint ID
     ''' is the new GUID of the main cavity.
     ''' </summary>
-    Public Sub InsertCavityforSchmInt(ByVal CavityName As String, ByVal LibraryName As String, ByVal objCavity() As WELRITOManifold975.Cavity, ByRef success As Boolean, ByVal UseLibraryData As Boolean, Optional ByVal EmbossText As WELRITOManifold975.EmbossText = Nothing, Optional ByVal FlushXDrill As Boolean = False)
+    Public Sub InsertCavityforSchmInt(ByVal CavityName As String, ByVal LibraryName As String, ByVal objCavity() As VESTManifold975.Cavity, ByRef success As Boolean, ByVal UseLibraryData As Boolean, Optional ByVal EmbossText As VESTManifold975.EmbossText = Nothing, Optional ByVal FlushXDrill As Boolean = False)
         Dim ctr As Integer, k As Integer
 
         If UseLibraryData Then
@@ -695,17 +695,17 @@ Partial Public Class frmInsertCavity
             Next
         Else
 
-            cavityStruct = New WELRITOCavityStructure975.CCavityStructure
+            cavityStruct = New VESTCavityStructure975.CCavityStructure
             CopyDataFromWELRITOCavity(objCavity(0), cavityStruct)
             cavityStruct.LibraryName = objCavity(0).LibraryName
 
             cavityStruct.FootPrintID = cavityStruct.CavityID
-            cavityStructures = New WELRITOCavityStructure975.CCavityStructs
+            cavityStructures = New VESTCavityStructure975.CCavityStructs
 
             If UBound(objCavity) > 0 Then
-                Dim oNewStruct As WELRITOCavityStructure975.CCavityStructure
+                Dim oNewStruct As VESTCavityStructure975.CCavityStructure
                 For ctr = 1 To UBound(objCavity)
-                    oNewStruct = New WELRITOCavityStructure975.CCavityStructure
+                    oNewStruct = New VESTCavityStructure975.CCavityStructure
                     CopyDataFromWELRITOCavity(objCavity(ctr), oNewStruct)
                     oNewStruct.LibraryName = objCavity(ctr).LibraryName
 
@@ -1003,7 +1003,7 @@ Partial Public Class frmInsertCavity
         Catch Exp As Exception
         End Try
 
-        resManager = New WelritoLocalization.ResManager()
+        resManager = New VESTLocalization.ResManager()
         frmSpecifyLocation.SetResourceManager(resManager)
         FaceSelectDlg = New frmSpecifyLocation(swApp, partDoc, lengthUnit, cavityStruct, cavityStructures, Nothing, Nothing, Me)
         FaceSelectDlg.showForm(Nothing)
@@ -1275,7 +1275,7 @@ Partial Public Class frmInsertCavity
         xdoc = Nothing
         xOrifice = Nothing
     End Sub
-    Private Function GetStartStepIndexOfOrifice(ByVal CavityStruct As WELRITOCavityStructure975.CCavityStructure) As Short
+    Private Function GetStartStepIndexOfOrifice(ByVal CavityStruct As VESTCavityStructure975.CCavityStructure) As Short
         Dim startDepth As Double, endDepth As Double
 
         ' Start depth is the far edge of port 2, which is its depth plus its radius. Example:

@@ -344,7 +344,7 @@ Partial Public Class frmInsertMountingHole
     'INPUT: eventSender As System.Object, eventArgs As System.EventArgs
     '-----------------------------------------------------
     Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click
-        Dim objSelectFace As frmSelectFace
+        Dim objSelectFace As SysaVo.Utility
 
         If Trim(TextDistEdge.Text) = "" Then
             MsgBox("Enter the distance from edge.", MsgBoxStyle.OkOnly, "MDTools")
@@ -381,11 +381,11 @@ Partial Public Class frmInsertMountingHole
             ' The chosen library is recorded before face selection starts.
             layoutVariable.SetActiveLibraryName(Trim(lstLibraryName.Text), swApp, Nothing)
 
-            objSelectFace = New frmSelectFace(swApp, partDoc, Me)
+            objSelectFace = New SysaVo.Utility(swApp, partDoc, LengthUnit)
 
-            objSelectFace.ShowForm()
+            Dim oPickedFace As Collection = objSelectFace.SelectObject(SysaVo.Utility.SelectionObject.Face, oPointToInsert, False, False, False, "", 0, Nothing, Nothing)
 
-            objSelectFace.SelectFace("Insert Mounting Hole")
+            If oPickedFace IsNot Nothing AndAlso oPickedFace.Count > 0 Then oFaceToInsert = oPickedFace(1) : InsertMountingHole() Else Me.Visible = True
 
         End If
 

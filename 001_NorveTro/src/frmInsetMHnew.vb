@@ -1,14 +1,14 @@
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
 Imports SolidWorks.Interop.swcommands
-Imports WELRITODatabaseutility975
-Imports WELRITOManifold975
-Imports WelritoLocalization.ResManager
-Imports WELRITOReadCavityData975
-Imports WELRITOReadCavityData975.DrawingAnnotations
-Imports WELRITOReadCavityData975.Extensions.classes
-Imports WELRITOCavityGraphics975
-Imports WELRITOCavityStructure975
+Imports VESTDatabaseutility975
+Imports VESTManifold975
+Imports VESTLocalization.ResManager
+Imports VESTReadCavityData975
+Imports VESTReadCavityData975.DrawingAnnotations
+Imports VESTReadCavityData975.Extensions.classes
+Imports VESTCavityGraphics975
+Imports VESTCavityStructure975
 
 Public Class frmInsetMHnew
     'Storage variables
@@ -197,7 +197,7 @@ Public Class frmInsetMHnew
                     oMHoleCavity = oCavityLibrary.GetSelectedCavity(oMHoleCavity.LibraryName, oMHoleCavity.CavityName, Nothing)
                     oMHoleCavity.FacePreference = CShort(BlockMountingFaceIndex)
                 End If
-                CopyWELRITOCavityInStructure(oMHoleCavity, oCavityStruct, False)
+                frmInsertCavity.CopyDataFromWELRITOCavity(oMHoleCavity, oCavityStruct)
                 ' The guard is lifted only after the structure is copied. The combos are then
                 ' locked, so the cavity cannot change in edit mode.
                 IsCavityPopulated = False
@@ -387,7 +387,7 @@ Public Class frmInsetMHnew
                 oMHoleCavity = Nothing
                 oMHoleCavity = oCavityLibrary.GetSelectedCavity(cmbLibrary.SelectedItem.ToString, cmbCavity.SelectedItem.ToString, Nothing)
                 oMHoleCavity.FacePreference = CShort(BlockMountingFaceIndex)
-                CopyWELRITOCavityInStructure(oMHoleCavity, oCavityStruct, False)
+                frmInsertCavity.CopyDataFromWELRITOCavity(oMHoleCavity, oCavityStruct)
                 ' The auto distance is the wall thickness plus half the hole diameter, rounded to
                 ' the document precision. Example: 0.25 + 0.5/2 gives 0.5. It applies only until
                 ' the user types in the distance box.
@@ -974,8 +974,8 @@ Public Class frmInsetMHnew
     ''' Shared by every instance and used in the constructor, so it must be set before New is
     ''' called.
     ''' </summary>
-    Shared resManager As WelritoLocalization.ResManager
-    Public Shared Sub SetResourceManager(ByVal oResourceManager As WelritoLocalization.ResManager)
+    Shared resManager As VESTLocalization.ResManager
+    Public Shared Sub SetResourceManager(ByVal oResourceManager As VESTLocalization.ResManager)
         resManager = oResourceManager
     End Sub
     Private Function ChangeValueAccordingToDPI(ByVal Value As Double) As Double

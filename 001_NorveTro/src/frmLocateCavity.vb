@@ -1,11 +1,11 @@
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
 Imports System.Runtime.InteropServices
-Imports WELRITOCavityStructure975
-Imports WELRITOCavityGraphics975
-Imports WELRITOReadCavityData975.Extensions.classes
-Imports WELRITOReadCavityData975.Extensions.Functions
-Imports WelritoLocalization
+Imports VESTCavityStructure975
+Imports VESTCavityGraphics975
+Imports VESTReadCavityData975.Extensions.classes
+Imports VESTReadCavityData975.Extensions.Functions
+Imports VESTLocalization
 
 
 Partial Public Class frmLocateCavity
@@ -75,7 +75,7 @@ Partial Public Class frmLocateCavity
     Private SelectedFeaturesColl As Collection
     Private objSortedList As SortedList
 
-    Private Shared resManager As WelritoLocalization.ResManager
+    Private Shared resManager As VESTLocalization.ResManager
 
     Public Sub New(ByVal value As SldWorks, ByVal oDocument As ModelDoc2)
         MyBase.New()
@@ -87,7 +87,7 @@ Partial Public Class frmLocateCavity
         'Add any initialization after the InitializeComponent() call.
         swApp = value
         model = oDocument
-        objLayoutVariable = New WELRITOReadCavityData975.Extensions.classes.LayoutVariables(swApp, model)
+        objLayoutVariable = New VESTReadCavityData975.Extensions.classes.LayoutVariables(swApp, model)
     End Sub
 
     Public Shared Function GetInstance(ByVal Value As SldWorks, _
@@ -261,7 +261,7 @@ Partial Public Class frmLocateCavity
         notShift = Not e.Shift
     End Sub
 
-    Public Shared Sub SetResourceManager(ByVal oResourceManager As WelritoLocalization.ResManager)
+    Public Shared Sub SetResourceManager(ByVal oResourceManager As VESTLocalization.ResManager)
         resManager = oResourceManager
     End Sub
 

@@ -93,7 +93,7 @@ Partial Class frmMove
 				End If
 				' From here oCavData refers to the footprint's parent, so the move, logging and
 				' repair below all act on the parent.
-				oCavData = New ElraLix.Extensions.classes.CavityData(swApp, oCav, partDoc, LengthUnit)
+				oCavData = New VESTReadCavityData975.Extensions.classes.CavityData(swApp, oCav, partDoc, LengthUnit)
 				If oCavData.PrepareCavityForRead = False Then
 					MsgBox(resManager.GetString("InvalidFootprintCavity"), MsgBoxStyle.Critical, "MDTools")
 					bInvalidFootprint = True
@@ -267,7 +267,7 @@ Partial Class frmMove
 				Dim dBeta As Double
 				Dim oEmbossDataColl As Collection
 				Dim oUcColl As Collection
-				Dim oLayoutVars As ElraLix.Extensions.classes.LayoutVariables
+				Dim oLayoutVars As VESTReadCavityData975.Extensions.classes.LayoutVariables
 				oEmbossDataColl = New Collection
 				oUcColl = New Collection
 				dBeta = CommonFunctions.EvaluateToDoubleT(oCavData.AngleBeta)
@@ -282,12 +282,12 @@ Partial Class frmMove
 						bIsUndercutAttach = True
 					End If
 				End If
-				oLayoutVars = New ElraLix.Extensions.classes.LayoutVariables(swApp, partDoc)
+				oLayoutVars = New VESTReadCavityData975.Extensions.classes.LayoutVariables(swApp, partDoc)
 				oEmbossDataColl = oLayoutVars.GetEmbossTextCollection(swApp, partDoc, LengthUnit)
-				oLayoutVars = New ElraLix.Extensions.classes.LayoutVariables(swApp, partDoc)
+				oLayoutVars = New VESTReadCavityData975.Extensions.classes.LayoutVariables(swApp, partDoc)
 				If (oEmbossDataColl Is Nothing) = False Then
 					If oEmbossDataColl.Count > 0 Then
-						Dim oTxtData As ElraLix.EmbossTextData
+						Dim oTxtData As VESTReadCavityData975.EmbossTextData
 						For Each oTxtData In oEmbossDataColl
 							' Emboss text belongs to this cavity when its attached-cavity ID
 							' equals the trimmed CavityID.
@@ -298,7 +298,7 @@ Partial Class frmMove
 
 					End If
 				End If
-				ElraLix.DrawingAnnotations.StoreChangeIdentifier(swApp, partDoc, ElraLix.DrawingAnnotations.eChangeInPart.piCavityMove, bIsFtprt, bIsIncDrill, bIsUnderCut, False, bIsCavHasEmbossText, bIsUndercutAttach, bIsCavHasEmbossText, False)
+				VESTReadCavityData975.DrawingAnnotations.StoreChangeIdentifier(swApp, partDoc, VESTReadCavityData975.DrawingAnnotations.eChangeInPart.piCavityMove, bIsFtprt, bIsIncDrill, bIsUnderCut, False, bIsCavHasEmbossText, bIsUndercutAttach, bIsCavHasEmbossText, False)
 
 
 				' An error on the moved feature itself is repaired by that feature's name.
@@ -306,7 +306,7 @@ Partial Class frmMove
 				' child.
 				If oCavData.swFeature.GetErrorCode <> 0 Then
 					If (oLayoutVariables Is Nothing) = True Then
-						oLayoutVariables = New ElraLix.Extensions.classes.LayoutVariables(swApp, partDoc)
+						oLayoutVariables = New VESTReadCavityData975.Extensions.classes.LayoutVariables(swApp, partDoc)
 					End If
 					oLayoutVariables.ShiftCavityCenterOrIncreaseiaToResolveFeatureError(swApp, partDoc, oCavData.swFeature, oCavData.swFeature.Name, False)
 
@@ -314,7 +314,7 @@ Partial Class frmMove
 
 					Dim bIsFailedFeatureInChild As Boolean = False
 					If (oLayoutVariables Is Nothing) = True Then
-						oLayoutVariables = New ElraLix.Extensions.classes.LayoutVariables(swApp, partDoc)
+						oLayoutVariables = New VESTReadCavityData975.Extensions.classes.LayoutVariables(swApp, partDoc)
 					End If
 					Dim sFtrFailedInBlock As String
 					sFtrFailedInBlock = oLayoutVariables.GetFeatureFailedInBlock(swApp, partDoc, bIsFailedFeatureInChild)

@@ -1,16 +1,16 @@
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
 Imports System.Runtime.InteropServices
-Imports WELRITOReadCavityData975
-Imports WELRITOCavityStructure975
-Imports WELRITOCavityGraphics975
+Imports VESTReadCavityData975
+Imports VESTCavityStructure975
+Imports VESTCavityGraphics975
 Imports System.Xml.XPath
-Imports WELRITODatabaseUtility975
-Imports WELRITOVirtualFeature975
-Imports WELRITOLockCheck975
+Imports VESTDatabaseUtility975
+Imports VESTVirtualFeature975
+Imports VESTLockCheck975
 Imports SysaVo
-Imports WELRITOEmbossText975
-Imports WELRITONetColor975
+Imports VESTEmbossText975
+Imports VESTNetColor975
 Imports VESTORingGroove975
 Imports VESTDRC975
 
@@ -94,7 +94,7 @@ ext1:
 
 
     End Sub
-    Private Sub DeleteDimensioning(ByRef SlotSketch As Sketch, ByVal CavData As CavityData)
+    Private Sub DeleteDimensioning(ByRef SlotSketch As Sketch, ByVal CavData As VESTReadCavityData975.Extensions.classes.CavityData)
 
         Dim sDim() As String
         ' Free8 holds the extent dimension name, then optionally the location name, separated by

@@ -6,7 +6,7 @@ Partial Class frmSelectCavity
 		MyBase.New()
 		'This call is required by the Windows Form Designer.
 		InitializeComponent()
-		If oResManager Is Nothing Then oResManager = New CyviLia.ResManager()
+		If oResManager Is Nothing Then oResManager = New VestLocalization.ResManager()
 		oResManager.UpdateFromResourceFile(Me.Controls, Me.Text)
 		oResManager.UpdateToolTipFromResourseFile(Me.Controls, Me.ToolTip1)
 	End Sub

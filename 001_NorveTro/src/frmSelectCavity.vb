@@ -4,9 +4,9 @@ Imports System.Runtime.InteropServices
 Imports System.Windows.Forms
 Imports SolidWorks.Interop.swconst
 Imports SolidWorks.Interop.sldworks
-Imports CyviLia
-Imports ElraLix.Extensions.classes
-Imports CynoNex
+Imports VestLocalization
+Imports VESTReadCavityData975.Extensions.classes
+Imports VESTCavityStructure975
 
 Public Class frmSelectCavity
     Private unhookRequired As Boolean = True
@@ -47,8 +47,8 @@ Public Class frmSelectCavity
     ''' The browser is stored in mdlInsertCavity, not in this form, so it is shared beyond this
     ''' dialog.
     ''' </summary>
-    Public WriteOnly Property MDToolsBrowser() As SelsaVio.CavityBrowser
-        Set(ByVal value As SelsaVio.CavityBrowser)
+    Public WriteOnly Property MDToolsBrowser() As VESTCavityBrowser975.CavityBrowser
+        Set(ByVal value As VESTCavityBrowser975.CavityBrowser)
             mdlInsertCavity.objMDToolsBrowser = value
         End Set
     End Property
@@ -550,7 +550,7 @@ ExitFunction:
             Catch ex As Exception
 
             End Try
-            oGraphics = New BrataVo.CreateGraphics(swApp, oPartDoc, LengthUnit)
+            oGraphics = New VESTCavityGraphics975.CreateGraphics(swApp, oPartDoc, LengthUnit)
             ' For example, a stored 30 and a combo 90 give "120". CStr follows the current
             ' culture's decimal separator, so 45.5 may become "45,5".
             ParentCavitystructure.FPEnvelopeAngle = CStr(prvFPRotationAngle + evaluateCircleDia(cmbRotationAngle.Text))
@@ -975,7 +975,7 @@ ExitFunction:
                                 MsgBox(oResManager.GetString("CannotMoveASuppressedCavity"), MsgBoxStyle.Information, "MDTools")
                                 Exit Sub
                             End If
-                            Dim objMove As New frmMove(swApp, partDoc, oCollection.Item(oCollection.Count), LengthUnit)
+                            Dim objMove As New frmMove(swApp, partDoc, CType(oCollection.Item(oCollection.Count), Feature), LengthUnit)
                             objMove.ShowForm()
                         End If
 

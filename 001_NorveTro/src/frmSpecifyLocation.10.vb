@@ -11,8 +11,8 @@ Imports NorveTro.SolidDisplay
 Imports ELMEDOR.Graphics
 Imports ELMEDOR.MDMaster
 Imports ELMEDOR.mdSolidWorks
-Imports ElraLix.Extensions.classes
-Imports ElraLix.VeltaZa
+Imports VESTReadCavityData975.Extensions.classes
+Imports VESTReadCavityData975.VeltaZa
 Imports ELMEDOR.GlobalVariables
 
 

@@ -1,6 +1,6 @@
-Imports SwConst.swTextureFaceFlags_e
-Imports SwConst.swDocumentTypes_e
-Imports SwConst.swSelectType_e
+Imports SolidWorks.Interop.swconst.swTextureFaceFlags_e
+Imports SolidWorks.Interop.swconst.swDocumentTypes_e
+Imports SolidWorks.Interop.swconst.swSelectType_e
 Imports SolidWorks.Interop.swconst
 Imports VESTORingGroove975
 Imports VESTCavityBrowser975

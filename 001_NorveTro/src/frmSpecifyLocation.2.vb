@@ -264,7 +264,7 @@ Partial Public Class frmSpecifyLocation
                 ' IsCavity1 is set before each PopulatePortNumberList call. The calls for cavity 1
                 ' and cavity 2 differ only in this flag.
                 IsCavity1 = True
-                PopulatePortNumberList(, False)
+                PopulatePortNumberList(Nothing, False)
                 ComboConnectingCavity1Port.Text = Port1Index
 
             Else
@@ -285,7 +285,7 @@ Partial Public Class frmSpecifyLocation
                 ConnectingCavity2 = ConnCavity2.swFeature
 
                 IsCavity1 = False
-                PopulatePortNumberList(, False)
+                PopulatePortNumberList(Nothing, False)
                 ComboConnectingCavity2Port.Text = Port2Index
 
             End If

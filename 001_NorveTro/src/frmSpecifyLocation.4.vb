@@ -1,12 +1,12 @@
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
-Imports WELRITOManifold975
-Imports WELRITOCavityBrowser975
-Imports WELRITOCavityGraphics975
+Imports VESTManifold975
+Imports VESTCavityBrowser975
+Imports VESTCavityGraphics975
 
-Imports WELRITOCreateSlot975
-Imports WELRITOColorCavity975
-Imports WELRITOVirtualFeature975
+Imports VESTCreateSlot975
+Imports VESTColorCavity975
+Imports VESTVirtualFeature975
 
 Partial Public Class frmSpecifyLocation
     Inherits System.Windows.Forms.Form

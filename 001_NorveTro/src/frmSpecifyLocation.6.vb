@@ -2,20 +2,20 @@ Option Explicit On
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
 Imports CavityXSectionControl975
-Imports WELRITOCavityStructure975
-Imports WELRITOReadCavityData975
+Imports VESTCavityStructure975
+Imports VESTReadCavityData975
 Imports System.Math
-Imports WELRITOCavityGraphics975
-Imports WELRITODatabaseutility975
-Imports WELRITOManifold975.CoordinateSystem
-Imports WELRITOManifold975.VariableDeclaration
-Imports WELRITOManifold975.PlugProperties
-Imports WELRITOCreateSlot975
-Imports WELRITOColorCavity975
+Imports VESTCavityGraphics975
+Imports VESTDatabaseutility975
+Imports VESTManifold975.CoordinateSystem
+Imports VESTManifold975.VariableDeclaration
+Imports VESTManifold975.PlugProperties
+Imports VESTCreateSlot975
+Imports VESTColorCavity975
 Imports System.Windows.Forms
 Imports VESTMDToolsSettings975.SolidWorksUnits
-Imports WELRITOManifold975.MOrificePlug
-Imports WELRITOManifold975.Settings
+Imports VESTManifold975.MOrificePlug
+Imports VESTManifold975.Settings
 
 Partial Public Class frmSpecifyLocation
     Inherits System.Windows.Forms.Form
@@ -38,11 +38,11 @@ Partial Public Class frmSpecifyLocation
         Dim IntersectionPt2 As MathPoint
         Dim Cav1BottomCreateCylFlag As Boolean
         Dim Cav2BottomCreateCylFlag As Boolean
-        Dim oCavity1 As WELRITOReadCavityData975.Extensions.classes.CavityData
+        Dim oCavity1 As VESTReadCavityData975.Extensions.classes.CavityData
         Dim FlowToSet As Double
         Dim DBNetTypeToSet As String
-        Dim ConnCavity1 As WELRITOReadCavityData975.Extensions.classes.CavityData
-        Dim ConnCavity2 As WELRITOReadCavityData975.Extensions.classes.CavityData
+        Dim ConnCavity1 As VESTReadCavityData975.Extensions.classes.CavityData
+        Dim ConnCavity2 As VESTReadCavityData975.Extensions.classes.CavityData
         Dim DepthOfIntersection As Double
         Dim Cav1DepthOfIntersection As Double
         Dim Cav2DepthOfIntersection As Double
@@ -86,7 +86,7 @@ Partial Public Class frmSpecifyLocation
 
                 'gets drill depth of the cavity... if drill depth of connection cavity is less than the offset depth,
                 'offset depth is increased so that there is no face on the main tube part.
-                oCavity1 = New WELRITOReadCavityData975.Extensions.classes.CavityData(swApp, ConnectingCavity1, partDoc, LengthUnit)
+                oCavity1 = New VESTReadCavityData975.Extensions.classes.CavityData(swApp, ConnectingCavity1, partDoc, LengthUnit)
 
                 If oCavity1.PrepareCavityForRead Then
                 End If
@@ -198,7 +198,7 @@ Partial Public Class frmSpecifyLocation
 
                 ' oCavity1 is reused for the second cavity, so later reads in this pass refer to
                 ' ConnectingCavity2.
-                oCavity1 = New WELRITOReadCavityData975.Extensions.classes.CavityData(swApp, ConnectingCavity2, partDoc, LengthUnit)
+                oCavity1 = New VESTReadCavityData975.Extensions.classes.CavityData(swApp, ConnectingCavity2, partDoc, LengthUnit)
                 If oCavity1.PrepareCavityForRead Then
                 End If
 
@@ -286,11 +286,11 @@ Partial Public Class frmSpecifyLocation
             oCavityStruct.SetDrillDia(dFinalDia)
         End If
         If Not ConnectingCavity1 Is Nothing And Not Trim(ComboConnectingCavity1Port.Text) = "" Then
-            ConnCavity1 = New WELRITOReadCavityData975.Extensions.classes.CavityData(swApp, ConnectingCavity1, partDoc, LengthUnit)
+            ConnCavity1 = New VESTReadCavityData975.Extensions.classes.CavityData(swApp, ConnectingCavity1, partDoc, LengthUnit)
         End If
 
         If Not ConnectingCavity2 Is Nothing And Not Trim(ComboConnectingCavity2Port.Text) = "" Then
-            ConnCavity2 = New WELRITOReadCavityData975.Extensions.classes.CavityData(swApp, ConnectingCavity2, partDoc, LengthUnit)
+            ConnCavity2 = New VESTReadCavityData975.Extensions.classes.CavityData(swApp, ConnectingCavity2, partDoc, LengthUnit)
         End If
 
         ' Rank 3 is kept if GetNewCavityRank throws.

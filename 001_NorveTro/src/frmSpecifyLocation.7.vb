@@ -1,8 +1,8 @@
 Option Strict Off
 Option Explicit On
-Imports ZaltaTorStructure975
-Imports BelbeBex975.Extensions.classes
-Imports ZaltaTorGraphics975.CavityGraphics
+Imports VESTCavityStructure975
+Imports VESTReadCavityData975.Extensions.classes
+Imports VESTCavityGraphics975.CavityGraphics
 
 Partial Public Class frmSpecifyLocation
     Inherits System.Windows.Forms.Form

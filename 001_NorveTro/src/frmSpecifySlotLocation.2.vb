@@ -30,8 +30,8 @@ Partial Public Class frmSpecifySlotLocation
     Private isKeyPressed As Boolean = False
     Private isKeyDown As Boolean = True
     Private isInitialised As Boolean = False
-    Private oCavityStruct As CCavityStructure = New CCavityStructure()
-    Private oCavityStructColl As CCavityStructs = New CCavityStructs()
+    Friend oCavityStruct As CCavityStructure = New CCavityStructure()
+    Friend oCavityStructColl As CCavityStructs = New CCavityStructs()
     Private StopSelection As Boolean = False
     Private AllowChangeInConnCavity As Boolean = True
     Private IsVirtualCavity As Boolean = False
@@ -43,7 +43,7 @@ Partial Public Class frmSpecifySlotLocation
 #End Region
 
 
-    Private ReadOnly Property oPartDoc() As PartDoc
+    ' Private ReadOnly Property oPartDoc() As PartDoc
 
 #Region "_Ctor GetInstance"
 

@@ -324,9 +324,9 @@ Partial Public Class frmSpecifySlotLocation
                     ' distance is taken off.
                     If CavityB.IsSunCavity Then CavityDepthPOrt1 = CavityDepthPOrt1 - EvaluateToDouble(CavityB.OffsetDistance)
 
-                    mSlotDepth = GetDiameterAtDepth(CavityB, CavityDepthPOrt1)
+                    mSlotDepth = GetDiameterAtDepth(CavityB, CavityDepthPOrt1, 0, False)
 
-                    ConnSlotDia = GetDiameterAtDepth(CavityB, CavityDepthPOrt1) * UnitConverter
+                    ConnSlotDia = GetDiameterAtDepth(CavityB, CavityDepthPOrt1, 0, False) * UnitConverter
 
                     '-----------------------------------------------------
                     slt = CavityB.GetPortDiameter(nPort1Index)
@@ -389,7 +389,7 @@ Partial Public Class frmSpecifySlotLocation
             TxtSlwidth.Text = (System.Math.Round(ChangeNegativeValueToZero(Math.Min(GetMaxDrillDia(oCavity), (ConnSlotDia / UnitConverter)) - MOrificePlug.evaluateCircleDia(ConnSlotDia)), nDecimalDepth)).ToString
             TxtSlwidth.Tag = TxtSlwidth.Text
             Dim mAxis As MathVector
-            mAxis = swMathUtil.CreateVector(oCavityAxis.ArrayData(0), oCavityAxis.ArrayData(1), oCavityAxis.ArrayData(2))
+            mAxis = swMathUtil.CreateVector(New Double() {oCavityAxis.ArrayData(0), oCavityAxis.ArrayData(1), oCavityAxis.ArrayData(2)})
             mAxis = mAxis.Normalise
             ' The new centre lies d back along the cavity axis from its centre point. Multiplying
             ' by UnitConverter returns the distance to model units.

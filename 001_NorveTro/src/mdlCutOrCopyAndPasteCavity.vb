@@ -3,15 +3,15 @@ Option Explicit On
 
 Imports SolidWorks.Interop.swconst
 Imports SolidWorks.Interop.sldworks
-Imports CynoNex
-Imports BelnoDex
-Imports ElraLix
-Imports ElraLix.Extensions.classes
-Imports QuaraNia.clsCreateSlot
+Imports VESTCavityStructure975
+Imports VESTDatabaseutility975
+Imports VESTReadCavityData975
+Imports VESTReadCavityData975.Extensions.classes
+Imports VESTCreateSlot975.clsCreateSlot
 
 Module mdlCutOrCopyAndPasteCavity
 
-    Private resManager As New CyviLia.ResManager
+    Private resManager As New VestLocalization.ResManager
 
     Private strAngBetaParamName As String
     Private strAngAlphaParamName As String
@@ -145,7 +145,7 @@ Module mdlCutOrCopyAndPasteCavity
     ''' <summary>
     ''' Port data is always read for six ports; array slots 0 to 5 hold ports 1 to 6.
     ''' </summary>
-    Public Sub changePortInformation(ByRef oCavityStructure As CynoNex.CCavityStructure)
+    Public Sub changePortInformation(ByRef oCavityStructure As VESTCavityStructure975.CCavityStructure)
         Dim oEECavProperty As New EECavityProperites
         Dim oEEPortProperty(5) As EEPortProperites
 
@@ -175,16 +175,16 @@ Module mdlCutOrCopyAndPasteCavity
     End Sub
 
     Public Sub InsertMandatoryORingIfExistForVirtualCavity(ByRef swApp As SldWorks, ByVal oCavityStruct As CCavityStructure, Optional ByVal oCavityStructColl As CCavityStructs = Nothing)
-        Dim oCavityLibrary As BelnoDex.CavityLibrary
-        Dim oCavityLibAddOns As BelnoDex.CavityAddOns
+        Dim oCavityLibrary As VESTDatabaseutility975.CavityLibrary
+        Dim oCavityLibAddOns As VESTDatabaseutility975.CavityAddOns
         Dim i As Short
         Dim oFPFound As Boolean = False
 
         Dim oLayoutVariables As New LayoutVariables(Nothing, Nothing)
 
         Try
-            oCavityLibrary = New BelnoDex.CavityLibrary(oLayoutVariables.LibraryPath, oLayoutVariables.GetDatabaseUnit(swApp, Nothing, True))
-            oCavityLibAddOns = New BelnoDex.CavityAddOns(oLayoutVariables.LibraryPath, oLayoutVariables.GetDatabaseUnit(swApp, Nothing, True))
+            oCavityLibrary = New VESTDatabaseutility975.CavityLibrary(oLayoutVariables.LibraryPath, oLayoutVariables.GetDatabaseUnit(swApp, Nothing, True))
+            oCavityLibAddOns = New VESTDatabaseutility975.CavityAddOns(oLayoutVariables.LibraryPath, oLayoutVariables.GetDatabaseUnit(swApp, Nothing, True))
             ' When oCavityStruct is a footprint, oCavityStructColl must be supplied, because its
             ' Count is read directly.
             If oCavityStruct.IsFootPrint = True Then
@@ -237,7 +237,7 @@ Module mdlCutOrCopyAndPasteCavity
         Dim bIsCounterBored As Boolean
         Dim oToolInfo() As String
         Dim oCavity As CavityData
-        Dim oOringGrove As DordeTia.OringGroove
+        Dim oOringGrove As VESTORingGroove975.OringGroove
 
 
         Dim exToolInfo As Exception
@@ -283,7 +283,7 @@ Module mdlCutOrCopyAndPasteCavity
                     ' The cavity is looked up by its CavityID in the active document, so that
                     ' document must be the one holding the virtual cavity.
                     oCavity = oLayOutVariable.GetCavityDataWithGUID(swApp, CType(swApp.ActiveDoc, ModelDoc2), oCavityStruct.CavityID)
-                    oOringGrove = New DordeTia.OringGroove(swApp, swApp.ActiveDoc, swLengthUnit)
+                    oOringGrove = New VESTORingGroove975.OringGroove(swApp, swApp.ActiveDoc, swLengthUnit)
                     oOringGrove.bIsBuiltInOR = True
                     Dim oToolInfoString As String = String.Empty
                     ' A failure while reading tool rows is ignored, and the groove is still
@@ -343,7 +343,7 @@ Module mdlCutOrCopyAndPasteCavity
     End Sub
 
     Private Function FindInformationNeededForThisCavity(ByRef swApp As SldWorks, ByVal CavityName As String, _
-    ByVal LibraryName As String, ByVal PortApplicationName As String, ByRef CavityInfo As Object, ByVal oCavityLibrary As BelnoDex.CavityLibrary) As Boolean
+    ByVal LibraryName As String, ByVal PortApplicationName As String, ByRef CavityInfo As Object, ByVal oCavityLibrary As VESTDatabaseutility975.CavityLibrary) As Boolean
 
         Dim bRet As Boolean
         Dim retStr As String
@@ -377,8 +377,8 @@ Module mdlCutOrCopyAndPasteCavity
     End Function
 
     Public Sub InsertMandatoryUnderCutIfExistForVirtualCavity(ByRef swApp As SldWorks, ByVal oCavityStruct As CCavityStructure, Optional ByVal oCavityStructColl As CCavityStructs = Nothing)
-        Dim oCavityLibrary As BelnoDex.CavityLibrary
-        Dim oCavityAddon As BelnoDex.CavityAddOns
+        Dim oCavityLibrary As VESTDatabaseutility975.CavityLibrary
+        Dim oCavityAddon As VESTDatabaseutility975.CavityAddOns
         Try
             Dim i As Short
             Dim oLayoutVariables As LayoutVariables
@@ -386,8 +386,8 @@ Module mdlCutOrCopyAndPasteCavity
 
             oLayoutVariables = New LayoutVariables(Nothing, Nothing)
 
-            oCavityLibrary = New BelnoDex.CavityLibrary(oLayoutVariables.LibraryPath, oLayoutVariables.GetDatabaseUnit(swApp, Nothing, True))
-            oCavityAddon = New BelnoDex.CavityAddOns(oLayoutVariables.LibraryPath, oLayoutVariables.GetDatabaseUnit(swApp, Nothing, True))
+            oCavityLibrary = New VESTDatabaseutility975.CavityLibrary(oLayoutVariables.LibraryPath, oLayoutVariables.GetDatabaseUnit(swApp, Nothing, True))
+            oCavityAddon = New VESTDatabaseutility975.CavityAddOns(oLayoutVariables.LibraryPath, oLayoutVariables.GetDatabaseUnit(swApp, Nothing, True))
             If oCavityStruct.IsFootPrint = True Then
                 ' Same loop rules as the O-ring insertion: BH entries are skipped, and the
                 ' footprint entry itself stands in for oCavityStruct.
@@ -432,9 +432,9 @@ Module mdlCutOrCopyAndPasteCavity
 
         Dim dCenterOffSet As Double
         Dim iLoopCount As Short
-        Dim oCavityData As ElraLix.Extensions.classes.CavityData
-        Dim oUndercutInfo As BelnoDex.UnderCutProperty
-        Dim oVirtualFeature As BellaNor.VirtualUC
+        Dim oCavityData As VESTReadCavityData975.Extensions.classes.CavityData
+        Dim oUndercutInfo As VESTDatabaseutility975.UnderCutProperty
+        Dim oVirtualFeature As VESTVirtualFeature975.VirtualUC
         Dim sGUID As String
         Dim sName As String
         Dim sPortNetName As String
@@ -475,7 +475,7 @@ Module mdlCutOrCopyAndPasteCavity
                         If Not UndercutArr Is Nothing Then
                             For iLoopCount = 0 To UndercutArr.Length - 1
                                 CavorFPIndices.UnderCutIndex = UndercutArr(iLoopCount)
-                                oUndercutInfo = New BelnoDex.UnderCutProperty
+                                oUndercutInfo = New VESTDatabaseutility975.UnderCutProperty
 
                                 oUndercutInfo = oCavityAddon.GetUnderCutInfo(CavorFPIndices.UnderCutIndex)
                                 dCenterOffSet = oUndercutInfo.UnderCutCenterOffset
@@ -497,7 +497,7 @@ Module mdlCutOrCopyAndPasteCavity
                                 If shPort <> -1 Then
                                     sPortNetName = oCavityData.GetPortNetName(shPort)
                                 End If
-                                oVirtualFeature = New BellaNor.VirtualUC(swApp, _
+                                oVirtualFeature = New VESTVirtualFeature975.VirtualUC(swApp, _
                                 swApp.ActiveDoc, _
                                 swLengthUnit, _
                                 oCavityData, _
@@ -575,7 +575,7 @@ Module mdlCutOrCopyAndPasteCavity
     ''' Same rule as the CavityData overload, applied to a cavity structure; keep both in step when
     ''' the band rule changes.
     ''' </summary>
-    Public Function SelectUCPortNumber(ByVal oCavityData As CynoNex.CCavityStructure, ByVal UCDepth As Double) As Short
+    Public Function SelectUCPortNumber(ByVal oCavityData As VESTCavityStructure975.CCavityStructure, ByVal UCDepth As Double) As Short
         For i As Short = 1 To oCavityData.NumberofPorts
             'The undercut height point lies on the port edge, so the port range is depth +/- half the diameter.
             Dim PortHeightMax As Double

@@ -330,23 +330,23 @@ Module mdlFunctions
     'Code cleanup on 12/05/2012
     'Function IsOperationAllowed overload is created 
     '******************************************************************************************************
-    Public Function IsOperationAllowed(ByRef swApp As SldWorks, ByVal AccessCode As String) As Boolean
-        Dim bAllowed As Boolean = False
-        ' An access code equal to "1000" skips the lock check entirely.
-        If UCaseN(AccessCode) = UCaseN("1000") Then
-            bAllowed = True
-            Return bAllowed
-        End If
-        Dim lockCheck As New VESTLockCheck975.CLockCheck
-        'clear the cavity limit if exist 
-        If lockCheck.CheckAccess(VESTLockCheck975.CLockCheck.AccessType.CavityLimit, CavityLimitMsgTitle, swApp) Then
-            bAllowed = True
-        Else
-            bAllowed = False
-        End If
-        lockCheck = Nothing
-        Return bAllowed
-    End Function
+'     Public Function IsOperationAllowed(ByRef swApp As SldWorks, ByVal AccessCode As String) As Boolean
+'         Dim bAllowed As Boolean = False
+'         ' An access code equal to "1000" skips the lock check entirely.
+'         If UCaseN(AccessCode) = UCaseN("1000") Then
+'             bAllowed = True
+'             Return bAllowed
+'         End If
+'         Dim lockCheck As New VESTLockCheck975.CLockCheck
+'         'clear the cavity limit if exist 
+'         If lockCheck.CheckAccess(VESTLockCheck975.CLockCheck.AccessType.CavityLimit, CavityLimitMsgTitle, swApp) Then
+'             bAllowed = True
+'         Else
+'             bAllowed = False
+'         End If
+'         lockCheck = Nothing
+'         Return bAllowed
+'     End Function
     '******************************************************************************************************
     'Function Name: IsOperationAllowed 
     'Purpose      : This function checks if the operation is allowed or not based on clear cavity limit
@@ -465,7 +465,7 @@ Module mdlFunctions
     ' the distance, the diameter of the Circle0 or the UDR
     ' circle is returned, else 0 is returned. 
     Public Function GetCavDiaAtDistance(ByRef oCavData As Object, ByRef Distance As Double,
-                                  ByRef Extened As Boolean) As Double
+                                  Optional ByRef Extened As Boolean = False) As Double
         Dim AtDepth As Double = 0.0
         Dim CirDepth2, CirDepth1 As Double
         Dim cirNumber As Integer

@@ -120,7 +120,7 @@ Public Class swManipulatorHandler
 
     End Sub
 
-    Private Function SwManipulatorHandler2_OnLmbSelected1(ByVal pManipulator As Object) As Boolean Implements SolidWorks.Interop.swpublished.ISwManipulatorHandler2.OnLmbSelected
+    Private Function SwManipulatorHandler2_OnLmbSelected1(ByVal pManipulator As Object) As Boolean
 
     End Function
 

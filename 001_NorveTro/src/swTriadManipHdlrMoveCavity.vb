@@ -11,7 +11,7 @@ Imports System.Runtime.InteropServices
 ''' cavity's local frame, which is model space mapped through the inverse of oTransformation. API
 ''' points are in metres.
 ''' </summary>
-Public Class swTriadManipHdlrMoveCavity : Implements SwManipulatorHandler
+Public Class swTriadManipHdlrMoveCavity : Implements SolidWorks.Interop.swpublished.SwManipulatorHandler
     Private swApp As SldWorks
     Private swModel As ModelDoc2
     Private swMathUtil As MathUtility

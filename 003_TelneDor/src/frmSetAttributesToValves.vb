@@ -136,4 +136,140 @@ Partial Public Class frmSetAttributesToValves
         MyBase.Dispose(Disposing)
     End Sub
 
+    ''' <summary>Opens the dialog on a part document; other documents leave it uninitialised.</summary>
+    Public Sub New(ByRef value As SldWorks, ByRef oDocument As ModelDoc2)
+        MyBase.New()
+        InitializeComponent()
+        If value IsNot Nothing And oDocument IsNot Nothing Then
+            If oDocument.GetType = SolidWorks.Interop.swconst.swDocumentTypes_e.swDocPART Then
+                oApp = value
+                oDoc = oDocument
+                IsFormInitialised = True
+            End If
+        End If
+    End Sub
+
+    Public Sub ShowForm()
+        If IsFormInitialised Then Show()
+    End Sub
+
+    Private Sub frmSetAttributesToValves_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        IsOK = False
+        IsCancel = False
+        MainModule.IsOK = False
+        MainModule.IsCancel = False
+    End Sub
+
+    Private Sub cmdOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdOK.Click
+        IsOK = True
+        MainModule.IsOK = True
+        Close()
+    End Sub
+
+    Private Sub cmdCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
+        IsCancel = True
+        MainModule.IsCancel = True
+        Close()
+    End Sub
+
+    Private Sub cmdCVBottomFace_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdCVBottomFace.Click
+        oCVBottomFace = CreatePlane(oApp, oDoc, oCVBottomBody)
+        PictCVBottomFace.Visible = oCVBottomFace IsNot Nothing
+    End Sub
+
+    Private Sub cmdCVTopFace_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdCVTopFace.Click
+        oCVTopFace = CreatePlane(oApp, oDoc, oCVTopBody)
+        PictCVTopFace.Visible = oCVTopFace IsNot Nothing
+    End Sub
+
+    Private Sub cmdCVAxis_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdCVAxis.Click
+        oCVAxis = CreateAxis(oApp, oDoc, oCVAxisBody)
+        PictCVAxis.Visible = oCVAxis IsNot Nothing
+    End Sub
+
+    Private Sub cmdPatBottomFace_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdPatBottomFace.Click
+        oPatBottomFace = CreatePlane(oApp, oDoc, oPatBottomBody)
+        PictPatBottomFace.Visible = oPatBottomFace IsNot Nothing
+    End Sub
+
+    Private Sub cmdPatTopFace_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdPatTopFace.Click
+        oPatTopFace = CreatePlane(oApp, oDoc, oPatTopBody)
+        PictPatTopFace.Visible = oPatTopFace IsNot Nothing
+    End Sub
+
+    Private Sub cmdPatFirstAxis_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdPatFirstAxis.Click
+        oPatFirstAxis = CreateAxis(oApp, oDoc, oPatFirstAxisBody)
+        PictPatFirstAxis.Visible = oPatFirstAxis IsNot Nothing
+    End Sub
+
+    Private Sub cmdPatSecondAxis_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdPatSecondAxis.Click
+        oPatSecondAxis = CreateAxis(oApp, oDoc, oPatSecondAxisBody)
+        PictPatSecondAxis.Visible = oPatSecondAxis IsNot Nothing
+    End Sub
+
+    Private Sub cmdPlugBottomFace_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdPlugBottomFace.Click
+        oPlugBottomFace = CreatePlane(oApp, oDoc, oPlugBottomBody)
+        PickPBottamFace.Visible = oPlugBottomFace IsNot Nothing
+    End Sub
+
+    Private Sub cmdKPBottomEdge_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdKPBottomEdge.Click
+        oKPEdge = CreateEdge(oApp, oDoc)
+        PictKPEdge.Visible = oKPEdge IsNot Nothing
+    End Sub
+
+    Private Sub cmdOrificeBottomFace_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdOrificeBottomFace.Click
+        oOrificeBottomFace = CreatePlane(oApp, oDoc, oOrificeBottomBody)
+        PickOrificeBottamFace.Visible = oOrificeBottomFace IsNot Nothing
+    End Sub
+
+    Private Sub cmdOrificeBottomEdge_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdOrificeBottomEdge.Click
+        oOrificeEdge = CreateEdge(oApp, oDoc)
+        PictOrificeEdge.Visible = oOrificeEdge IsNot Nothing
+    End Sub
+
+    ''' <summary>Tags one kept pick after removing the earlier tag of that ID.</summary>
+    Private Sub SetRefID(ByVal oPick As Object, ByVal FeatName As String, ByVal IDName As String)
+        If oPick Is Nothing Then Exit Sub
+        DeletePreviousFeature(oDoc, FeatName, IDName)
+        AddRefIDToFeature(oApp, oDoc, oPick, FeatName, IDName)
+    End Sub
+
+    ''' <summary>Tags the picks of the open tab: planes, axes, the plug edge and the orifice type.</summary>
+    Private Sub cmdSetAttributes_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdSetAttributes.Click, Button2.Click, Button4.Click
+        If TabValveTypes.SelectedTab Is TabValvesType Then
+            SetRefID(oCVBottomFace, "VESTMDToolBottomFace", "BOTTOMPLANE")
+            SetRefID(oCVTopFace, "VESTMDToolTopFace", "TOPPLANE")
+            SetRefID(oCVAxis, "VESTMDToolFirstAxis", "FIRSTREFAXIS")
+        ElseIf TabValveTypes.SelectedTab Is TabPage2 Then
+            SetRefID(oPatBottomFace, "VESTMDToolBottomFace", "BOTTOMPLANE")
+            SetRefID(oPatTopFace, "VESTMDToolTopFace", "TOPPLANE")
+            SetRefID(oPatFirstAxis, "VESTMDToolFirstAxis", "FIRSTREFAXIS")
+            SetRefID(oPatSecondAxis, "VESTMDToolSecondAxis", "SECONDREFAXIS")
+        ElseIf TabValveTypes.SelectedTab Is TabPage1 Then
+            SetRefID(oPlugBottomFace, "VESTMDToolBottomFace", "BOTTOMPLANE")
+            If oKPEdge IsNot Nothing Then DeletePreviousEdge(oDoc, Nothing)
+            SetRefID(oKPEdge, "VESTMDToolPLugEdge", "PLUGEDGE")
+        Else
+            SetRefID(oOrificeBottomFace, "VESTMDToolBottomFace", "BOTTOMPLANE")
+            If oOrificeEdge IsNot Nothing Then DeletePreviousEdge(oDoc, Nothing)
+            SetRefID(oOrificeEdge, "VESTMDToolPLugEdge", "PLUGEDGE")
+            DeletePreviousOrificeTypeAttb(oDoc)
+            AddRefIDToDoc(oApp, oDoc, "VESTMDToolOrificeType", IIf(RbIsOrificeDisc.Checked, "OrificeDisc", "OrificePlug"))
+        End If
+        oDoc.ClearSelection2(True)
+    End Sub
+
+    ''' <summary>Forgets the picks of every tab and hides their ticks and edge displays.</summary>
+    Private Sub cmdClear_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdClear.Click, Button1.Click, Button3.Click
+        If oKPEdge IsNot Nothing Then oKPEdge.Display(2, 1, 1, 0, False)
+        If oOrificeEdge IsNot Nothing Then oOrificeEdge.Display(2, 1, 1, 0, False)
+        oCVBottomFace = Nothing : oCVTopFace = Nothing : oCVAxis = Nothing
+        oPatBottomFace = Nothing : oPatTopFace = Nothing : oPatFirstAxis = Nothing : oPatSecondAxis = Nothing
+        oPlugBottomFace = Nothing : oKPEdge = Nothing : oOrificeBottomFace = Nothing : oOrificeEdge = Nothing
+        For Each oTick As PictureBox In New PictureBox() {PictCVBottomFace, PictCVTopFace, PictCVAxis, PictPatBottomFace, PictPatTopFace, _
+                PictPatFirstAxis, PictPatSecondAxis, PickPBottamFace, PictKPEdge, PickOrificeBottamFace, PictOrificeEdge}
+            oTick.Visible = False
+        Next
+    End Sub
+
 End Class

@@ -10,8 +10,7 @@ Namespace Global.SolidWorks.Interop.swpublished
 	''' </summary>
 	<System.Runtime.InteropServices.ComImportAttribute(), _
 	System.Runtime.InteropServices.InterfaceTypeAttribute(System.Runtime.InteropServices.ComInterfaceType.InterfaceIsIUnknown), _
-	System.Runtime.InteropServices.GuidAttribute("45FC2F0E-7B16-4194-9E70-C8FA55ECECE0"), _
-	System.Runtime.CompilerServices.TypeIdentifierAttribute()> _
+	System.Runtime.InteropServices.GuidAttribute("45FC2F0E-7B16-4194-9E70-C8FA55ECECE0")> _
 	Public Interface ISwManipulatorHandler2
 		
 		''' <summary>
