@@ -45,8 +45,8 @@ Public Class TelneDorTests
 
         Dim oBottom As Entity = Nothing, oTop As Entity = Nothing, oAxis As Entity = Nothing
         Assert.True(MainModule.GetPlaneAndAxisOfCV(doc, oBottom, oTop, oAxis))
-        Assert.Equal(-1.0, CDbl(CType(oBottom, RefPlane).GetRefPlaneParams()(8)), 6)
-        Assert.Equal(1.0, CDbl(CType(oTop, RefPlane).GetRefPlaneParams()(8)), 6)
+        Assert.Equal(-0.06, CDbl(CType(oBottom, RefPlane).GetRefPlaneParams()(2)), 6)
+        Assert.Equal(0.0, CDbl(CType(oTop, RefPlane).GetRefPlaneParams()(2)), 6)
         Assert.IsAssignableFrom(Of RefAxis)(oAxis)
         frm.cmdOK.PerformClick()
         Assert.True(frm.IsOK And MainModule.IsOK)

@@ -109,18 +109,18 @@ Partial Public Module CommonFunctions
                             ' Math.Round rounds halves to even, so 0.125 at 2 decimals gives 0.12.
                             HasParameter = ShowTrailingZero = 1
                             If (HasParameter) Then
-                                pName = Format(Math.Round(oCavityData.GetCircleDia(0), Decimalvalue), FormattedString)
+                                pName = Format(Math.Round(CDbl(oCavityData.GetCircleDia(0)), Decimalvalue), FormattedString)
                             Else
-                                pName = Math.Round(oCavityData.GetCircleDia(0), Decimalvalue)
+                                pName = Math.Round(CDbl(oCavityData.GetCircleDia(0)), Decimalvalue)
                             End If
                             mReturnDim = InValue.Replace("$STEP0", pName)
                         Else
 
                             HasParameter = ShowTrailingZero = 1
                             If (HasParameter) Then
-                                pName = Format(Math.Round(oCavityData.GetCircleDepth(0), Decimalvalue), FormattedString)
+                                pName = Format(Math.Round(CDbl(oCavityData.GetCircleDepth(0)), Decimalvalue), FormattedString)
                             Else
-                                pName = Math.Round(oCavityData.GetCircleDepth(0), Decimalvalue)
+                                pName = Math.Round(CDbl(oCavityData.GetCircleDepth(0)), Decimalvalue)
                             End If
                             mReturnDim = InValue.Replace("$STEP0", pName)
                         End If
@@ -141,10 +141,10 @@ Partial Public Module CommonFunctions
                     If (HasParameter) Then
                         HasParameter = ShowTrailingZero = 1
                         If (HasParameter) Then
-                            pName = Format(Math.Round(oCavityData.GetCircleDepth(0), Decimalvalue), FormattedString)
+                            pName = Format(Math.Round(CDbl(oCavityData.GetCircleDepth(0)), Decimalvalue), FormattedString)
 
                         Else
-                            pName = Math.Round(oCavityData.GetCircleDepth(0), Decimalvalue)
+                            pName = Math.Round(CDbl(oCavityData.GetCircleDepth(0)), Decimalvalue)
                         End If
 
                         mReturnDim = InValue.Replace("$DEPTH", pName)
@@ -153,10 +153,10 @@ Partial Public Module CommonFunctions
                         If (HasParameter) Then
                             HasParameter = ShowTrailingZero = 1
                             If (HasParameter) Then
-                                pName = Format(Math.Round(oCavityData.GetCircleDia(0), Decimalvalue), FormattedString)
+                                pName = Format(Math.Round(CDbl(oCavityData.GetCircleDia(0)), Decimalvalue), FormattedString)
 
                             Else
-                                pName = Math.Round(oCavityData.GetCircleDia(0), Decimalvalue)
+                                pName = Math.Round(CDbl(oCavityData.GetCircleDia(0)), Decimalvalue)
                             End If
 
                             mReturnDim = InValue.Replace("$DIA", pName)
@@ -416,9 +416,9 @@ Partial Public Module CommonFunctions
                         If (HasParameter) Then
                             HasParameter = ShowTrailingZero = 1
                             If (HasParameter) Then
-                                pName = Format(Math.Round(oCavityData.GetCircleDia(0), Decimalvalue), FormattedString)
+                                pName = Format(Math.Round(CDbl(oCavityData.GetCircleDia(0)), Decimalvalue), FormattedString)
                             Else
-                                pName = Math.Round(oCavityData.GetCircleDia(0), Decimalvalue)
+                                pName = Math.Round(CDbl(oCavityData.GetCircleDia(0)), Decimalvalue)
                             End If
                             mReturnDim = InValue.Replace("$STEP0", pName)
                         Else
@@ -459,10 +459,10 @@ Partial Public Module CommonFunctions
                         If (HasParameter) Then
                             HasParameter = ShowTrailingZero = 1
                             If (HasParameter) Then
-                                pName = Format(Math.Round(oCavityData.GetCircleDia(0), Decimalvalue), FormattedString)
+                                pName = Format(Math.Round(CDbl(oCavityData.GetCircleDia(0)), Decimalvalue), FormattedString)
 
                             Else
-                                pName = Math.Round(oCavityData.GetCircleDia(0), Decimalvalue)
+                                pName = Math.Round(CDbl(oCavityData.GetCircleDia(0)), Decimalvalue)
                             End If
 
                             mReturnDim = InValue.Replace("$DIA", pName)

@@ -20,6 +20,19 @@ Namespace CavityXSectionControl975
         Public Property ShowDimensionFromLS As Boolean
         Public Property ShowPlugProfile As Boolean
         Public Property DrawingScale As Double = 1
+        ''' <summary>Unit of the cavity's values, "MM" or "INCH"; labels carry it.</summary>
+        Public Property Unit As String = "MM"
+
+        Public Sub New()
+        End Sub
+
+        ''' <summary>A control of the host's size (device-independent units) showing cavity.</summary>
+        Public Sub New(ByVal width As Double, ByVal height As Double, ByVal cavity As Object, ByVal unit As String)
+            If width > 0 Then Me.Width = width
+            If height > 0 Then Me.Height = height
+            CavityToDraw = cavity
+            If Not String.IsNullOrEmpty(unit) Then Me.Unit = unit
+        End Sub
 
         Public WriteOnly Property WorkingAreaColor As Integer
             Set(ByVal value As Integer)
@@ -105,7 +118,7 @@ Namespace CavityXSectionControl975
         End Sub
 
         Private Sub Label(ByVal text As String, ByVal p As Point)
-            Dim t As New TextBlock With {.Text = text, .FontSize = 10}
+            Dim t As New TextBlock With {.Text = text & If(UCase(Unit).StartsWith("INCH"), " in", " mm"), .FontSize = 10}
             Children.Add(t)
             SetLeft(t, p.X + 4) : SetTop(t, p.Y - 6)
         End Sub

@@ -80,8 +80,8 @@ Namespace VESTCavityGraphics975
         ''' From an existing cavity (cavData), or from a structure placed at centre on face with
         ''' its footprint members offset by CavityXDim/CavityYDim in the face's frame.
         ''' </summary>
-        Public Sub CreateGraphicsFromData(ByVal cavData As Object, ByVal struct As Object, ByVal fpStructs As Object,
-                                          ByVal centre As Object, ByVal face As Object,
+        Public Sub CreateGraphicsFromData(ByVal cavData As Object, Optional ByVal struct As Object = Nothing, Optional ByVal fpStructs As Object = Nothing,
+                                          Optional ByVal centre As Object = Nothing, Optional ByVal face As Object = Nothing,
                                           Optional ByVal keep As Boolean = False, Optional ByVal flag As Boolean = False)
             If Not keep Then mSolids.Clear()
             If cavData IsNot Nothing Then

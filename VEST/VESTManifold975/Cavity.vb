@@ -56,7 +56,20 @@ Namespace VESTManifold975
         Public Property Step0Angle As String = ""
         Public Property IsSunCavity As Boolean
         Public Property LSCircleNumber As String = ""
-        Public Property LSDepth As Object = ""
+        ''' <summary>LS depth: held as a number when it reads as one (the code rounds it), else as
+        ''' given ("" when unset).</summary>
+        Public Property LSDepth As Object
+            Get
+                Return mLSDepth
+            End Get
+            Set(ByVal value As Object)
+                Dim d As Double
+                If value IsNot Nothing AndAlso Not TypeOf value Is Double AndAlso
+                   Double.TryParse(CStr(value), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, d) Then value = d
+                mLSDepth = If(value, "")
+            End Set
+        End Property
+        Private mLSDepth As Object = ""
         Public Property MinLSDepth As String = ""
         Public Property MaxLSDepth As String = ""
         Public Property ThreadCircle1 As String = ""

@@ -229,7 +229,9 @@ Namespace VESTReadCavityData975.Extensions.classes
                     SetParamText(mAttr, "FeatureCavityStructure", mStruct.GetString)
                 Case Kind.Revolve
                     For Each n As String In {"CavityID", "CavityIDMachining", "FPEnvelopeAngle", "PortApplicationName", "Free1", "Free3",
-                                             "Free5", "Free6", "Free8", "Free9", "Free10", "EnvelopDimensions", "InsertionDepth"}
+                                             "Free5", "Free6", "Free7", "Free8", "Free9", "Free10", "EnvelopDimensions", "InsertionDepth",
+                                             "ThreadCircle", "ThreadSize", "ThreadPitch", "ThreadClass", "ThreadCircle1", "ThreadSize1",
+                                             "ThreadPitch1", "ThreadClass1", "PlugHeadHeight", "MaxPressure", "LSDepth"}
                         Dim v As String = Str(CallByName(mStruct, n, CallType.Get))
                         SetParamText(mAttr, n, If(v = "", " ", v))
                     Next
@@ -358,7 +360,7 @@ Namespace VESTReadCavityData975.Extensions.classes
                 Return c
             End Get
             Set(ByVal value As String)
-                mStruct.ComponentID = value : Save()
+                R() : mStruct.ComponentID = value : Save()
             End Set
         End Property
 
@@ -372,6 +374,12 @@ Namespace VESTReadCavityData975.Extensions.classes
         Public ReadOnly Property IsFootPrint As Boolean
             Get
                 Return PrepareCavityForRead AndAlso Bool(mStruct.IsFootPrint)
+            End Get
+        End Property
+
+        Public ReadOnly Property IsDimensionedFromThisCav As Boolean
+            Get
+                Return PrepareCavityForRead AndAlso Bool(mStruct.IsDimensionedFromThisCav)
             End Get
         End Property
 
@@ -415,7 +423,7 @@ Namespace VESTReadCavityData975.Extensions.classes
                 Return Str(mStruct.AddedOrificeData)
             End Get
             Set(ByVal value As String)
-                mAddedOrifice = Str(value)
+                R() : mAddedOrifice = Str(value)
                 LetMember(mStruct, "AddedOrificeData", value)
                 Save()
             End Set
@@ -443,20 +451,23 @@ Namespace VESTReadCavityData975.Extensions.classes
                 R() : Return Str(mStruct.AngleAlpha)
             End Get
             Set(ByVal value As String)
-                mStruct.AngleAlpha = ToDbl(value) : Save()
+                R() : mStruct.AngleAlpha = ToDbl(value) : Save()
             End Set
         End Property
-        Public ReadOnly Property AngleBeta As String
+        Public Property AngleBeta As String
             Get
                 R() : Return Str(mStruct.AngleBeta)
             End Get
+            Set(ByVal value As String)
+                R() : mStruct.AngleBeta = ToDbl(value) : Save()
+            End Set
         End Property
         Public Property CavityIDMachining As String
             Get
                 R() : Return Str(mStruct.CavityIDMachining)
             End Get
             Set(ByVal value As String)
-                mStruct.CavityIDMachining = value : Save()
+                R() : mStruct.CavityIDMachining = value : Save()
             End Set
         End Property
         Public ReadOnly Property CavityName As String
@@ -494,7 +505,7 @@ Namespace VESTReadCavityData975.Extensions.classes
                 R() : Return Str(mStruct.FPEnvelopeAngle)
             End Get
             Set(ByVal value As String)
-                mStruct.FPEnvelopeAngle = value : Save()
+                R() : mStruct.FPEnvelopeAngle = value : Save()
             End Set
         End Property
         Public Property Free1 As String
@@ -502,7 +513,7 @@ Namespace VESTReadCavityData975.Extensions.classes
                 R() : Return Str(mStruct.Free1)
             End Get
             Set(ByVal value As String)
-                mStruct.Free1 = value : Save()
+                R() : mStruct.Free1 = value : Save()
             End Set
         End Property
         Public ReadOnly Property Free3 As String
@@ -520,12 +531,20 @@ Namespace VESTReadCavityData975.Extensions.classes
                 R() : Return Str(mStruct.Free6)
             End Get
         End Property
+        Public Property Free7 As String
+            Get
+                R() : Return Str(mStruct.Free7)
+            End Get
+            Set(ByVal value As String)
+                R() : mStruct.Free7 = value : Save()
+            End Set
+        End Property
         Public Property Free8 As String
             Get
                 R() : Return Str(mStruct.Free8)
             End Get
             Set(ByVal value As String)
-                LetMember(mStruct, "Free8", value) : Save()
+                R() : LetMember(mStruct, "Free8", value) : Save()
             End Set
         End Property
         Public Property Free9 As String
@@ -533,7 +552,7 @@ Namespace VESTReadCavityData975.Extensions.classes
                 R() : Return Str(mStruct.Free9)
             End Get
             Set(ByVal value As String)
-                mStruct.Free9 = value : Save()
+                R() : mStruct.Free9 = value : Save()
             End Set
         End Property
         Public ReadOnly Property Free10 As String
@@ -541,35 +560,47 @@ Namespace VESTReadCavityData975.Extensions.classes
                 R() : Return Str(mStruct.Free10)
             End Get
         End Property
-        Public ReadOnly Property InsertionDepth As String
+        Public Property InsertionDepth As String
             Get
                 R() : Return Str(mStruct.InsertionDepth)
             End Get
+            Set(ByVal value As String)
+                R() : mStruct.InsertionDepth = value : Save()
+            End Set
         End Property
         Public ReadOnly Property LSCircleNumber As String
             Get
                 R() : Return Str(mStruct.LSCircleNumber)
             End Get
         End Property
-        Public ReadOnly Property LSDepth As String
+        Public Property LSDepth As String
             Get
                 R() : Return Str(mStruct.LSDepth)
             End Get
+            Set(ByVal value As String)
+                R() : mStruct.LSDepth = value : Save()
+            End Set
         End Property
         Public ReadOnly Property MaxCircle12Dia As String
             Get
                 R() : Return Str(mStruct.MaxCircle12Dia)
             End Get
         End Property
-        Public ReadOnly Property MaxPressure As String
+        Public Property MaxPressure As String
             Get
                 R() : Return Str(mStruct.MaxPressure)
             End Get
+            Set(ByVal value As String)
+                R() : mStruct.MaxPressure = value : Save()
+            End Set
         End Property
-        Public ReadOnly Property PlugHeadHeight As String
+        Public Property PlugHeadHeight As String
             Get
                 R() : Return Str(mStruct.PlugHeadHeight)
             End Get
+            Set(ByVal value As String)
+                R() : mStruct.PlugHeadHeight = value : Save()
+            End Set
         End Property
         Public ReadOnly Property PlugPort As String
             Get
@@ -593,10 +624,13 @@ Namespace VESTReadCavityData975.Extensions.classes
                 Return n
             End Get
         End Property
-        Public ReadOnly Property OffsetDistance As String
+        Public Property OffsetDistance As String
             Get
                 R() : Return Str(mStruct.OffsetDistance)
             End Get
+            Set(ByVal value As String)
+                R() : mStruct.OffsetDistance = value : Save()
+            End Set
         End Property
         Public ReadOnly Property PortApplicationName As String
             Get
@@ -608,45 +642,69 @@ Namespace VESTReadCavityData975.Extensions.classes
                 R() : Return CInt(ToDbl(mStruct.PreferredFaces))
             End Get
         End Property
-        Public ReadOnly Property ThreadSize As String
+        Public Property ThreadSize As String
             Get
                 R() : Return Str(mStruct.ThreadSize)
             End Get
+            Set(ByVal value As String)
+                R() : mStruct.ThreadSize = value : Save()
+            End Set
         End Property
-        Public ReadOnly Property ThreadPitch As String
+        Public Property ThreadPitch As String
             Get
                 R() : Return Str(mStruct.ThreadPitch)
             End Get
+            Set(ByVal value As String)
+                R() : mStruct.ThreadPitch = value : Save()
+            End Set
         End Property
-        Public ReadOnly Property ThreadCircle As String
+        Public Property ThreadCircle As String
             Get
                 R() : Return Str(mStruct.ThreadCircle)
             End Get
+            Set(ByVal value As String)
+                R() : mStruct.ThreadCircle = value : Save()
+            End Set
         End Property
-        Public ReadOnly Property ThreadClass As String
+        Public Property ThreadClass As String
             Get
                 R() : Return Str(mStruct.ThreadClass)
             End Get
+            Set(ByVal value As String)
+                R() : mStruct.ThreadClass = value : Save()
+            End Set
         End Property
-        Public ReadOnly Property ThreadSize1 As String
+        Public Property ThreadSize1 As String
             Get
                 R() : Return Str(mStruct.ThreadSize1)
             End Get
+            Set(ByVal value As String)
+                R() : mStruct.ThreadSize1 = value : Save()
+            End Set
         End Property
-        Public ReadOnly Property ThreadPitch1 As String
+        Public Property ThreadPitch1 As String
             Get
                 R() : Return Str(mStruct.ThreadPitch1)
             End Get
+            Set(ByVal value As String)
+                R() : mStruct.ThreadPitch1 = value : Save()
+            End Set
         End Property
-        Public ReadOnly Property ThreadCircle1 As String
+        Public Property ThreadCircle1 As String
             Get
                 R() : Return Str(mStruct.ThreadCircle1)
             End Get
+            Set(ByVal value As String)
+                R() : mStruct.ThreadCircle1 = value : Save()
+            End Set
         End Property
-        Public ReadOnly Property ThreadClass1 As String
+        Public Property ThreadClass1 As String
             Get
                 R() : Return Str(mStruct.ThreadClass1)
             End Get
+            Set(ByVal value As String)
+                R() : mStruct.ThreadClass1 = value : Save()
+            End Set
         End Property
 
         ' Circles 0..12 (row 0 is the spot face/first step, row 12 the drill).
@@ -910,14 +968,19 @@ Namespace VESTReadCavityData975.Extensions.classes
             Catch ex As Exception
             End Try
         End Sub
+        Public Function GetPortConnectingCavity(ByVal i As Short) As String
+            R() : Return Str(mStruct.GetPortConnectingCavity(i))
+        End Function
         Public Sub SetPortConnectingCavity(ByVal i As Short, ByVal v As Object)
             R() : mStruct.SetPortConnectingCavity(i, Str(v))
         End Sub
-        ''' <summary>Sets a port's diameter and depth as given (the form validated them).</summary>
-        Public Sub UpdatePortDimensionWithoutValidation(ByVal i As Short, ByVal dia As Object, ByVal depth As Object, Optional ByVal save As Boolean = True)
+        ''' <summary>Sets a port's diameter and depth as given (the form validated them). The caller
+        ''' also hands the cavity's profile as loaded (diameter, depth, angle per circle); the port
+        ''' values are stored as they are, so nothing here depends on it.</summary>
+        Public Sub UpdatePortDimensionWithoutValidation(ByVal i As Short, ByVal dia As Object, ByVal depth As Object, Optional ByVal loadedProfile As Object = Nothing)
             R()
             mStruct.SetPortDiameter(i, Str(dia)) : mStruct.SetPortDepth(i, Str(depth))
-            If save Then Update(False)
+            Save()
         End Sub
         Public ReadOnly Property Port1NetName As String
             Get
@@ -1035,6 +1098,17 @@ Namespace VESTReadCavityData975.Extensions.classes
         Public Function GetMachineDepth(ByVal i As Short) As String
             R() : Return Str(mStruct.GetMachineDepth(i))
         End Function
+        ''' <summary>Number of the filled added-operation slots (1..12).</summary>
+        Public ReadOnly Property NoOfOperationsAdded As Integer
+            Get
+                R()
+                Dim n As Integer = 0
+                For i As Short = 1 To 12
+                    If mStruct.GetAddedOperation(i).StepIndex <> -1 Then n += 1
+                Next
+                Return n
+            End Get
+        End Property
         Public Function GetAddedOperation(ByVal i As Short) As Object
             R() : Return mStruct.GetAddedOperation(i)
         End Function
@@ -1343,9 +1417,24 @@ Namespace VESTReadCavityData975.Extensions.classes
             Return res
         End Function
 
+        Private mAttachedUCs As Collection
+
+        ''' <summary>The undercuts attached now: kept (PopulateAttachedUCs, called before an edit)
+        ''' or looked up.</summary>
+        Private Function AttachedUCs() As Collection
+            If mAttachedUCs IsNot Nothing Then Return mAttachedUCs
+            Return Children("UC")
+        End Function
+
+        ''' <summary>Reads the undercuts attached to this cavity and keeps them, so the ones found
+        ''' before an edit are the ones handled after it.</summary>
+        Public Sub PopulateAttachedUCs()
+            mAttachedUCs = Children("UC")
+        End Sub
+
         Public ReadOnly Property GetAllUnderCutsAttachedToCavity As Collection
             Get
-                Return Children("UC")
+                Return AttachedUCs()
             End Get
         End Property
         ''' <summary>The undercuts of this cavity as mUndercutData (circle 0 gives diameter and
@@ -1354,7 +1443,7 @@ Namespace VESTReadCavityData975.Extensions.classes
         Public ReadOnly Property GetUndercutsAttachedWithThisCavity As Collection
             Get
                 Dim res As New Collection
-                For Each d As CavityData In Children("UC")
+                For Each d As CavityData In AttachedUCs()
                     res.Add(New VESTReadCavityData975.mUndercutData With {
                         .Diameter = d.Circle0Dia, .Depth = d.Circle0Depth, .Height = d.Circle0Angle,
                         .Offset = d.OffsetDistance, .IsBuiltInCavity = d.IsBulitInUC,
@@ -1371,11 +1460,6 @@ Namespace VESTReadCavityData975.Extensions.classes
         Public ReadOnly Property GetAllSlotsAttachedToThisCavityVM As Collection
             Get
                 Return Children("SL")
-            End Get
-        End Property
-        Public ReadOnly Property PopulateAttachedUCs As Collection
-            Get
-                Return Children("UC")
             End Get
         End Property
 

@@ -48,10 +48,14 @@ Namespace VESTReadCavityData975.Extensions.classes
             If v <> "" Then UseStandardDiameter = (v.ToUpperInvariant = "TRUE" OrElse v = "1")
         End Sub
 
-        Public ReadOnly Property Application As SldWorks
+        Public Property Application As SldWorks
             Get
                 Return swApp
             End Get
+            Set(ByVal value As SldWorks)
+                swApp = value
+                If swModel Is Nothing AndAlso swApp IsNot Nothing Then swModel = TryCast(swApp.ActiveDoc, ModelDoc2)
+            End Set
         End Property
 
         Private Function Doc(ByVal d As Object) As ModelDoc2
@@ -111,6 +115,38 @@ Namespace VESTReadCavityData975.Extensions.classes
             If IsNumeric(v) Then Return CInt(v)
             If k = VESTReadCavityData975.PrecisionType.Angle Then Return 1
             Return If(getMDToolsUnitOfMeasurement(app, d) = swLengthUnit_e.swINCHES, 3, 2)
+        End Function
+
+        ''' <summary>Defaults of the two layout flags below when the part stores none.</summary>
+        Public Shared Property DefaultUpdateNetFlag As String = "1"
+        Public Shared Property DefaultIsFullBoreDepth As Boolean = False
+
+        ''' <summary>"1" when net colours are updated after a change: block parameter
+        ''' "UpdateNetFlag" or the default.</summary>
+        Public ReadOnly Property UpdateNetFlag As String
+            Get
+                Dim v As String = BlockParam(Doc(Nothing), "UpdateNetFlag").Trim
+                Return If(v <> "", v, DefaultUpdateNetFlag)
+            End Get
+        End Property
+
+        ''' <summary>Drill depths are measured to the full bore (not to the drill tip): block
+        ''' parameter "IsFullBoreDepth" or the default.</summary>
+        Public ReadOnly Property IsFullBoreDepth As Boolean
+            Get
+                Dim v As String = BlockParam(Doc(Nothing), "IsFullBoreDepth").Trim.ToUpperInvariant
+                If v <> "" Then Return v = "TRUE" OrElse v = "1"
+                Return DefaultIsFullBoreDepth
+            End Get
+        End Property
+
+        ''' <summary>True when the running version (revision "27.1.0": major 27 = 2019) is at least
+        ''' the required major number.</summary>
+        Public Function CompareSolidWorksVersion(ByVal revision As String, ByVal requiredMajor As String) As Boolean
+            Dim have As Integer, need As Integer
+            If Not Integer.TryParse(Str(revision).Split("."c)(0).Trim, have) Then Return False
+            If Not Integer.TryParse(Str(requiredMajor).Split("."c)(0).Trim, need) Then Return False
+            Return have >= need
         End Function
 
         Public Function GetUseStandardDiaInPart(ByVal app As Object, ByVal d As Object) As Boolean
@@ -183,6 +219,17 @@ Namespace VESTReadCavityData975.Extensions.classes
                 If t.StartsWith("UC") OrElse t.StartsWith("OR") OrElse t.StartsWith("SL") Then Continue For
                 If activeOnly AndAlso Not c.IsActiveCavity Then Continue For
                 res.Add(c)
+            Next
+            Return res
+        End Function
+
+        ''' <summary>Orifice plugs of the part (CavityData): CV or port cavities whose Free1 names
+        ''' the cavity they sit in (offset holes are DH, undercuts/O-rings/slots have their own types).</summary>
+        Public Function GetAllOrificeCavityCollection(ByVal app As Object, ByVal d As Object, Optional ByVal unit As Object = -1) As Collection
+            Dim res As New Collection
+            For Each c As CavityData In GetAllCavityDataCollection(app, d, unit)
+                Dim t As String = UCase(c.CavityType).Trim
+                If c.Free1.Trim <> "" AndAlso (t = "CV" OrElse t = "PORT") Then res.Add(c)
             Next
             Return res
         End Function
@@ -342,26 +389,32 @@ Namespace VESTReadCavityData975.Extensions.classes
             Return ok
         End Function
 
-        ''' <summary>Suppresses (False) or unsuppresses (True) a cavity or its whole footprint.</summary>
-        Public Sub SuppressUnSuppressCavityOrFP(ByVal app As Object, ByVal cavity As Object, ByVal unsuppress As Boolean)
+        ''' <summary>Toggles the suppression of a cavity (Feature or CavityData): an active cavity is
+        ''' suppressed, a suppressed one unsuppressed; with wholeFootprint every member of its
+        ''' footprint follows. False when there is nothing to toggle or a toggle failed.</summary>
+        Public Function SuppressUnSuppressCavityOrFP(ByVal app As Object, ByVal cavity As Object, Optional ByVal wholeFootprint As Boolean = False) As Boolean
             Dim m As ModelDoc2 = Doc(Nothing)
-            Dim c As New CavityData(If(app, swApp), cavity, m)
+            Dim c As CavityData = TryCast(cavity, CavityData)
+            If c Is Nothing Then c = New CavityData(If(app, swApp), cavity, m)
+            If m Is Nothing OrElse c.swFeature Is Nothing Then Return False
+            Dim suppress As Boolean = c.IsActiveCavity
             Dim targets As New List(Of Feature)
-            If c.PrepareCavityForRead AndAlso c.IsFootPrint Then
+            If wholeFootprint AndAlso c.PrepareCavityForRead AndAlso c.IsFootPrint Then
                 Dim members As New Collection
                 c.GetAllCavitiesOfFootprint(members)
                 For Each f As Feature In members
                     targets.Add(f)
                 Next
-            ElseIf c.swFeature IsNot Nothing Then
-                targets.Add(c.swFeature)
             End If
+            If targets.Count = 0 Then targets.Add(c.swFeature)
+            Dim ok As Boolean = True
             For Each f As Feature In targets
                 SelectOnly(m, f)
-                If unsuppress Then m.EditUnsuppress2() Else m.EditSuppress2()
+                ok = If(suppress, m.EditSuppress2(), m.EditUnsuppress2()) And ok
             Next
             m.ClearSelection2(True)
-        End Sub
+            Return ok
+        End Function
 
         ''' <summary>Selects (on) or deselects (off) the cavity so it shows highlighted.</summary>
         Public Function HighLightCavity(ByVal app As Object, ByVal cavity As Object, ByVal turnOn As Boolean) As Boolean

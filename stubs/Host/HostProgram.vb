@@ -37,6 +37,8 @@ Class HostWindow
         doc = oDoc
         Text = "Host"
         Size = New Size(420, 520)
+        StartPosition = FormStartPosition.Manual
+        Location = New Point(360, 0)
         Dim menu As New MenuStrip()
         Dim commands As New ToolStripMenuItem("MDTools")
         For Each item In app.MenuItems
@@ -50,6 +52,7 @@ Class HostWindow
         MainMenuStrip = menu
         AddHandler tree.NodeMouseDoubleClick, Sub(s, e) Pick(e.Node.Tag)
         AddHandler Activated, Sub() ShowModel()
+        ShowModel()
     End Sub
 
     ''' <summary>Lists the features, then the faces of the bodies.</summary>
