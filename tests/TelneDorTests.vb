@@ -5,22 +5,6 @@ Imports Xunit
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 Public Class TelneDorTests
-    ''' <summary>A new block part and the face of the block whose normal is the given one.</summary>
-    Friend Shared Function NewPart(ByRef app As SldWorksClass) As ModelDoc2
-        app = New SldWorksClass()
-        Return app.NewBlockPart(0.1, 0.08, 0.06)
-    End Function
-
-    Friend Shared Function FaceWithNormal(ByVal doc As ModelDoc2, ByVal x As Double, ByVal y As Double, ByVal z As Double) As Face2
-        Dim face As Face2 = CType(CType(doc, PartDoc).GetBodies2(0, True)(0), Body2).GetFirstFace()
-        While face IsNot Nothing
-            Dim n As Object = face.Normal
-            If n(0) = x And n(1) = y And n(2) = z Then Return face
-            face = face.GetNextFace()
-        End While
-        Return Nothing
-    End Function
-
     ''' <summary>The host's pick, made while the dialog waits for it.</summary>
     Private Shared Sub PickLater(ByVal frm As Form, ByVal doc As ModelDoc2, ByVal obj As Object)
         frm.BeginInvoke(New MethodInvoker(Sub() CObj(doc).HostSelect(obj, 0.05, 0.04, 0.06)))

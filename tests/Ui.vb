@@ -1,0 +1,56 @@
+Imports System.Reflection
+Imports SolidWorks.Interop.sldworks
+
+''' <summary>What a user does around the code under test: picks in the part and answers message boxes.</summary>
+Friend Module Ui
+    ''' <summary>A new block part, 100 x 80 x 60 mm.</summary>
+    Friend Function NewPart(ByRef app As SldWorksClass) As ModelDoc2
+        app = New SldWorksClass()
+        Return app.NewBlockPart(0.1, 0.08, 0.06)
+    End Function
+
+    ''' <summary>The block face whose normal is the given one.</summary>
+    Friend Function FaceWithNormal(ByVal doc As ModelDoc2, ByVal x As Double, ByVal y As Double, ByVal z As Double) As Face2
+        Dim face As Face2 = CType(CType(doc, PartDoc).GetBodies2(0, True)(0), Body2).GetFirstFace()
+        While face IsNot Nothing
+            Dim n As Object = face.Normal
+            If n(0) = x And n(1) = y And n(2) = z Then Return face
+            face = face.GetNextFace()
+        End While
+        Return Nothing
+    End Function
+
+    ''' <summary>Runs the action once the code under test waits in its message loop.</summary>
+    Friend Sub Later(ByVal action As Action)
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick, Sub()
+                                   timer.Stop()
+                                   timer.Dispose()
+                                   action()
+                               End Sub
+        timer.Start()
+    End Sub
+
+    ''' <summary>Runs the code, closing every message box it shows; returns their texts.</summary>
+    Friend Function Messages(ByVal code As Action) As List(Of String)
+        Dim texts As New List(Of String)
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick, Sub()
+                                   For Each frm As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                       If frm.GetType().Name = "MessageBoxForm" Then
+                                           Dim field As FieldInfo = frm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                                           texts.Add(CStr(field.GetValue(frm)))
+                                           frm.Close()
+                                       End If
+                                   Next
+                               End Sub
+        timer.Start()
+        Try
+            code()
+        Finally
+            timer.Stop()
+            timer.Dispose()
+        End Try
+        Return texts
+    End Function
+End Module
