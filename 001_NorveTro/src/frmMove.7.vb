@@ -77,7 +77,7 @@ Partial Public Class frmMove
                 swTriad.ZAxis = faceNormal
             End If
 
-            Call swManip.DoNotShow(1016)
+            swManip.DoNotShow(1016) = True
 
             swTriad.Cursor = 1
             swManip.Show(oPartDoc)

@@ -565,7 +565,7 @@ Partial Public Class frmSpecifySlotLocation
                 swTriad.ZAxis = swMathUtil.CreateVector(oFaceToInsert.Normal)
             End If
 
-            swManip.DoNotShow(1016)
+            swManip.DoNotShow(1016) = True
             swTriad.Cursor = 1
             swManip.Show(oPartDoc)
         End If

@@ -213,7 +213,7 @@ Namespace SolidWorks.Interop.sldworks
         End Sub
 
         Public Function RevisionNumber() As String Implements SldWorks.RevisionNumber
-            Return "0.0.0"
+            Return "27.0.0"
         End Function
 
         ' Commands run by number are recorded; 3113 (flip a selected plane's normal) acts on the selected planes.
