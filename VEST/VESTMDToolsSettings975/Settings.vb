@@ -24,10 +24,10 @@ Namespace VESTMDToolsSettings975
             End Set
         End Property
 
-        ''' <summary>The shipped data folder: "Data" beside the VEST assembly.</summary>
+        ''' <summary>The shipped data folder: "Data" beside the VEST assembly (where it was loaded from, not a shadow copy).</summary>
         Public Shared ReadOnly Property DefaultLibraryPath As String
             Get
-                Return Path.Combine(Path.GetDirectoryName(GetType(Settings).Assembly.Location), "Data")
+                Return Path.Combine(Path.GetDirectoryName(New Uri(GetType(Settings).Assembly.CodeBase).LocalPath), "Data")
             End Get
         End Property
 
