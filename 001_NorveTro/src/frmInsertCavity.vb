@@ -982,6 +982,7 @@ Partial Public Class frmInsertCavity
         layoutVariable.SetActiveLibraryName(Trim(lstLibraryName.Text), swApp, Nothing)
 
         Call CollectCavDiameterData(lstCavityName.SelectedItem.ToString, lstLibraryName.SelectedItem.ToString)
+        cavityStruct.ComponentID = Trim(txtComponentID.Text)
 
         'Step 1 : Assignment of net name
         If chkISConstruction.Checked Then

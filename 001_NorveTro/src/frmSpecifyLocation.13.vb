@@ -445,7 +445,7 @@ Partial Public Class frmSpecifyLocation
 	''' Face picking only takes it while PrevFaceSelectionActive is False. The function result is
 	''' never set, so it returns 0.
 	''' </summary>
-	Private Function oPartDoc_NewSelectionNotify() As Integer
+	Private Function oPartDoc_NewSelectionNotify() As Integer Handles oPartDoc.NewSelectionNotify
         If chkSlectface.CheckState = CheckState.Checked And PrevFaceSelectionActive = False Then
             chkSlectface_CheckStateChanged()
         ElseIf chkConnectingCavity1.CheckState = CheckState.Checked Then

@@ -475,8 +475,10 @@ Partial Public Class frmSpecifyLocation
 
                     Else
 
-                        ' The result of InsertCavity is not acted on.
-                        If oCavByRevolution.InsertCavity(oCavityStruct, oCavityStructColl, oCavityStruct.CavityName, 0, 0, Nothing) Then
+                        ' From the insert dialog, the dialog inserts and then clears, re-shows or closes itself.
+                        If oInsertCavityFormObj IsNot Nothing Then
+                            oInsertCavityFormObj.InsertSelectedCavity(False)
+                        ElseIf oCavByRevolution.InsertCavity(oCavityStruct, oCavityStructColl, oCavityStruct.CavityName, 0, 0, Nothing) Then
                         End If
 
                     End If

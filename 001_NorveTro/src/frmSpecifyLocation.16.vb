@@ -37,6 +37,10 @@ Partial Public Class frmSpecifyLocation
             If oCutCavityFormObj IsNot Nothing Then
                 oCutCavityFormObj.Close()
             End If
+            ' An insert dialog still hidden (cancelled, or not re-shown for the next cavity) is closed too.
+            If oInsertCavityFormObj IsNot Nothing AndAlso Not oInsertCavityFormObj.Visible Then
+                oInsertCavityFormObj.Close()
+            End If
             Try
                 ' The manipulator is removed before its handler and triad are dropped, so no triad
                 ' stays on screen after the form is gone.

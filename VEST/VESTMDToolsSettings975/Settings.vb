@@ -27,7 +27,8 @@ Namespace VESTMDToolsSettings975
         ''' <summary>The shipped data folder: "Data" beside the VEST assembly.</summary>
         Public Shared ReadOnly Property DefaultLibraryPath As String
             Get
-                Return Path.Combine(Path.GetDirectoryName(GetType(Settings).Assembly.Location), "Data")
+                ' CodeBase is where the assembly was loaded from, also when it runs from a shadow copy.
+                Return Path.Combine(Path.GetDirectoryName(New Uri(GetType(Settings).Assembly.CodeBase).LocalPath), "Data")
             End Get
         End Property
 

@@ -1,0 +1,75 @@
+Imports SolidWorks.Interop.sldworks
+Imports SolidWorks.Interop.swconst
+Imports VESTReadCavityData975.Extensions.classes
+Imports NorveTro
+Imports Xunit
+
+Public Class InsertTests
+    ''' <summary>A user's insert: the dialog's library, cavity, ID and nets, OK, the face pick, then the location dialog's OK.
+    ''' Returns the texts of the message boxes shown.</summary>
+    Friend Shared Function InsertCavity(app As SldWorksClass, doc As ModelDoc2, unit As swLengthUnit_e, libName As String, cavName As String, id As String,
+                                        face As Face2, x As Double, y As Double, z As Double, ParamArray nets() As String) As List(Of String)
+        Dim frm As New frmInsertCavity(app, doc, unit)
+        Dim shown As List(Of String) = Messages(Sub() frm.ShowForm())
+        frm.lstLibraryName.SelectedItem = libName
+        frm.lstCavityName.SelectedItem = cavName
+        frm.txtComponentID.Text = id
+        For i As Integer = 0 To nets.Length - 1
+            frm.Controls.Find("_txtNetName_" & i, True)(0).Text = nets(i)
+        Next
+        shown.AddRange(Messages(Sub() frm.cmdOK.PerformClick()))
+        Dim loc As frmSpecifyLocation = Application.OpenForms.OfType(Of frmSpecifyLocation)().FirstOrDefault()
+        If loc Is Nothing Then
+            frm.Close()
+            Return shown
+        End If
+        shown.AddRange(Messages(Sub() CObj(doc).HostSelect(face, x, y, z)))
+        shown.AddRange(Messages(Sub() loc.cmdOK.PerformClick()))
+        Return shown
+    End Function
+
+    Private Shared Sub AssertHoleAt(feat As Object, x As Double, y As Double, z As Double, nx As Double, ny As Double, nz As Double)
+        Dim hole As AdvancedHoleFeatureClass = CType(feat, AdvancedHoleFeatureClass)
+        Assert.Equal({x, y, z}, hole.Position.Select(Function(v) Math.Round(v, 4)))
+        Assert.Equal({-nx, -ny, -nz}, hole.Direction.Select(Function(v) Math.Round(v, 6) + 0.0))
+    End Sub
+
+    <Fact>
+    Public Sub InsertTwoLibraryCavitiesOnTwoFacesMmAndInch()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = NewPart(app)
+        Assert.Empty(InsertCavity(app, doc, swLengthUnit_e.swMM, "Cartridge Valves (Metric)", "CV 2-Way M20x1.5", "V1", FaceWithNormal(doc, 0, 0, 1), 0.03, -0.02, 0))
+        Assert.Empty(InsertCavity(app, doc, swLengthUnit_e.swInches, "Drill Holes", "DH 5/16", "D1", FaceWithNormal(doc, 1, 0, 0), 0.1, -0.0254, -0.0508))
+
+        ' The valve: steps 0 (32 x 1) and 1 (20 x 15 mm) open the hole; all elements end at the drill depth, 35 mm.
+        Dim cv As Object = CObj(doc).FindFeature("V1-CV")
+        AssertHoleAt(cv, 0.03, -0.02, 0, 0, 0, 1)
+        Dim els As List(Of AdvancedHoleElementDataClass) = CType(cv, AdvancedHoleFeatureClass).Elements
+        Assert.Equal({0.032, 0.02}, els.Take(2).Select(Function(e) e.Diameter))
+        Assert.Equal({0.001, 0.015}, els.Take(2).Select(Function(e) Math.Round(e.BlindDepth, 6)))
+        Assert.Equal(0.012, els.Last().Diameter, 6)
+        Assert.Equal(0.035, els.Sum(Function(e) e.BlindDepth), 6)
+        Dim cvData As New CavityData(app, cv, doc, swLengthUnit_e.swMM)
+        Assert.True(cvData.PrepareCavityForRead)
+        Assert.Equal("V1", cvData.ComponentID)
+        Assert.Equal({"32", "1", "20", "15", "17", "25", "12", "35"}, {cvData.GetCircleDia(0), cvData.GetCircleDepth(0), cvData.GetCircleDia(1), cvData.GetCircleDepth(1),
+                                                                      cvData.GetCircleDia(2), cvData.GetCircleDepth(2), cvData.GetCircleDia(12), cvData.GetCircleDepth(12)})
+        Assert.Equal({"12", "36", "10", "20"}, {cvData.GetPortDiameter(1), cvData.GetPortDepth(1), cvData.GetPortDiameter(2), cvData.GetPortDepth(2)})
+
+        ' The drill hole, in inch: one straight element 5/16 in wide, as deep as the (rounded) step read back.
+        Dim dh As Object = CObj(doc).FindFeature("D1-DH")
+        AssertHoleAt(dh, 0.1, -0.0254, -0.0508, 1, 0, 0)
+        Dim dhData As New CavityData(app, dh, doc, swLengthUnit_e.swInches)
+        Assert.True(dhData.PrepareCavityForRead)
+        Assert.Equal("D1", dhData.ComponentID)
+        Assert.Equal(0.3125, CDbl(dhData.GetCircleDia(0)))
+        Assert.Equal(1.1811, CDbl(dhData.GetCircleDepth(0)), 2)
+        Dim el As AdvancedHoleElementDataClass = CType(dh, AdvancedHoleFeatureClass).Elements.Single()
+        Assert.Equal(0.3125 * 0.0254, el.Diameter, 9)
+        Assert.Equal(CDbl(dhData.GetCircleDepth(0)) * 0.0254, el.BlindDepth, 9)
+
+        ' Both dialogs closed once done, so the command can start again.
+        Assert.Empty(Application.OpenForms.OfType(Of frmInsertCavity)())
+        Assert.Empty(Application.OpenForms.OfType(Of frmSpecifyLocation)())
+    End Sub
+End Class
