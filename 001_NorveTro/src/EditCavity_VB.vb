@@ -59,6 +59,7 @@ Partial Public Class EditCavity
 			' Check that the current document is a part document.
 			If oDocument.GetType() = swDocumentTypes_e.swDocPART Then
 				objResManager = New ResManager
+				resManager = objResManager
 				swApp = Value
 				model = oDocument
 				FaccessCode = strAccessCode

@@ -917,6 +917,7 @@ Partial Public Class frmInsertCavity
             FaceSelectDlg.showForm(Nothing)
             FaceSelectDlg.SelectFace("InsertfromSchematic")
             FaceSelectDlg = Nothing
+            success = True
         End If
 
     End Sub
@@ -991,12 +992,12 @@ Partial Public Class frmInsertCavity
             cavityStruct.Free6 = "0"
         End If
         Try
-            If UCaseN(cavityStruct.CavityType.Trim) = "PORT" Then
+            If UCaseN(cavityStruct.CavityType.Trim) = "PORT" Or UCaseN(cavityStruct.CavityType.Trim) = "DH" Then
                 cavityStruct.SetPortNetName(1, txtNetName(0).Text)
             Else
                 ' Only the first port whose diameter evaluates to 0 receives a net name, taken
-                ' from the field at the same position. A PORT cavity always uses field 0 for port
-                ' 1.
+                ' from the field at the same position. A PORT or DH cavity always uses field 0 for
+                ' port 1.
                 For cvIndex As Integer = 1 To cavityStruct.NumberofPorts
                     If MOrificePlug.evaluateCircleDia(cavityStruct.GetPortDiameter(cvIndex)) = 0.0 Then cavityStruct.SetPortNetName(cvIndex, txtNetName(cvIndex - 1).Text) : Exit For
                 Next
@@ -1142,6 +1143,8 @@ Partial Public Class frmInsertCavity
                 oFaceToInsert = Nothing
                 oPointToInsert = Nothing
                 Call CObj(partDoc).ClearSelection2(True)
+                ' CollectCavDiameterData closed the library; the next OK and cavity pick need it open.
+                If cavityLibrary Is Nothing Then cavityLibrary = New VESTDatabaseutility975.CavityLibrary(mdlInsertCavity.UnqualifyPath(layoutVariable.LibraryPath), IIf(lengthUnit = swLengthUnit_e.swINCHES, "INCH", "MM").ToString)
                 Me.Visible = True
                 If chkISConstruction.CheckState = CheckState.Checked Then
                     chkISConstruction.CheckState = CheckState.Unchecked
