@@ -93,6 +93,7 @@ Partial Public Class CavityByRevolution
                 Return
             End If
             Dim dOrificeFeature As Feature = CObj(partDoc).FeatureByName(strComponentFootprintID & "-" & oCCavity.PortApplicationName)
+            AngleHoleFeature = dOrificeFeature
             Dim ColorCavity As New VESTColorCavity975.Coloring(swApp, partDoc, LengthUnit)
             ColorCavity.ColorCavityWithCavityObject(dOrificeFeature, "", Nothing, Nothing, True)
             ColorCavity = Nothing

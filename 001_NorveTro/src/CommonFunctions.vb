@@ -101,7 +101,7 @@ Partial Public Module CommonFunctions
                 Or UCaseN(swView.Name) = UCaseN("D") Or UCaseN(swView.Name) = UCaseN("E") Or UCaseN(swView.Name) = UCaseN("F") Then
                 Dim strViewName As String
                 strViewName = GetMDToolsViewName1(SWAppObj, swView)
-                If strViewName Is String.Empty Then Continue Do
+                If strViewName Is String.Empty Then swView = swView.GetNextView() : Continue Do
                 ' Errors are swallowed view by view, so one failing view does not stop the scan of
                 ' the rest.
                 Try
