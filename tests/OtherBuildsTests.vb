@@ -70,6 +70,42 @@ Public Class OtherBuildsTests
         Assert.Equal(res.GetString("AngularConnection"), Part(doc).UndoRecords.Last())
     End Sub
 
+    ''' <summary>A plain drill (8 x 30 mm, 59 deg) as the engine's insert takes it, at (x, y) on the top face.</summary>
+    Private Shared Function Drill(app As SldWorksClass, doc As ModelDoc2, id As String, x As Double, y As Double, prepare As Action(Of VESTCavityStructure975.CCavityStructure)) As List(Of String)
+        Dim st As New VESTCavityStructure975.CCavityStructure()
+        st.Circle0Dia = "8" : st.Circle0Depth = "30" : st.Circle0Angle = "59"
+        st.CavityType = "DH" : st.PortApplicationName = "DH" : st.ComponentID = id : st.CavityID = id
+        prepare(st)
+        Dim members As New VESTCavityStructure975.CCavityStructs()
+        If st.IsFootPrint Then members.Add(st)
+        mdlInsertCavity.oFaceToInsert = FaceWithNormal(doc, 0, 0, 1)
+        mdlInsertCavity.oPointToInsert = CType(app.GetMathUtility(), MathUtility).CreatePoint(New Double() {x, y, 0})
+        Return Messages(Sub() Call New CavityByRevolution(app, doc, swLengthUnit_e.swMM).InsertCavity(st, members, id, 0, 0))
+    End Function
+
+    <Fact>
+    Public Sub InclinedFootprintCavityIsRevolvedOnAPlaneAtNinetyMinusBeta()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = NewPart(app)
+        Assert.Empty(Drill(app, doc, "B1", 0.05, -0.04, Sub(st)
+                                                            st.FootPrintID = "B1" : st.IsFootPrint = True : st.IsDimensionedFromThisCav = True : st.AngleBeta = 30
+                                                        End Sub))
+        AssertDrill(doc, "B1-DH", 0.004, 0.03, 30)
+    End Sub
+
+    <Fact>
+    Public Sub SunCavityFaceSketchPointLiesInItsSketch()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = NewPart(app)
+        Assert.Empty(Drill(app, doc, "S1", 0.02, -0.03, Sub(st)
+                                                            st.IsSunCavity = True : st.LSCircleNumber = 0 : st.LSDepth = "5"
+                                                        End Sub))
+        Dim top = FaceWithNormal(doc, 0, 0, 1)
+        Dim faceSketch = Part(doc).AllFeatures().OfType(Of SketchFeatureClass)().Last(Function(sk) sk.Reference Is top)
+        Dim p = faceSketch.Points.Single()
+        Assert.Equal({0.02, -0.03, 0.0}, {Math.Round(p.X, 6), Math.Round(p.Y, 6), Math.Round(p.Z, 6) + 0.0})
+    End Sub
+
     ''' <summary>A drawing view looking along the given model direction (its screen x and y axes given in model space).</summary>
     Private Shared Function View(drw As DrawingDocClass, name As String, x As Double(), y As Double()) As ViewClass
         Dim z = {x(1) * y(2) - x(2) * y(1), x(2) * y(0) - x(0) * y(2), x(0) * y(1) - x(1) * y(0)}

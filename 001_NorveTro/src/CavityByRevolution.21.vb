@@ -334,7 +334,7 @@ Partial Public Class CavityByRevolution
                         swSketch = PartDoc.GetActiveSketch2()
                         Transform = swSketch.ModelToSketchTransform
 
-                        currPoint = PartDoc.CreatePoint2(Point1.X, Point1.Y, Point1.Y)
+                        currPoint = PartDoc.CreatePoint2(Point1.X, Point1.Y, Point1.Z)
                         PartDoc.InsertSketch2(True)
 
                         swSketchRelMan = swSketch.RelationManager
@@ -831,7 +831,7 @@ Partial Public Class CavityByRevolution
                             swSketch = PartDoc.GetActiveSketch2()
                             Transform = swSketch.ModelToSketchTransform
 
-                            currPoint = PartDoc.CreatePoint2(Point1.X, Point1.Y, Point1.Y)
+                            currPoint = PartDoc.CreatePoint2(Point1.X, Point1.Y, Point1.Z)
                             PartDoc.InsertSketch2(True)
 
                             swSketchRelMan = swSketch.RelationManager

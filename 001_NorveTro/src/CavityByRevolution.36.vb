@@ -414,10 +414,9 @@ Partial Public Class CavityByRevolution
       End If
       Return False
     Else
-      ' AngleBeta is in radians and replaces the 90° default. Example: 0.5236 (30°) gives a plane
-      ' angle of 1.0472 (60°).
+      ' AngleBeta is in degrees and replaces the 90° default. Example: 30 gives a plane angle of 60.
       If cavityStructure.AngleBeta <> 0 Then
-        AngBetaDimension.Value = (Math.PI / 2) - cavityStructure.AngleBeta
+        AngBetaDimension.Value = 90 - cavityStructure.AngleBeta
       End If
       Dim Att As Attribute
       Dim attdef As AttributeDef
