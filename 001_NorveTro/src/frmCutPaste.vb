@@ -537,7 +537,7 @@ Public Class frmCutPaste
     ''' <summary>
     ''' Forwards picks only while the select button is checked.
     ''' </summary>
-    Private Function oPartDoc_NewSelectionNotify() As Integer
+    Private Function oPartDoc_NewSelectionNotify() As Integer Handles oPartDoc.NewSelectionNotify
         If cmdSelectCavity.Checked Then
             Call cmdSelectCavity_CheckedChanged()
         End If

@@ -53,13 +53,13 @@ Partial Public Class frmSpecifySlotLocation
                                         ByRef oFPCollection As CCavityStructs, _
                                         Optional ByVal oCpyFormObj As frmCopyCavity = Nothing, _
                                         Optional ByVal oCtFormObj As frmCutPaste = Nothing, _
-                                        Optional ByVal oInsertFormObj As Object = Nothing) As frmSpecifyLocation
+                                        Optional ByVal oInsertFormObj As Object = Nothing) As frmSpecifySlotLocation
 
         ' Only one dialog may exist at a time. While an instance is held, this returns Nothing, so
         ' callers must treat Nothing as "dialog already open".
         If myInstance Is Nothing Then
             resManager = New VestLocalization.ResManager()
-            myInstance = New frmSpecifyLocation(Value, oDocument, nLengthUnit, oCavStrct, oFPCollection, oCpyFormObj, oCtFormObj, oInsertFormObj)
+            myInstance = New frmSpecifySlotLocation(Value, oDocument, nLengthUnit, oCavStrct, oFPCollection, oCpyFormObj, oCtFormObj, oInsertFormObj)
             Return myInstance
         End If
 

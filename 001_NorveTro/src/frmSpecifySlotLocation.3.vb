@@ -9,7 +9,7 @@ Partial Public Class frmSpecifySlotLocation
 
     ' For accessing the properties and methods of the Manipulator object
 
-    Private Sub chkConnectSlotTo_CheckedChanged() Handles chkConnectSlotTo.CheckedChanged
+    Private Sub chkConnectSlotTo_CheckedChanged()
         If chkConnectSlotTo.CheckState = Windows.Forms.CheckState.Checked Then
             If chkSlectface.Checked = True Then chkSlectface.Checked = False
             oConnectingCavity = Nothing
@@ -246,7 +246,7 @@ Partial Public Class frmSpecifySlotLocation
     ''' Routes each SOLIDWORKS selection to whichever pick mode is checked; face selection takes
     ''' precedence. The function returns the default 0.
     ''' </summary>
-    Private Function oPartDoc_NewSelectionNotify() As Integer
+    Private Function oPartDoc_NewSelectionNotify() As Integer Handles oPartDoc.NewSelectionNotify
 
         If chkSlectface.CheckState = Windows.Forms.CheckState.Checked Then
             chkSlectface_CheckStateChanged()

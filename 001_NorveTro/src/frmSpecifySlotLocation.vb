@@ -229,7 +229,7 @@ Partial Public Class frmSpecifySlotLocation
 
 
 
-    Private Shared myInstance As frmSpecifyLocation
+    Private Shared myInstance As frmSpecifySlotLocation
 
     'drag handler
     Private WithEvents swDragHdlr As swManipulatorHandler
