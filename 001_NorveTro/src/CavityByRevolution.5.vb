@@ -668,6 +668,8 @@ Partial Public Class CavityByRevolution
                 ' Attribute name format, e.g. component "C12" with application "P1" gives
                 ' "AttC12-P1".
                 Attname = "Att" + strComponentFootprintID + "-" + oCavityStruct.PortApplicationName
+                ' The copy carries its own component ID into the attributes written at creation.
+                oCavityStruct.ComponentID = strComponentFootprintID
 
                 Dim BCavCreate As Boolean = False
 
@@ -991,6 +993,8 @@ Partial Public Class CavityByRevolution
                 CreateAxisPlanes()
 
                 Attname = "Att" + strComponentFootprintID + "-" + oCavityStruct.PortApplicationName
+                ' The copy carries its own component ID into the attributes written at creation.
+                oCavityStruct.ComponentID = strComponentFootprintID
 
                 Dim BCavCreate As Boolean = False
                 Dim bConicalAngleCavExist As Boolean = False
