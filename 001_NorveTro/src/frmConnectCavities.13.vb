@@ -403,7 +403,7 @@ Partial Friend Class frmConnectCavities
     ''' Only the first checked box in this order is handled; the CheckedChanged handlers normally
     ''' leave at most one checked. The function returns 0.
     ''' </summary>
-    Private Function oPartDoc_NewSelectionNotify() As Integer
+    Private Function oPartDoc_NewSelectionNotify() As Integer Handles oPartDoc.NewSelectionNotify
         If chkSlectCavity.CheckState = System.Windows.Forms.CheckState.Checked Then
             chkSlectCavity_CheckStateChanged()
         ElseIf chkConnectingCavity1.CheckState = System.Windows.Forms.CheckState.Checked Then

@@ -73,7 +73,7 @@ Namespace VESTCavityGraphics975
             Dim p As MathPoint = Nothing, ax As MathVector = Nothing
             If Not c.CavityCenterModelCord(p) OrElse Not c.CavityAxis(ax) Then Exit Sub
             Dim n As Double() = Vec(ax)
-            mSolids.AddRange(StepSolids(c, Vec(p), {-n(0), -n(1), -n(2)}, mUnit))
+            mSolids.AddRange(StepSolids(c, Vec(p), n, mUnit))
         End Sub
 
         ''' <summary>

@@ -54,7 +54,7 @@ Namespace VESTColorCavity975
             Dim box As Object = face.GetBox
             Dim m As Double() = {(box(0) + box(3)) / 2, (box(1) + box(4)) / 2, (box(2) + box(5)) / 2}
             Dim c As Double() = Vec(p), n As Double() = Vec(ax)
-            Dim depth As Double = -((m(0) - c(0)) * n(0) + (m(1) - c(1)) * n(1) + (m(2) - c(2)) * n(2))
+            Dim depth As Double = (m(0) - c(0)) * n(0) + (m(1) - c(1)) * n(1) + (m(2) - c(2)) * n(2)
             Dim u As New Utility, k As Double = Utility.UnitFactor(mUnit)
             For i As Short = 1 To cavity.NumberOfPorts
                 Dim pd As Double = u.EvaluateCircleDia(cavity.GetPortDepth(i)) * k, r As Double = u.EvaluateCircleDia(cavity.GetPortDiameter(i)) * k / 2

@@ -1241,11 +1241,12 @@ Namespace VESTReadCavityData975.Extensions.classes
             End Try
         End Function
 
-        ''' <summary>Unit axis of the cavity pointing out of the block (the face normal).</summary>
+        ''' <summary>Unit axis of the cavity pointing into the block (the drilling direction): the
+        ''' callers take centre + depth * axis as the point at that depth.</summary>
         Public Function CavityAxis(ByRef oAxis As MathVector) As Boolean
             Dim n As Double() = AxisArray()
             If n Is Nothing Then Return False
-            oAxis = MathUtil.CreateVector(n)
+            oAxis = MathUtil.CreateVector(New Double() {-n(0), -n(1), -n(2)})
             Return True
         End Function
 
@@ -1364,7 +1365,8 @@ Namespace VESTReadCavityData975.Extensions.classes
             If Not GetFootPrintParentCavity(parent) Then parent = mFeature
             Dim pd As New CavityData(swApp, parent, swModel, mUnit)
             If Not pd.CavityCenterModelCord(pc) OrElse Not pd.CavityAxis(ax) Then Exit Sub
-            Dim rot As MathTransform = MathUtil.CreateTransformRotateAxis(pc, ax, delta)
+            ' The angle turns about the face normal, the opposite of the axis.
+            Dim rot As MathTransform = MathUtil.CreateTransformRotateAxis(pc, ax, -delta)
             Dim members As New Collection
             GetAllCavitiesOfFootprint(members)
             For Each f As Feature In members
