@@ -592,7 +592,7 @@ ExitSub:
             Else
                 ' On the same face, a shift that rounds to zero at six decimals means the pair is
                 ' already aligned on one axis. Yes stacks the target at the reference center; No
-                ' abandons the preview for this target and every later one.
+                ' abandons the preview for this target and every later one, and turns OK off.
                 If ocavityData.FaceLocation = oCavDataWith.FaceLocation And (Math.Round(nRet, 6) = 0 Or Math.Round(mRet, 6) = 0) Then
 
                     Dim str(8) As String
@@ -608,6 +608,7 @@ ExitSub:
                     If MsgBox(String.Concat(str), MsgBoxStyle.YesNo, "MDTools") = MsgBoxResult.Yes Then
                         oNewCavityCenter = vPoint2
                     Else
+                        cmdOK.Enabled = False
                         Exit Sub
                     End If
 
@@ -863,6 +864,10 @@ ExitSub:
                         ElseIf vPnt1.SetCoords(vPnt1.X + vPoint.ArrayData(0), vPnt1.Y + vPoint.ArrayData(1), vPnt1.Z + vPoint.ArrayData(2)) Then ' Move the point
                         Else
                             MsgBox(resManager.GetString("ErrorOccuredInMovingThePointForCavity") & oCavityData.ComponentID & resManager.GetString("AS4"), MsgBoxStyle.Critical, "MDTools")
+                            partDoc.FeatureManager.EnableFeatureTree = True
+                            partDoc.FeatureManager.EnableFeatureTreeWindow = True
+                            partDoc.ActiveView.EnableGraphicsUpdate = True
+                            partDoc.Extension.FinishRecordingUndoObject(resManager.GetString("AlignCavities"))
                             Exit Sub
                         End If
                     End If

@@ -276,11 +276,17 @@ Partial Friend Class frmConnectCavities
         If oCavDataConnCavity.IsFootPrint = True Then
             If Not oCavDataConnCavity.MoveFootprintUsingChildCavity(oNewCavityCenterPt, oCavDataConnCavity.IsSunCavity) Then
                 MsgBox(resManager.GetString("ErrorOccuredInMovingThePoint"), vbCritical, "MDTools")
+                partDoc.FeatureManager.EnableFeatureTree = True
+                partDoc.FeatureManager.EnableFeatureTreeWindow = True
+                partDoc.ActiveView.EnableGraphicsUpdate = True
                 Return
             End If
         Else
             If Not oCavDataConnCavity.MoveCavity(oNewCavityCenterPt, oCavDataConnCavity.IsSunCavity) Then
                 MsgBox(resManager.GetString("ErrorOccuredInMovingThePoint"), vbCritical, "MDTools")
+                partDoc.FeatureManager.EnableFeatureTree = True
+                partDoc.FeatureManager.EnableFeatureTreeWindow = True
+                partDoc.ActiveView.EnableGraphicsUpdate = True
                 Return
             End If
         End If
@@ -395,7 +401,8 @@ Partial Friend Class frmConnectCavities
         End If
 
         Try
-            If ValidateSelection(False) = True Then
+            ' Cavity 2 alone, with its port, is written back as well.
+            If ValidateSelection(False) = True Or (ConnectingCavity1 Is Nothing And Not CD_Cav2 Is Nothing) Then
                 Try
                     ' The rank is computed again, now that port net names and flows are
                     ' written.

@@ -67,7 +67,8 @@ Partial Friend Class frmConnectCavities
     Private Sub ComboConnectingCavity2Port_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ComboConnectingCavity2Port.SelectedIndexChanged
         ' The second port clears only QD and leaves IsFirstTime unchanged.
         UpdateForConnectingCavity(False, True)
-        UpdateManipulatorPosition(False)
+        ' Only a pick of cavity 1 creates the triad, so with cavity 2 alone it is created here.
+        UpdateManipulatorPosition(swManip Is Nothing)
         optQD.Checked = False
     End Sub
 
