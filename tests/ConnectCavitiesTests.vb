@@ -111,8 +111,13 @@ Public Class ConnectCavitiesTests
         Dim doc As ModelDoc2 = NewPart(app)
         Dim v2 As Feature = Insert(app, doc, swLengthUnit_e.swMM, "Drill Holes", "DH 8", "V2", FaceWithNormal(doc, -1, 0, 0), 0, -0.06, -0.021)
         Dim h1 As Feature = Insert(app, doc, swLengthUnit_e.swMM, "Drill Holes", "DH 8", "H1", FaceWithNormal(doc, 0, 1, 0), 0.025, 0, -0.03)
-        Dim shown As New List(Of String)
-        Dim frm As frmConnectCavities = Open(app, doc, swLengthUnit_e.swMM, h1, shown)
+        ' Handed over as the command does with a cavity chosen beforehand.
+        Dim frm As frmConnectCavities = frmConnectCavities.GetInstance(app, doc, swLengthUnit_e.swMM)
+        Dim shown As List(Of String) = Messages(Sub()
+                                                    frm.showForm()
+                                                    frm.ConnectingCavity = h1
+                                                    frm.ProcessSelectedCavity()
+                                                End Sub)
         frm.chkConnectingCavity2.Checked = True
         Pick(doc, v2, shown)
         Assert.Equal("1", frm.ComboConnectingCavity2Port.Text)
