@@ -181,7 +181,7 @@ Public Class frmSelectMultipleCavities
     ''' added. Faces, body features and sketches are handled, and nothing happens while chkCavity is
     ''' unchecked.
     ''' </summary>
-    Private Function oPartDoc_NewSelectionNotify() As Integer
+    Private Function oPartDoc_NewSelectionNotify() As Integer Handles partDoc.NewSelectionNotify
 
         If chkCavity.CheckState = System.Windows.Forms.CheckState.Checked Then
             Dim VertexName(1) As Integer

@@ -598,7 +598,7 @@ ErrHandler:
     ''' Selection event. Picks are processed only while the Cavities button is pressed. The return
     ''' value is left at 0.
     ''' </summary>
-    Private Function oPartDoc_NewSelectionNotify() As Integer
+    Private Function oPartDoc_NewSelectionNotify() As Integer Handles oPartDoc.NewSelectionNotify
         If cmdCavity.Checked Then
             Call cmdCavity_CheckStateChanged()
         End If

@@ -127,6 +127,7 @@ Friend Class clsSelectCavity
 
                 oFrmSelectCavity = Nothing
             Case 3
+                frmSelectMultipleCavities.SetResourceManager(oResManager)
                 oFrmSelectMultipleCavities = New frmSelectMultipleCavities(oApp, Model, LengthUnit)
                 oFrmSelectMultipleCavities.SelectCavity("Delete Cavity", oApp)
                 oFrmSelectMultipleCavities.showForm()
@@ -216,6 +217,7 @@ Friend Class clsSelectCavity
                 End If
                 oFrmSelectCavity = Nothing
             Case 5
+                frmSelectMultipleCavities.SetResourceManager(oResManager)
                 oFrmSelectMultipleCavities = New frmSelectMultipleCavities(oApp, Model, LengthUnit)
                 oFrmSelectMultipleCavities.SelectCavity("Suppress/Un-Suppress Cavity", oApp)
                 oFrmSelectMultipleCavities.showForm()

@@ -241,6 +241,8 @@ Namespace SolidWorks.Interop.sldworks
         Public ReadOnly StatusBar As New StatusBarPaneClass()
 
         Public Function GetHWnd() As Integer
+            ' The main window is a real window: without a host one, a hidden one stands for it, so forms it owns can show.
+            If Handle = IntPtr.Zero Then Handle = New System.Windows.Forms.Form().Handle
             Return Handle.ToInt32()
         End Function
 
