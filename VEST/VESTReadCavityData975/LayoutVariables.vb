@@ -416,13 +416,22 @@ Namespace VESTReadCavityData975.Extensions.classes
             Return ok
         End Function
 
-        ''' <summary>Selects (on) or deselects (off) the cavity so it shows highlighted.</summary>
+        ''' <summary>Shows (on) every edge of the cavity's faces in the highlight colour (user
+        ''' preference 104), or turns that display off, as the callers' RemoveHighLight does.</summary>
         Public Function HighLightCavity(ByVal app As Object, ByVal cavity As Object, ByVal turnOn As Boolean) As Boolean
             Dim f As Feature = TryCast(cavity, Feature)
             If f Is Nothing AndAlso TypeOf cavity Is CavityData Then f = CType(cavity, CavityData).swFeature
             If f Is Nothing Then Return False
-            If turnOn Then Return f.Select2(True, 0)
-            f.DeSelect()
+            Dim a As SldWorks = If(TryCast(app, SldWorks), swApp)
+            Dim color As Integer = If(a Is Nothing, 0, a.GetUserPreferenceIntegerValue(104))
+            Dim faces As Object = f.GetFaces
+            If faces Is Nothing Then Return False
+            For Each fc As Face2 In faces
+                If fc.GetEdges Is Nothing Then Continue For
+                For Each e As Edge In fc.GetEdges
+                    If turnOn Then e.Display(1, (color And &HFF) / 255, ((color >> 8) And &HFF) / 255, ((color >> 16) And &HFF) / 255, True) Else e.Display(0, 0, 0, 0, False)
+                Next
+            Next
             Return True
         End Function
 

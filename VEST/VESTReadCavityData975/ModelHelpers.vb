@@ -90,7 +90,7 @@ Namespace VESTReadCavityData975.Extensions.classes
         End Function
 
         ''' <summary>All Attribute sub-features of a feature, then an attribute feature named
-        ''' "Att" + feature name, as the insert code names them.</summary>
+        ''' "Att" + feature name, as the insert code names them, then any attached to it.</summary>
         Friend Function AttributesOf(ByVal feat As Feature, ByVal doc As ModelDoc2) As List(Of Attribute)
             Dim res As New List(Of Attribute)
             If feat Is Nothing Then Return res
@@ -115,6 +115,15 @@ Namespace VESTReadCavityData975.Extensions.classes
                     End If
                 Catch ex As Exception
                 End Try
+            End If
+            ' Else an attribute feature of another name attached to this feature (a footprint
+            ' member's is named after the footprint's first member).
+            If res.Count = 0 AndAlso doc IsNot Nothing Then
+                For Each af As Feature In AllFeatures(doc)
+                    If Not String.Equals(Str(af.GetTypeName2), "Attribute", StringComparison.OrdinalIgnoreCase) Then Continue For
+                    Dim a As Attribute = TryCast(af.GetSpecificFeature2, Attribute)
+                    If a IsNot Nothing AndAlso a.GetEntity2 Is feat Then res.Add(a)
+                Next
             End If
             Return res
         End Function

@@ -88,6 +88,13 @@ Namespace SolidWorks.Interop.sldworks
                 Next
             Next
             f.BoxMin = lo : f.BoxMax = hi
+            ' Its rims: a circular edge at each end that has a radius.
+            For Each pair In {Tuple.Create(depthStart, startRadius), Tuple.Create(depthEnd, endRadius)}
+                If pair.Item2 <= 0 Then Continue For
+                Dim c = Enumerable.Range(0, 3).Select(Function(i) axisPoint(i) + f.AxisDirection(i) * pair.Item1).ToArray()
+                Dim rim As New EdgeClass With {.IsCircle = True, .Center = c, .Axis = f.AxisDirection, .Radius = pair.Item2}
+                rim.Faces.Add(f) : f.Edges.Add(rim)
+            Next
             Return f
         End Function
 
