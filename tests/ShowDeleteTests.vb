@@ -132,7 +132,7 @@ Public Class ShowDeleteTests
     End Sub
 
     <Fact>
-    Public Sub ShowIDOnAPartWithoutCavitiesAddsNothing()
+    Public Sub OnAPartWithoutCavitiesShowIDAddsNoNoteAndLocateListsNothing()
         Dim app As SldWorksClass = Nothing
         Dim doc As ModelDoc2 = NewPart(app)
         CloseAll()
@@ -141,6 +141,12 @@ Public Class ShowDeleteTests
         Assert.Empty(Messages(Sub() frm.butShow.PerformClick()))
         Assert.Empty(CObj(doc).Notes)
         frm.Close()
+        frmLocateCavity.SetResourceManager(Res)
+        Dim locate As frmLocateCavity = frmLocateCavity.GetInstance(app, doc)
+        locate.showForm()
+        Assert.Equal(0, locate.GridCavName.Rows.Count)
+        Assert.False(locate.GridCavName.Enabled)
+        locate.Close()
     End Sub
 
     <Fact>
@@ -160,6 +166,28 @@ Public Class ShowDeleteTests
         frm.cmdClear.PerformClick()
         Assert.False(Highlighted(doc, "V1-CV"))
         frm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub HideCavityCentresBlanksEachCavitysCentreSketchAndShowBringsThemBack()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = ThreeCavities(app)
+        Dim sketches As New List(Of SketchFeatureClass)
+        For Each c As CavityData In New LayoutVariables(app, doc).GetAllCavityDataCollection(app, doc)
+            Dim sk As Sketch = Nothing
+            Assert.True(c.GetCavitySelectionSketch(sk))
+            sketches.Add(sk)
+        Next
+        For Each show As Boolean In {False, True}
+            CloseAll()
+            Dim frm As frmHideUnHideCavitiesCenter = frmHideUnHideCavitiesCenter.GetInstance(app, doc, swLengthUnit_e.swMM)
+            frm.Show()
+            frm.optHide.Checked = Not show
+            frm.optShow.Checked = show
+            Assert.Empty(Messages(Sub() frm.cmdOK.PerformClick()))
+            Assert.Equal(3, sketches.Distinct().Count())
+            Assert.All(sketches, Sub(sk) Assert.Equal(Not show, sk.Blanked))
+        Next
     End Sub
 
     ''' <summary>Every edge of the feature's faces shown in the highlight colour.</summary>
