@@ -193,7 +193,7 @@ Public Class StretchStepFunctions
                         .Index = cnt
                         .StartDepth = DepthOfFirstStep + EvaluateToDouble(oCavity.GetPortDepth(cnt)) - EvaluateToDouble(oCavity.GetPortDia(cnt)) / 2
                         .StartStepIndex = StepAtDepth(oCavity, .StartDepth, True)
-                        If cnt = oCavity.NumberOfPorts Then
+                        If cnt = CavityDataToStretch.NumberOfPorts Then
                             .isBottomPort = True
                             .EndStepIndex = LastStepofCavity(oCavity)
                         Else

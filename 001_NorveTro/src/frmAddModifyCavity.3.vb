@@ -37,16 +37,15 @@ Partial Public Class frmAddModifyCavity
 
     ''' <summary>
     ''' Shows the form modelessly over the SolidWorks main window. It returns without showing
-    ''' anything when GetInstance gives Nothing.
+    ''' anything when another edit dialog is open or the form was never initialised.
     ''' </summary>
     Public Sub DisplayForm()
 
         SetResourceManager(resManager)
 
         'Displays the form
-        Dim frmCavity As frmAddModifyCavity
-        frmCavity = GetInstance(swApp, partDoc, feature, LengthUnit)
-        If frmCavity Is Nothing Then
+        If myInstance Is Nothing Then myInstance = Me
+        If myInstance IsNot Me OrElse Not isInitialised Then
             Return
         End If
 

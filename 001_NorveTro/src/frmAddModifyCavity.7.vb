@@ -237,7 +237,6 @@ Partial Public Class frmAddModifyCavity
             txtAngleAlpha.Focus()
             eventArgs.Cancel = True
         End If
-        eventArgs.Cancel = False
     End Sub
 
     Private Sub txtAngleBeta_Enter(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtAngleBeta.Enter
@@ -273,7 +272,6 @@ Partial Public Class frmAddModifyCavity
             txtAngleBeta.Focus()
             eventArgs.Cancel = True
         End If
-        eventArgs.Cancel = False
     End Sub
 
     Private Sub txtPlugHeadHeight_Enter(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtPlugHeadHeight.Enter

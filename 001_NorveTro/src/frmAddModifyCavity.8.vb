@@ -92,8 +92,8 @@ Partial Public Class frmAddModifyCavity
             ' Runs only for a construction port with the energy-efficiency option on, a max
             ' pressure entered and a net name in row 0. Both pressures are converted to the part's
             ' pressure unit before comparing.
-            If cavity.IsConstructionPort And _
-               bCheckXPortRatingAtInsertion = True And Not txtMaxPressure.Text.Trim = "" And Not dataGridNetInfo.Rows(0).Cells(5).Value.ToString.Trim = "" Then
+            If cavity.IsConstructionPort AndAlso _
+               bCheckXPortRatingAtInsertion = True AndAlso Not txtMaxPressure.Text.Trim = "" AndAlso Not dataGridNetInfo.Rows(0).Cells(5).Value.ToString.Trim = "" Then
 
                 Dim dValue As Double
                 Dim strConstructionPortPressure As String
@@ -162,8 +162,10 @@ Partial Public Class frmAddModifyCavity
             End If
 
 
-            txtAngleAlpha_Validating(txtAngleAlpha, New System.ComponentModel.CancelEventArgs(bCancel))
-            txtAngleBeta_Validating(txtAngleBeta, New System.ComponentModel.CancelEventArgs(bCancel))
+            Dim angleCheck As New System.ComponentModel.CancelEventArgs(bCancel)
+            txtAngleAlpha_Validating(txtAngleAlpha, angleCheck)
+            If Not angleCheck.Cancel Then txtAngleBeta_Validating(txtAngleBeta, angleCheck)
+            bCancel = angleCheck.Cancel
 
             If bCancel Then Exit Sub
 
@@ -422,6 +424,7 @@ Partial Public Class frmAddModifyCavity
                             portFlow = 0.0
                         ElseIf (Not IsNumeric(rwPort.Cells(3).Value) OrElse rwPort.Cells(3).Value < 0) And rwPort.Cells(3).Value.ToString() <> "" Then
                             MsgBox(resManager.GetString("EnterAPositiveNumericValueForFlow"), MsgBoxStyle.Information, msgTitle)
+                            EndModelEdit()
                             Exit Sub
                         Else
 
@@ -444,6 +447,7 @@ Partial Public Class frmAddModifyCavity
                             portFlow = 0.0
                         ElseIf (Not IsNumeric(rwPort.Cells(3).Value) OrElse rwPort.Cells(3).Value < 0) And rwPort.Cells(3).Value.ToString() <> "" Then
                             MsgBox(resManager.GetString("EnterAPositiveNumericValueForFlow"), MsgBoxStyle.Information, msgTitle)
+                            EndModelEdit()
                             Exit Sub
                         Else
                             portFlow = evaluateCircleDia(rwPort.Cells(3).Value.ToString())
@@ -554,22 +558,31 @@ Partial Public Class frmAddModifyCavity
                 My.Settings.DimensionFromLS = ChkDimFrmLS.Checked
                 My.Settings.Save()
             End If
-            PartDoc.FeatureManager.EnableFeatureTree = True
-            PartDoc.FeatureManager.EnableFeatureTreeWindow = True
-            PartDoc.ActiveView.EnableGraphicsUpdate = True
-            PartDoc.SetDisplayWhenAdded(True)
-            PartDoc.SetAddToDB(False)
-            PartDoc.ActiveView.SuppressWaitCursorDuringRedraw = True
             ' The undo step is named from the EditCavity resource. The form closes only when every
             ' step above succeeded.
-            PartDoc.Extension.FinishRecordingUndoObject(resManager.GetString("EditCavity"))
+            EndModelEdit()
 
             Me.Close()
 
         Catch ex As Exception
             ' Any failure while applying edits is reported and the form stays open.
             MsgBox(Err.Description, MsgBoxStyle.Critical, msgTitle)
+            EndModelEdit()
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Turns the feature tree and graphics back on and closes the undo record that OK opened,
+    ''' on every way out of the save.
+    ''' </summary>
+    Private Sub EndModelEdit()
+        PartDoc.FeatureManager.EnableFeatureTree = True
+        PartDoc.FeatureManager.EnableFeatureTreeWindow = True
+        PartDoc.ActiveView.EnableGraphicsUpdate = True
+        PartDoc.SetDisplayWhenAdded(True)
+        PartDoc.SetAddToDB(False)
+        PartDoc.ActiveView.SuppressWaitCursorDuringRedraw = True
+        PartDoc.Extension.FinishRecordingUndoObject(resManager.GetString("EditCavity"))
     End Sub
 
 End Class

@@ -101,8 +101,6 @@ Public Class frmTool
 				toolLibrary.CloseConn()
 				toolLibrary = Nothing
 			End If
-			' The form is disposed on closing, so an instance can be shown only once.
-			Me.Dispose()
 		Catch ex As Exception
 		End Try
 	End Sub
@@ -135,6 +133,8 @@ Public Class frmTool
 			If toolOption = 1 Then
 				chkFltBtmDrill.Visible = False
 				toolLibrary.GetToolsList(VESTDatabaseUtility975.ToolLibrary.VestToolType.VestMillCutter, minDia, maxDia, toolList)
+			ElseIf toolOption = 2 And optFlatBottom.Checked Then
+				toolLibrary.GetToolsList(VESTDatabaseUtility975.ToolLibrary.VestToolType.VestFlatBottomDrill, minDia, maxDia, toolList)
 			ElseIf toolOption = 2 Then
 				toolLibrary.GetToolsList(VESTDatabaseUtility975.ToolLibrary.VestToolType.VestDrill, minDia, maxDia, toolList)
 			End If
@@ -390,6 +390,8 @@ Public Class frmTool
 
             utility = Nothing
             toolLibrary = Nothing
+            ' The form is disposed once the dialog is over, so an instance can be shown only once.
+            Me.Dispose()
         Catch ex As Exception
         End Try
 
