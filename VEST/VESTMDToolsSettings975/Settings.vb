@@ -27,6 +27,7 @@ Namespace VESTMDToolsSettings975
         ''' <summary>The shipped data folder: "Data" beside the VEST assembly (where it was loaded from, not a shadow copy).</summary>
         Public Shared ReadOnly Property DefaultLibraryPath As String
             Get
+                ' CodeBase is where the assembly was loaded from, also when it runs from a shadow copy.
                 Return Path.Combine(Path.GetDirectoryName(New Uri(GetType(Settings).Assembly.CodeBase).LocalPath), "Data")
             End Get
         End Property
