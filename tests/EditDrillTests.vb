@@ -1,12 +1,55 @@
 Imports NorveTro
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
+Imports VESTReadCavityData975.Extensions.classes
 Imports VestLocalization
 Imports Xunit
 
 ''' <summary>Jobs 2 and 3: edit a cavity (the tool picker and the step stretch behind the edit form) and add a drill.</summary>
 Public Class EditDrillTests
     Private Shared ReadOnly Res As New ResManager()
+
+    ''' <summary>Puts a library cavity on the face through the insert dialogs; returns the messages shown.</summary>
+    Friend Shared Function InsertCavity(app As SldWorksClass, doc As ModelDoc2, unit As swLengthUnit_e, libName As String, cavName As String, id As String,
+                                        face As Face2, x As Double, y As Double, z As Double) As List(Of String)
+        Dim frm As New frmInsertCavity(app, doc, unit)
+        Dim shown As List(Of String) = Messages(Sub() frm.ShowForm())
+        frm.lstLibraryName.SelectedItem = libName
+        frm.lstCavityName.SelectedItem = cavName
+        frm.txtComponentID.Text = id
+        shown.AddRange(Messages(Sub() frm.cmdOK.PerformClick()))
+        Dim loc As frmSpecifyLocation = Application.OpenForms.OfType(Of frmSpecifyLocation)().FirstOrDefault()
+        If loc Is Nothing Then frm.Close() : Return shown
+        shown.AddRange(Messages(Sub() CObj(doc).HostSelect(face, x, y, z)))
+        shown.AddRange(Messages(Sub() loc.cmdOK.PerformClick()))
+        Return shown
+    End Function
+
+    ''' <summary>A cavity read back from the part.</summary>
+    Private Shared Function Read(app As SldWorksClass, doc As ModelDoc2, name As String, unit As swLengthUnit_e) As CavityData
+        Dim cd As New CavityData(app, CObj(doc).FindFeature(name), doc, unit)
+        Assert.True(cd.PrepareCavityForRead)
+        Return cd
+    End Function
+
+    ''' <summary>The Add Drill dialog on the cavity, as the select-cavity command opens it, with the user's input; returns the messages shown.</summary>
+    Private Shared Function AddDrill(app As SldWorksClass, doc As ModelDoc2, name As String, unit As swLengthUnit_e, dia As String, depth As String,
+                                     Optional tool As String = "DR", Optional ByRef form As frmAddDrill = Nothing) As List(Of String)
+        Dim frm As New frmAddDrill(app, doc, CObj(doc).FindFeature(name), unit)
+        form = frm
+        Dim shown As List(Of String) = Messages(Sub() frm.ShowForm())
+        shown.AddRange(Messages(Sub()
+                                    frm.TextDia.Text = dia
+                                    frm.TextDepth.Text = depth
+                                    frm.TextMSToolName.Text = tool
+                                    frm.cmdOK.PerformClick()
+                                End Sub))
+        Return shown
+    End Function
+
+    Private Shared Function TipLength(dia As Double, angle As Double) As Double
+        Return Math.Round(dia / 2 / Math.Tan(angle * Math.PI / 180), 4)
+    End Function
 
     ''' <summary>The diameters frmTool lists, top to bottom.</summary>
     Private Shared Function Listed(ByVal tool As frmTool) As String()
@@ -85,5 +128,67 @@ Public Class EditDrillTests
         shown = Messages(Sub() tool.showToolDialog(0, 10, dia))
         Assert.Equal({Res.GetString("SelectATool")}, shown)
         Assert.Equal("", dia)
+    End Sub
+
+    <Fact>
+    Public Sub TheStretchDialogTakesTheNewStepDepthAndRefusesANonNumberOrAShallowerOne()
+        Dim dialog As New StretchStep With {.StepIndex = 2, .MinStepDepth = 20, .changeDepthVal = 25, .DialogCaption = "Stretch"}
+        Dim result As DialogResult
+        Later(Sub()
+                  For Each typed As String In {"abc", "15", "32.5"}
+                      dialog.txtDelta.Text = typed
+                      dialog.btnOK.PerformClick()
+                  Next
+              End Sub)
+        Dim shown As List(Of String) = Messages(Sub() result = dialog.ShowDialog())
+        Assert.Equal({Res.GetString("PleaseEnterANumericValue"), Res.GetString("ValueShouldBeGreaterThan") & " 20."}, shown)
+        Assert.Equal(DialogResult.OK, result)
+        Assert.Equal(32.5, dialog.changeDepthVal)
+    End Sub
+
+    <Fact>
+    Public Sub TheStretchFindsTheCavitysPortsAndItsBottomPortFromTheStepsCopy()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = NewPart(app)
+        Assert.Empty(InsertCavity(app, doc, swLengthUnit_e.swMM, "Cartridge Valves (Metric)", "CV 3-Way M22x1.5", "V3", FaceWithNormal(doc, 0, 0, 1), 0.05, -0.04, 0))
+        Dim data As CavityData = Read(app, doc, "V3-CV", swLengthUnit_e.swMM)
+        ' The copy StretchStep works on: type, steps and port sizes, as it takes them from the edit form.
+        Dim copy As New VESTManifold975.Cavity With {.CavityType = data.CavityType}
+        For i As Short = 0 To 12
+            copy.SetCircleDia(i, data.GetCircleDia(i)) : copy.SetCircleDepth(i, data.GetCircleDepth(i)) : copy.SetCircleAngle(i, data.GetCircleAngle(i))
+        Next
+        For i As Short = 1 To 3
+            copy.SetPortDia(i, data.GetPortDiameter(i)) : copy.SetPortDepth(i, data.GetPortDepth(i))
+        Next
+        Dim ports As Collection = Nothing
+        Dim stretch As New StretchStepFunctions With {.CavityDataToStretch = data}
+        stretch.GetCavityPorts(copy, ports)
+        Dim found = ports.Cast(Of StretchStepFunctions.CavityPort)().Select(Function(p) $"{p.Index}:{p.StartStepIndex}-{p.EndStepIndex}:{p.isBottomPort}")
+        ' Port 1 (12 at 47) lies in the drill (step 12), port 2 (10 at 31) in step 3, port 3 (8 at 21)
+        ' starts in step 2 and, as the highest-numbered port, is the bottom one down to the last step.
+        Assert.Equal({"1:12-12:False", "2:3-3:False", "3:2-12:True"}, found)
+    End Sub
+    <Fact>
+    Public Sub ADrillIsAddedToTwoCavitiesInMmAndInch()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = NewPart(app)
+        Assert.Empty(InsertCavity(app, doc, swLengthUnit_e.swMM, "Cartridge Valves (Metric)", "CV 2-Way M20x1.5", "V1", FaceWithNormal(doc, 0, 0, 1), 0.03, -0.02, 0))
+        Assert.Empty(InsertCavity(app, doc, swLengthUnit_e.swINCHES, "Drill Holes", "DH 5/16", "D2", FaceWithNormal(doc, 0, 1, 0), 0.05, 0, -0.03))
+
+        Assert.Empty(AddDrill(app, doc, "V1-CV", swLengthUnit_e.swMM, "10", "45", "DR10"))
+        Assert.Empty(AddDrill(app, doc, "D2-DH", swLengthUnit_e.swINCHES, "0.25", "1.5", "DR1/4"))
+
+        ' A drill narrower than the bottom one becomes the new bottom step (12), its depth given to the tip.
+        Dim cv As CavityData = Read(app, doc, "V1-CV", swLengthUnit_e.swMM)
+        Assert.Equal({"10", CStr(45 - TipLength(10, 59))}, {cv.GetCircleDia(12), cv.GetCircleDepth(12)})
+        Assert.Equal({"DRILL", "DR10", "$STEP12"}, {cv.GetMachineOperation(1), cv.GetMachineTool(1), cv.GetMachineDia(1)})
+        Assert.Equal("Tap", cv.GetMachineOperation(5))
+        Assert.Equal(12, cv.GetAddedOperation(1).StepIndex)
+        Dim dh As CavityData = Read(app, doc, "D2-DH", swLengthUnit_e.swINCHES)
+        Assert.Equal({"0.25", CStr(1.5 - TipLength(0.25, 59))}, {dh.GetCircleDia(12), dh.GetCircleDepth(12)})
+        Assert.Equal("DR1/4", dh.GetMachineTool(1))
+        ' The holes in the part end in the new drills.
+        Assert.Equal(0.01, CType(CObj(doc).FindFeature("V1-CV"), AdvancedHoleFeatureClass).Elements.Last().Diameter, 6)
+        Assert.Equal(0.00635, CType(CObj(doc).FindFeature("D2-DH"), AdvancedHoleFeatureClass).Elements.Last().Diameter, 6)
     End Sub
 End Class

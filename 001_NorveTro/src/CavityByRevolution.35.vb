@@ -178,7 +178,7 @@ Partial Public Class CavityByRevolution
     End Function
     Public Function EditCreateCavityWithParamHole(ByRef FeatureCavityStructure As CCavityStructure, Optional ByVal foredit As Boolean = False, Optional ByRef newNearArr As SolidWorks.Interop.sldworks.AdvancedHoleElementData() = Nothing) As Boolean
 
-        Call CreateCavityWithParamHole(FeatureCavityStructure, Nothing, Nothing, Nothing, Nothing, Nothing, True, newNearArr, 0)
+        Return CreateCavityWithParamHole(FeatureCavityStructure, Nothing, Nothing, Nothing, Nothing, Nothing, True, newNearArr, 0)
 
     End Function
     Public Function GetRotationTransformMatrix(oPoint As MathPoint, RotationAngle As Double, MathUtil As MathUtility, FaceNormal As SolidWorks.Interop.sldworks.MathVector) As SolidWorks.Interop.sldworks.MathTransform

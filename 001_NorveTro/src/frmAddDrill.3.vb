@@ -122,8 +122,7 @@ Partial Public Class frmAddDrill
         ' from starting another model edit.
         cmdOK.Enabled = False
         cmdCancel.Enabled = False
-        ' Only indices 1 to 6 have rows, so any index above 6 falls through every Case and stores
-        ' nothing.
+        ' Rows 1 to 7: the existing operations, shifted by MoveData, and the free row after them.
         For Index As Short = 1 To TotalNumberOfOperations + 1
             Select Case Index
                 Case 1
@@ -156,11 +155,15 @@ Partial Public Class frmAddDrill
                     oCavData.SetMachineDia(6, txtMachineDia6.Text)
                     oCavData.SetMachineOperation(6, txtMachineOperation6.Text)
                     oCavData.SetMachineTool(6, txtMachineTool6.Text)
+                Case 7
+                    oCavData.SetMachineDepth(7, txtMachineDepth7.Text)
+                    oCavData.SetMachineDia(7, txtMachineDia7.Text)
+                    oCavData.SetMachineOperation(7, txtMachineOperation7.Text)
+                    oCavData.SetMachineTool(7, txtMachineTool7.Text)
             End Select
         Next
 
-        ' The selected position overwrites that slot with the new machining step row. Slot 7 can
-        ' only be written from here.
+        ' The selected position overwrites that slot with the new machining step row.
         If optPosition1.Checked = True Then
             oCavData.SetMachineDepth(1, TextMSDepth.Text)
             oCavData.SetMachineDia(1, TextMSDia.Text)
@@ -297,8 +300,12 @@ Partial Public Class frmAddDrill
             getDrillData(dblDrlDiameter, dblDrlDepth, dbldrillAngle, oCavstruct)
             Dim dblDepthToAdd As Double = dblDrlDiameter / 2 * (System.Math.Cos(dbldrillAngle * (Math.PI / 180)) / System.Math.Sin(dbldrillAngle * (Math.PI / 180)))
             dblDepthToAdd = System.Math.Round(dblDepthToAdd, 4)
-            ' Sun cavities measure from the offset, so OffsetDistance is added back.
-            If oCavstruct.IsSunCavity = True Then
+            ' Sun cavities measure from the offset, so OffsetDistance is added back. A drill placed
+            ' as a middle step loses its own tip length from its own step depth.
+            If iNewStepIndex <> 12 Then
+                dblDepthToAdd = System.Math.Round(getDrillTipLenth(drillDia, drillAngle), 4)
+                oCavstruct.SetCircleDepth(iNewStepIndex, evaluateCircleDia(oCavstruct.GetCircleDepth(iNewStepIndex)) - dblDepthToAdd)
+            ElseIf oCavstruct.IsSunCavity = True Then
                 oCavstruct.Circle12Depth = evaluateCircleDia(TextDepth.Text) + evaluateCircleDia(oCavstruct.OffsetDistance) - dblDepthToAdd
             Else
                 oCavstruct.Circle12Depth = evaluateCircleDia(TextDepth.Text) - dblDepthToAdd

@@ -865,9 +865,9 @@ ExitFunction:
                     Dim oDrill As New frmAddDrill(swApp, partDoc, oDrillFeature, LengthUnit)
                     oDrillFeature = Nothing
                     oDrill.ShowForm()
-                    ' If this dialog was cancelled, the drill dialog is closed as soon as ShowForm
-                    ' returns.
-                    If IsCancel = True Then oDrill.Close()
+                    ' If the drill dialog refused the cavity on loading (its isCancel), it is
+                    ' closed as soon as ShowForm returns.
+                    If EnumAndConst.isCancel = True Then oDrill.Close()
                     partDoc.ClearSelection2(True)
                     swApp.AllowFailedFeatureCreation(False)
                 End If

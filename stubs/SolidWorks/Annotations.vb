@@ -164,6 +164,8 @@ Namespace SolidWorks.Interop.sldworks
             Dim feat As New FeatureClass(doc, "Attribute", NameIn) With {.Specific = att}
             att.Feature = feat
             doc.AddFeature(feat)
+            ' An attribute on a feature is listed among that feature's sub-features.
+            If TypeOf OwnerObj Is FeatureClass Then doc.AddSubFeature(DirectCast(OwnerObj, FeatureClass), feat)
             Return att
         End Function
     End Class
