@@ -191,4 +191,67 @@ Public Class EditDrillTests
         Assert.Equal(0.01, CType(CObj(doc).FindFeature("V1-CV"), AdvancedHoleFeatureClass).Elements.Last().Diameter, 6)
         Assert.Equal(0.00635, CType(CObj(doc).FindFeature("D2-DH"), AdvancedHoleFeatureClass).Elements.Last().Diameter, 6)
     End Sub
+    <Fact>
+    Public Sub AWiderDrillBecomesAMiddleStepAndTheBottomDrillKeepsItsDepth()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = NewPart(app)
+        Assert.Empty(InsertCavity(app, doc, swLengthUnit_e.swMM, "Cartridge Valves (Metric)", "CV 2-Way M20x1.5", "V1", FaceWithNormal(doc, 0, 0, 1), 0.03, -0.02, 0))
+        Assert.Empty(AddDrill(app, doc, "V1-CV", swLengthUnit_e.swMM, "13", "33"))
+        Dim cv As CavityData = Read(app, doc, "V1-CV", swLengthUnit_e.swMM)
+        ' 13 lies between the bottom drill (12) and step 2 (17): it becomes step 3, its depth counted
+        ' from step 0 (1 deep) and given to its own tip; the bottom drill stays 35 deep.
+        Assert.Equal({"13", CStr(33 - 1 - TipLength(13, 59))}, {cv.GetCircleDia(3), cv.GetCircleDepth(3)})
+        Assert.Equal({"12", "35"}, {cv.GetCircleDia(12), cv.GetCircleDepth(12)})
+        Assert.Equal("$STEP3", cv.GetMachineDia(1))
+        Assert.Equal(3, cv.GetAddedOperation(1).StepIndex)
+    End Sub
+
+    <Fact>
+    Public Sub ADrillAddedToSixOperationsKeepsTheSixthAsTheSeventh()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = NewPart(app)
+        Assert.Empty(InsertCavity(app, doc, swLengthUnit_e.swMM, "Cartridge Valves (Metric)", "CV 2-Way M20x1.5", "V1", FaceWithNormal(doc, 0, 0, 1), 0.03, -0.02, 0))
+        Dim cv As CavityData = Read(app, doc, "V1-CV", swLengthUnit_e.swMM)
+        For Each i As Short In {5, 6}
+            cv.SetMachineOperation(i, "Ream" & i) : cv.SetMachineTool(i, "RM") : cv.SetMachineDia(i, "20") : cv.SetMachineDepth(i, "10")
+        Next
+        cv.Update(False)
+        Assert.Empty(AddDrill(app, doc, "V1-CV", swLengthUnit_e.swMM, "10", "45"))
+        cv = Read(app, doc, "V1-CV", swLengthUnit_e.swMM)
+        Assert.Equal({"DRILL", "Spot Face", "Ream5", "Ream6"}, {cv.GetMachineOperation(1), cv.GetMachineOperation(2), cv.GetMachineOperation(6), cv.GetMachineOperation(7)})
+    End Sub
+
+    <Fact>
+    Public Sub ANonNumericDepthOrADrillWiderThanAllowedIsRefused()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = NewPart(app)
+        Assert.Empty(InsertCavity(app, doc, swLengthUnit_e.swMM, "Cartridge Valves (Metric)", "CV 2-Way M20x1.5", "V1", FaceWithNormal(doc, 0, 0, 1), 0.03, -0.02, 0))
+        Dim before As Integer = CType(CObj(doc).FindFeature("V1-CV"), AdvancedHoleFeatureClass).Elements.Count
+        Dim frm As frmAddDrill = Nothing
+        Dim shown As List(Of String) = AddDrill(app, doc, "V1-CV", swLengthUnit_e.swMM, "10", "4x", form:=frm)
+        Assert.Contains(Res.GetString("DrillDepthShouldBeNumeric"), shown)
+        shown = Messages(Sub()
+                             frm.TextDia.Text = "15"
+                             frm.TextDepth.Text = "30"
+                             frm.cmdOK.PerformClick()
+                         End Sub)
+        Assert.Equal({Res.GetString("DrillDiameterShouldBeLessThan") & "14" & Res.GetString("AS4")}, shown)
+        Assert.True(frm.Visible)
+        frm.Close()
+        Assert.Equal(before, CType(CObj(doc).FindFeature("V1-CV"), AdvancedHoleFeatureClass).Elements.Count)
+        Assert.Equal("Spot Face", Read(app, doc, "V1-CV", swLengthUnit_e.swMM).GetMachineOperation(1))
+    End Sub
+
+    <Fact>
+    Public Sub ABoltHoleIsRefusedAndFlaggedForTheCaller()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = NewPart(app)
+        Assert.Empty(InsertCavity(app, doc, swLengthUnit_e.swMM, "Bolt Holes (Metric)", "M8 Tapped", "B1", FaceWithNormal(doc, 0, 0, 1), 0.08, -0.06, 0))
+        Dim name As String = CType(CObj(doc).AllFeatures(), IEnumerable(Of Object)).Select(Function(f) CStr(f.Name)).First(Function(n) n.StartsWith("B1"))
+        Dim frm As New frmAddDrill(app, doc, CObj(doc).FindFeature(name), swLengthUnit_e.swMM)
+        Assert.Equal({Res.GetString("CannotAddADrillToABoltHoleAndALocatingPin")}, Messages(Sub() frm.ShowForm()))
+        ' The flag the select-cavity command reads to close the refused dialog.
+        Assert.True(EnumAndConst.isCancel)
+        frm.Close()
+    End Sub
 End Class
