@@ -857,18 +857,18 @@ Partial Public Class CavityByRevolution
                         attDef = swApp.DefineAttribute("MDToolsS / WCCavityAttributes5_1")
 
                         cntr2 = 1
-                        strtempAttName = Attname
+                        strtempAttName = strAttName
                         Do While PartDoc.FeatureManager.IsNameUsed(1, strtempAttName)
-                            strtempAttName = Attname & "-" & cntr2
+                            strtempAttName = strAttName & "-" & cntr2
                             cntr2 = cntr2 + 1
                         Loop
 
-                        Attname = strtempAttName
+                        strAttName = strtempAttName
 
-                        RevAtt = attDef.CreateInstance5(PartDoc, oAdvHolefeature, Attname, 1, 1)
+                        RevAtt = attDef.CreateInstance5(PartDoc, oAdvHolefeature, strAttName, 1, 1)
                         If (RevAtt Is Nothing) Then
                             EnumAndConst.CreateAttributeFromCavityStructAdvHole(cavityStructure, attDef)
-                            RevAtt = attDef.CreateInstance5(PartDoc, oAdvHolefeature, Attname, 1, 1)
+                            RevAtt = attDef.CreateInstance5(PartDoc, oAdvHolefeature, strAttName, 1, 1)
                             If Not EnumAndConst.AddAttributeFromCavityStructAdvHole(cavityStructure, ObjectPoint4, RevAtt, strCenterParamName) Then
                                 If Not SuppressCavityFailureMsg Then MsgBox(resManager.GetString("DataCouldNotBeSetToTheCavity"), MsgBoxStyle.Critical, resManager.GetString("InsertCavity"))
                             End If
@@ -877,7 +877,7 @@ Partial Public Class CavityByRevolution
                             If param Is Nothing Then
                                 blnstatus = RevAtt.Delete(True)
                                 EnumAndConst.CreateAttributeFromCavityStructAdvHole(cavityStructure, attDef)
-                                RevAtt = attDef.CreateInstance5(PartDoc, oAdvHolefeature, Attname, 1, 1)
+                                RevAtt = attDef.CreateInstance5(PartDoc, oAdvHolefeature, strAttName, 1, 1)
                                 If Not EnumAndConst.AddAttributeFromCavityStructAdvHole(cavityStructure, ObjectPoint4, RevAtt, strCenterParamName) Then
                                     If Not SuppressCavityFailureMsg Then MsgBox(resManager.GetString("DataCouldNotBeSetToTheCavity"), MsgBoxStyle.Critical, resManager.GetString("InsertCavity"))
                                 End If

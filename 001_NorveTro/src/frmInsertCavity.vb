@@ -328,6 +328,8 @@ Partial Public Class frmInsertCavity
         cavityStruct = New VESTCavityStructure975.CCavityStructure
         CopyDataFromWELRITOCavity(oCavStruct, cavityStruct)
         cavityStruct.LibraryName = LibName
+        ' A footprint is its own root: its members share its CavityID as their FootPrintID.
+        If cavityStruct.IsFootPrint Then cavityStruct.FootPrintID = cavityStruct.CavityID
         cavityStructures = New VESTCavityStructure975.CCavityStructs
         ' With no related cavities, cavityStructures is left as an empty collection, not Nothing.
         If oCavity Is Nothing Then
@@ -344,6 +346,7 @@ Partial Public Class frmInsertCavity
             oNewStruct = New VESTCavityStructure975.CCavityStructure
             CopyDataFromWELRITOCavity(oCavity(lIndex), oNewStruct)
             oNewStruct.LibraryName = LibName
+            oNewStruct.FootPrintID = cavityStruct.FootPrintID
 
             cavityStructures.Add(oNewStruct, "")
             oNewStruct = Nothing

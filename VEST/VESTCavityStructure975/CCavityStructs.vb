@@ -33,6 +33,15 @@ Namespace VESTCavityStructure975
             End Get
         End Property
 
+        ''' <summary>The structure added under key.</summary>
+        Default Public ReadOnly Property Item(ByVal key As String) As CCavityStructure
+            Get
+                Dim i As Integer = If(String.IsNullOrEmpty(key), -1, m_Keys.IndexOf(key))
+                If i < 0 Then Throw New ArgumentException("No structure has the key """ & key & """.", "key")
+                Return m_Items(i)
+            End Get
+        End Property
+
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return m_Items.GetEnumerator()
         End Function

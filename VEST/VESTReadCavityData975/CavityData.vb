@@ -157,6 +157,11 @@ Namespace VESTReadCavityData975.Extensions.classes
                     If v IsNot Nothing Then LetMember(mStruct, n & i, If(v = " ", "", v))
                 Next
             Next
+            ' The flags are stored as numbers (1 / 0).
+            For Each n As String In {"IsFootPrint", "IsSunCavity", "IsDimensionedFromThisCav"}
+                Dim p As Parameter = TryCast(att.GetParameter(n), Parameter)
+                If p IsNot Nothing AndAlso Str(p.GetStringValue).Trim = "" Then LetMember(mStruct, n, p.GetDoubleValue <> 0)
+            Next
             LetMember(mStruct, "FootPrintID", Clean(ParamText(att, "FOOTPRINTID")))
             LetMember(mStruct, "CavityType", Clean(If(ParamText(att, "CavityType"), ParamText(att, "CavityTypeL"))))
             ' AngleAlpha/AngleBeta hold the dimension names; the value is the dimension's.
@@ -165,6 +170,10 @@ Namespace VESTReadCavityData975.Extensions.classes
                 mParamNames(n) = v
                 Dim val As Double = DimensionValue(v)
                 If IsNumeric(v) Then val = ToDbl(v)
+                ' Beta names the D1 of the cavity's work plane, at 90 - beta to the offset plane.
+                Dim wp As Feature = If(n = "AngleBeta" AndAlso v <> "" AndAlso Not IsNumeric(v), TaggedFeature("WORKPLANEID"), Nothing)
+                Dim wd As Dimension = If(wp Is Nothing, Nothing, TryCast(wp.Parameter(v.Split("@"c)(0)), Dimension))
+                If wd IsNot Nothing Then val = Math.Round(90 - wd.SystemValue * 180 / Math.PI, 9)
                 LetMember(mStruct, n, val)
             Next
             For i As Short = 0 To 12
@@ -1483,9 +1492,23 @@ Namespace VESTReadCavityData975.Extensions.classes
             Return ""
         End Function
 
-        ''' <summary>Finds a sketch of this cavity whose name starts with prefix; True when found.</summary>
+        ''' <summary>The last feature tagged for this cavity: an attribute named prefix... on it holds this
+        ''' cavity's ID as REFFEATUREID (CavityByRevolution.AddRefIDToFeature).</summary>
+        Private Function TaggedFeature(ByVal prefix As String) As Feature
+            Dim res As Feature = Nothing
+            For Each f As Feature In AllFeatures(swModel)
+                If Not UCase(f.Name).StartsWith(UCase(prefix)) OrElse Str(f.GetTypeName2) <> "Attribute" Then Continue For
+                Dim a As Attribute = TryCast(f.GetSpecificFeature2, Attribute)
+                If a IsNot Nothing AndAlso TypeOf a.GetEntity2 Is Feature AndAlso ParamText(a, "REFFEATUREID") = Str(mStruct.CavityID) Then res = a.GetEntity2
+            Next
+            Return res
+        End Function
+
+        ''' <summary>Finds a sketch of this cavity tagged or named with prefix; True when found.</summary>
         Private Function TaggedSketch(ByVal prefix As String, ByRef oSketch As Sketch) As Boolean
             If Not PrepareCavityForRead Then Return False
+            Dim t As Feature = TaggedFeature(prefix)
+            If t IsNot Nothing AndAlso IsSketchFeature(t) Then oSketch = t.GetSpecificFeature2 : Return True
             For Each f As Feature In AllFeatures(swModel)
                 If Not IsSketchFeature(f) Then Continue For
                 If UCase(f.Name).StartsWith(UCase(prefix)) AndAlso RefId(f) = CavityID Then oSketch = f.GetSpecificFeature2 : Return True
@@ -1519,7 +1542,7 @@ Namespace VESTReadCavityData975.Extensions.classes
             Return New CavityData(swApp, parent, swModel, mUnit).GetCavityOffsetSketch(oSketch)
         End Function
         Public Function GetFootPrintEnvelopeSketch(ByRef oSketch As Sketch) As Boolean
-            Return TaggedSketch("FPENVELOPE", oSketch) OrElse TaggedSketch("ENVELOPE", oSketch)
+            Return TaggedSketch("FPENVELOPE", oSketch) OrElse TaggedSketch("ENVELOPE", oSketch) OrElse TaggedSketch("EID-", oSketch)
         End Function
         Public Function GetAssyEnvelopeSketch(ByRef oSketch As Sketch) As Boolean
             Return TaggedSketch("ASSYENVELOPE", oSketch)

@@ -371,9 +371,13 @@ Namespace VESTReadCavityData975.Extensions.classes
             Return ok
         End Function
 
-        Public Function DeleteCavity(ByVal app As Object, ByVal d As Object, ByVal cavity As Object, ByVal wholeFootprint As Boolean,
+        ''' <summary>Deletes one cavity (a footprint parent rebuilt alone keeps its members), with its
+        ''' undercuts, O-rings and slots when withChildren, and its footprint envelope sketch when withEnvelope.</summary>
+        Public Function DeleteCavity(ByVal app As Object, ByVal d As Object, ByVal cavity As Object, ByVal withEnvelope As Boolean,
                                      ByVal withChildren As Boolean, Optional ByVal cavityData As Object = Nothing, Optional ByVal rebuild As Boolean = True) As Boolean
-            Return DeleteCavityOrFootPrint(app, d, cavity, wholeFootprint, withChildren, rebuild)
+            Dim env As Sketch = Nothing
+            If withEnvelope AndAlso New CavityData(If(app, swApp), cavity, Doc(d)).GetFootPrintEnvelopeSketch(env) Then DeleteFeature(Doc(d), CObj(env))
+            Return DeleteCavityOrFootPrint(app, d, cavity, False, withChildren, rebuild)
         End Function
 
         ''' <summary>Deletes every cavity of the collection (features or CavityData).</summary>

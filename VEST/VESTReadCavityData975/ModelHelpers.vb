@@ -90,7 +90,7 @@ Namespace VESTReadCavityData975.Extensions.classes
         End Function
 
         ''' <summary>All Attribute sub-features of a feature, then an attribute feature named
-        ''' "Att" + feature name, as the insert code names them.</summary>
+        ''' "Att" + feature name, as the insert code names them, then any attribute on the feature.</summary>
         Friend Function AttributesOf(ByVal feat As Feature, ByVal doc As ModelDoc2) As List(Of Attribute)
             Dim res As New List(Of Attribute)
             If feat Is Nothing Then Return res
@@ -115,6 +115,14 @@ Namespace VESTReadCavityData975.Extensions.classes
                     End If
                 Catch ex As Exception
                 End Try
+            End If
+            If res.Count = 0 AndAlso doc IsNot Nothing Then
+                ' Otherwise named (a footprint member's or bolt-hole group's): the attribute features whose entity is feat.
+                For Each f As Feature In AllFeatures(doc)
+                    If Not String.Equals(Str(f.GetTypeName2), "Attribute", StringComparison.OrdinalIgnoreCase) Then Continue For
+                    Dim a As Attribute = TryCast(f.GetSpecificFeature2, Attribute)
+                    If a IsNot Nothing AndAlso a.GetEntity2 Is feat Then res.Add(a)
+                Next
             End If
             Return res
         End Function
@@ -218,13 +226,15 @@ Namespace VESTReadCavityData975.Extensions.classes
         End Function
 
         ''' <summary>The planar block face with the given outward normal whose plane holds pt
-        ''' (pt may be Nothing: the first face with that normal).</summary>
-        Friend Function FaceAt(ByVal doc As ModelDoc2, ByVal normal As Double(), ByVal pt As Double()) As Face2
+        ''' (pt may be Nothing: the first face with that normal); for an inclined normal, the planar
+        ''' face facing that way whose plane holds pt.</summary>
+        Friend Function FaceAt(ByVal doc As ModelDoc2, ByVal normal As Double(), ByVal pt As Double(), Optional ByVal minDot As Double = 0.999) As Face2
             Dim best As Face2 = Nothing, bestD As Double = Double.MaxValue
             For Each f As Face2 In BlockFaces(doc)
                 Try
+                    If Not CType(f.GetSurface, Surface).IsPlane Then Continue For
                     Dim n As Double() = Vec(f.Normal)
-                    If Dot(n, normal) < 0.999 Then Continue For
+                    If Dot(n, normal) < minDot Then Continue For
                     If pt Is Nothing Then Return f
                     Dim c As Object = f.GetClosestPointOn(pt(0), pt(1), pt(2))
                     Dim d As Double = Math.Abs((pt(0) - c(0)) * n(0) + (pt(1) - c(1)) * n(1) + (pt(2) - c(2)) * n(2))
@@ -232,6 +242,7 @@ Namespace VESTReadCavityData975.Extensions.classes
                 Catch ex As Exception
                 End Try
             Next
+            If best Is Nothing AndAlso pt IsNot Nothing AndAlso minDot > 0.5 Then Return FaceAt(doc, normal, pt, 0.000001)
             Return best
         End Function
 

@@ -217,6 +217,10 @@ Namespace SolidWorks.Interop.sldworks
             Me.Name = name : Me.Type = type : DoubleValue = defaultValue
         End Sub
 
+        Public Function GetDoubleValue() As Double Implements Parameter.GetDoubleValue
+            Return DoubleValue
+        End Function
+
         Public Function GetStringValue() As String Implements Parameter.GetStringValue
             Return StringValue
         End Function

@@ -381,6 +381,7 @@ Namespace SolidWorks.Interop.sldworks
     End Interface
 
     Public Interface Parameter
+        Function GetDoubleValue() As Double
         Function GetStringValue() As String
         Function SetDoubleValue2(Value As Double, Config_opt As Integer, Config_name As String) As Boolean
         Function SetStringValue2(StringValue As String, Config_opt As Integer, Config_name As String) As Boolean

@@ -664,26 +664,35 @@ Namespace SolidWorks.Interop.sldworks
             End Get
         End Property
 
-        ' AxisFlag 1 mirrors the open sketch about its x axis, 2 about its y axis.
+        ' The sketch that Modify Sketch changes: the open one, else the selected one.
+        Private Function SketchToModify() As SketchFeatureClass
+            If ActiveSketch IsNot Nothing Then Return ActiveSketch
+            Return SelectionMgr.Items.Select(Function(i) i.Obj).OfType(Of SketchFeatureClass)().FirstOrDefault()
+        End Function
+
+        ' AxisFlag 1 mirrors the sketch about its x axis, 2 about its y axis.
         Public Sub SketchModifyFlip(AxisFlag As Integer) Implements ModelDoc2.SketchModifyFlip
-            If ActiveSketch Is Nothing Then Exit Sub
+            Dim sk = SketchToModify()
+            If sk Is Nothing Then Exit Sub
             If AxisFlag = 1 Then
-                ActiveSketch.Transform(Function(p) New Double() {p(0), -p(1), p(2)}, "Flip X")
+                sk.Transform(Function(p) New Double() {p(0), -p(1), p(2)}, "Flip X")
             Else
-                ActiveSketch.Transform(Function(p) New Double() {-p(0), p(1), p(2)}, "Flip Y")
+                sk.Transform(Function(p) New Double() {-p(0), p(1), p(2)}, "Flip Y")
             End If
         End Sub
 
         Public Sub SketchModifyRotate(CenterX As Double, CenterY As Double, Angle As Double) Implements ModelDoc2.SketchModifyRotate
-            If ActiveSketch Is Nothing Then Exit Sub
+            Dim sk = SketchToModify()
+            If sk Is Nothing Then Exit Sub
             Dim c = Math.Cos(Angle), s = Math.Sin(Angle)
-            ActiveSketch.Transform(Function(p) New Double() {CenterX + (p(0) - CenterX) * c - (p(1) - CenterY) * s, CenterY + (p(0) - CenterX) * s + (p(1) - CenterY) * c, p(2)},
+            sk.Transform(Function(p) New Double() {CenterX + (p(0) - CenterX) * c - (p(1) - CenterY) * s, CenterY + (p(0) - CenterX) * s + (p(1) - CenterY) * c, p(2)},
                                    "Rotate " & Angle)
         End Sub
 
         Public Sub SketchModifyTranslate(StartX As Double, StartY As Double, EndX As Double, EndY As Double) Implements ModelDoc2.SketchModifyTranslate
-            If ActiveSketch Is Nothing Then Exit Sub
-            ActiveSketch.Transform(Function(p) New Double() {p(0) + EndX - StartX, p(1) + EndY - StartY, p(2)}, "Translate " & (EndX - StartX) & "," & (EndY - StartY))
+            Dim sk = SketchToModify()
+            If sk Is Nothing Then Exit Sub
+            sk.Transform(Function(p) New Double() {p(0) + EndX - StartX, p(1) + EndY - StartY, p(2)}, "Translate " & (EndX - StartX) & "," & (EndY - StartY))
         End Sub
     End Class
 

@@ -1,0 +1,143 @@
+Imports SolidWorks.Interop.sldworks
+Imports SolidWorks.Interop.swconst
+Imports VESTReadCavityData975.Extensions.classes
+Imports NorveTro
+Imports Xunit
+
+Public Class FootprintTests
+    ''' <summary>A user's insert from the library (frmInsertCavity, face pick, frmSpecifyLocation); returns the message texts.</summary>
+    Private Shared Function InsertCavity(app As SldWorksClass, doc As ModelDoc2, unit As swLengthUnit_e, libName As String, cavName As String, id As String,
+                                         face As Face2, x As Double, y As Double, z As Double) As List(Of String)
+        Dim frm As New frmInsertCavity(app, doc, unit)
+        Dim shown As List(Of String) = Messages(Sub() frm.ShowForm())
+        frm.lstLibraryName.SelectedItem = libName
+        frm.lstCavityName.SelectedItem = cavName
+        frm.txtComponentID.Text = id
+        shown.AddRange(Messages(Sub() frm.cmdOK.PerformClick()))
+        Dim loc As frmSpecifyLocation = Application.OpenForms.OfType(Of frmSpecifyLocation)().FirstOrDefault()
+        If loc Is Nothing Then frm.Close() : Return shown
+        shown.AddRange(Messages(Sub() CObj(doc).HostSelect(face, x, y, z)))
+        shown.AddRange(Messages(Sub() loc.cmdOK.PerformClick()))
+        Return shown
+    End Function
+
+    ''' <summary>A block with the D03 footprint in mm on the top face (F1) and in inch on face A (F2).</summary>
+    Private Shared Function TwoFootprints(ByRef app As SldWorksClass) As ModelDoc2
+        Dim doc As ModelDoc2 = NewPart(app)
+        Assert.Empty(InsertCavity(app, doc, swLengthUnit_e.swMM, "Cartridge Valves (Metric)", "D03 Footprint", "F1", FaceWithNormal(doc, 0, 0, 1), 0.05, -0.04, 0))
+        Assert.Empty(InsertCavity(app, doc, swLengthUnit_e.swINCHES, "Cartridge Valves (SAE)", "D03 Footprint (SAE)", "F2", FaceWithNormal(doc, 0, 1, 0), 0.05, 0, -0.03))
+        Return doc
+    End Function
+
+    Private Shared Function Part(doc As ModelDoc2) As PartDocClass
+        Return CType(doc, PartDocClass)
+    End Function
+
+    Private Shared Function Data(app As SldWorksClass, doc As ModelDoc2, name As String) As CavityData
+        Return New CavityData(app, Part(doc).FindFeature(name), doc, swLengthUnit_e.swMM)
+    End Function
+
+    ''' <summary>Gives the cavity the beta (Nothing: as it is) and rebuilds it through EditCavity.ReCreateChildFpCavityToRev.</summary>
+    Private Shared Function Recreate(app As SldWorksClass, doc As ModelDoc2, name As String, beta As String, unit As swLengthUnit_e, Optional failed As Boolean = False) As List(Of String)
+        Dim cd As New CavityData(app, Part(doc).FindFeature(name), doc, unit)
+        If beta IsNot Nothing Then cd.AngleBeta = beta
+        Dim ec As EditCavity = Nothing
+        Messages(Sub() ec = New EditCavity(app, doc, ""))
+        Return Messages(Sub() ec.ReCreateChildFpCavityToRev(app, doc, cd, unit, Nothing, failed))
+    End Function
+
+    ''' <summary>The revolve's profile holds the step wall at its radius down to its depth and the 59 deg drill tip, on a work plane at 90 - beta.</summary>
+    Private Shared Sub AssertInclinedRevolve(doc As ModelDoc2, name As String, radius As Double, depth As Double, beta As Double)
+        Dim cut = Assert.IsType(Of RevolveCutFeatureClass)(Part(doc).FindFeature(name))
+        Dim pts = cut.ProfileSketch.Points
+        Assert.Contains(pts, Function(p) Math.Abs(p.X - radius) < 0.0000001 And Math.Abs(p.Y + depth) < 0.0000001)
+        Dim tip = depth + radius / Math.Tan(59 * Math.PI / 180)
+        Assert.Contains(pts, Function(p) Math.Abs(p.X) < 0.0000001 And Math.Abs(p.Y + tip) < 0.0000001)
+        Dim plane = CType(cut.ProfileSketch.Reference, RefPlaneFeatureClass)
+        Assert.Equal("Angle", plane.Kind)
+        Assert.Equal((90 - beta) * Math.PI / 180, plane.Amount, 9)
+    End Sub
+
+    Private Shared Function MemberCount(app As SldWorksClass, doc As ModelDoc2, name As String) As Integer
+        Dim members As New Collection
+        Data(app, doc, name).GetAllCavitiesOfFootprint(members)
+        Return members.Count
+    End Function
+
+    <Fact>
+    Public Sub InclinedFootprintMemberIsRebuiltAsARevolveFromItsStepsMmAndInch()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = TwoFootprints(app)
+        Dim idA = Data(app, doc, "F1-A").CavityID
+        Assert.Empty(Recreate(app, doc, "F1-A", "20", swLengthUnit_e.swMM))
+        Assert.Empty(Recreate(app, doc, "F2-A", "30", swLengthUnit_e.swINCHES))
+
+        AssertInclinedRevolve(doc, "F1-A", 0.00375, 0.015, 20)
+        AssertInclinedRevolve(doc, "F2-A", 0.2953 * 0.0254 / 2, 0.5906 * 0.0254, 30)
+        Dim cd = Data(app, doc, "F1-A")
+        Assert.True(cd.PrepareCavityForRead)
+        Assert.Equal({idA, Data(app, doc, "F1-P").CavityID, "20", "7.5", "15"}, {cd.CavityID, cd.FootPrintID, cd.AngleBeta, cd.Circle0Dia, cd.Circle0Depth})
+        Assert.Equal(4, MemberCount(app, doc, "F1-P"))
+        Assert.Equal(4, MemberCount(app, doc, "F2-P"))
+    End Sub
+
+    <Fact>
+    Public Sub FootprintFromTheLibraryReadsBackItsMembersWithTheirFootprintIdAndParent()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = TwoFootprints(app)
+        For Each id In {"F1", "F2"}
+            Dim parent = Part(doc).FindFeature(id & "-P")
+            Dim pd = Data(app, doc, id & "-P")
+            Assert.Equal(pd.CavityID, pd.FootPrintID)
+            Dim sk As Sketch = Nothing
+            Assert.True(pd.GetFootPrintSelectionSketch(sk))
+            For Each port In {"P", "A", "T", "BHGroup1"}
+                Dim cd = Data(app, doc, id & "-" & port)
+                Assert.True(cd.PrepareCavityForRead)
+                Assert.True(cd.IsFootPrint)
+                Assert.Equal(pd.CavityID, cd.FootPrintID)
+                Dim pf As Feature = Nothing
+                Assert.True(cd.GetFootPrintParentCavity(pf))
+                Assert.Same(parent, pf)
+            Next
+            Assert.Equal(4, MemberCount(app, doc, id & "-T"))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub RevolvedMemberReadsItsBetaFromItsWorkPlaneAndIsRebuiltTheSame()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = TwoFootprints(app)
+        Recreate(app, doc, "F1-A", "20", swLengthUnit_e.swMM)
+        Assert.Empty(Recreate(app, doc, "F1-A", Nothing, swLengthUnit_e.swMM))
+        AssertInclinedRevolve(doc, "F1-A", 0.00375, 0.015, 20)
+        Assert.Equal("20", Data(app, doc, "F1-A").AngleBeta)
+        Assert.Equal(4, MemberCount(app, doc, "F1-P"))
+    End Sub
+
+    <Fact>
+    Public Sub ParentRebuiltAloneKeepsItsMembersAndOneEnvelopeAndAnUprightOneReadsBetaZero()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = TwoFootprints(app)
+        Dim envelopes = Function() Part(doc).AllFeatures().Where(Function(f) f.Name.StartsWith("EID-F1-P")).Count()
+        Assert.Equal(1, envelopes())
+        Assert.Empty(Recreate(app, doc, "F1-P", Nothing, swLengthUnit_e.swMM, True))
+
+        AssertInclinedRevolve(doc, "F1-P", 0.00375, 0.015, 0)
+        Dim pd = Data(app, doc, "F1-P")
+        Assert.Equal({"0", pd.CavityID}, {pd.AngleBeta, pd.FootPrintID})
+        Assert.Equal(4, MemberCount(app, doc, "F1-A"))
+        Assert.Equal(1, envelopes())
+        Assert.True(doc.FeatureManager.EnableFeatureTree)
+    End Sub
+
+    <Fact>
+    Public Sub RecreatingWhatIsNoCavityLeavesThePartAsItWas()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = TwoFootprints(app)
+        Dim count = Part(doc).AllFeatures().Count
+        Assert.Empty(Recreate(app, doc, "Top Plane", Nothing, swLengthUnit_e.swMM))
+        Assert.Equal(count, Part(doc).AllFeatures().Count)
+        Assert.True(doc.FeatureManager.EnableFeatureTree)
+    End Sub
+End Class
