@@ -14,10 +14,11 @@ Namespace VESTCreateSlot975
     End Module
 
     ''' <summary>
-    ''' Slots and undercuts added to a cavity in the part. Each is recorded as a child cavity of
-    ''' the parent (CVirtualFeature.CreateRecordedCavity with IsVirtual "0"): type SLOT / UC, circle
-    ''' 0 = diameter and depth, its angle field = width / height, AngleAlpha = rotation, Free1 =
-    ''' parent CavityID; values in internal units (metres) as the callers pass them.
+    ''' Slots and undercuts added to a cavity in the part, each a child cavity of the parent: type
+    ''' SLOT / UC, circle 0 = diameter and depth, its angle field = width / height, AngleAlpha =
+    ''' rotation, Free1 = parent CavityID; values in internal units (metres) as the callers pass
+    ''' them. A slot is cut into the parent's face (a "Cut" feature whose sketch starts with the
+    ''' slot centre); an undercut is recorded by CVirtualFeature.CreateRecordedCavity.
     ''' </summary>
     Public Class Slots
 
@@ -39,8 +40,39 @@ Namespace VESTCreateSlot975
             Dim f As Face2 = Nothing
             Dim pt As MathPoint = ParentFacePoint(p, swApp, f)
             If centre IsNot Nothing Then pt = centre
-            created = CreateRecordedCavity(swApp, swModel, f, pt, s, compID & "-SLOT", False)
+            created = CutSlot(f, pt, width, depth, dia, New Utility().EvaluateCircleDia(alpha))
+            If created Is Nothing Then Exit Sub
+            RecordCavity(swApp, swModel, created, f, s, compID & "-SLOT", False)
         End Sub
+
+        ''' <summary>Cuts a straight slot into the face: ends of diameter dia whose centres lie width
+        ''' apart, turned by alpha (degrees) from the sketch X axis, depth deep. The sketch holds the
+        ''' slot centre first, then the outline.</summary>
+        Private Function CutSlot(ByVal face As Face2, ByVal centre As MathPoint, ByVal width As Double, ByVal depth As Double,
+                                 ByVal dia As Double, ByVal alpha As Double) As Feature
+            If face Is Nothing OrElse centre Is Nothing OrElse dia <= 0 OrElse depth <= 0 Then Return Nothing
+            swModel.ClearSelection2(True)
+            CType(face, Entity).Select4(False, Nothing)
+            swModel.InsertSketch2(True)
+            Dim sk As Sketch = swModel.GetActiveSketch2
+            If sk Is Nothing Then Return Nothing
+            Dim q As Object = centre.MultiplyTransform(sk.ModelToSketchTransform).ArrayData
+            Dim a As Double = alpha * Math.PI / 180, r As Double = dia / 2, l As Double = width / 2
+            Dim ux As Double = Math.Cos(a), uy As Double = Math.Sin(a)
+            Dim x1 As Double = q(0) - ux * l, y1 As Double = q(1) - uy * l, x2 As Double = q(0) + ux * l, y2 As Double = q(1) + uy * l
+            swModel.CreatePoint2(q(0), q(1), 0)
+            If l > 0 Then
+                swModel.CreateLine2(x1 - uy * r, y1 + ux * r, 0, x2 - uy * r, y2 + ux * r, 0)
+                swModel.CreateLine2(x1 + uy * r, y1 - ux * r, 0, x2 + uy * r, y2 - ux * r, 0)
+            End If
+            swModel.CreateArc2(x2, y2, 0, x2 + uy * r, y2 - ux * r, 0, x2 - uy * r, y2 + ux * r, 0, 1)
+            swModel.CreateArc2(x1, y1, 0, x1 - uy * r, y1 + ux * r, 0, x1 + uy * r, y1 - ux * r, 0, 1)
+            Dim cut As Feature = swModel.FeatureManager.FeatureCut4(True, False, False, swEndConditions_e.swEndCondBlind, 0, depth, 0,
+                False, False, False, False, 0, 0, False, False, False, False, False, True, True, True, True, False, 0, 0, False, False)
+            If cut Is Nothing Then Return Nothing
+            CType(CObj(sk), Feature).Name = "SLOT-" & cut.Name
+            Return cut
+        End Function
 
         ''' <summary>An undercut (diameter, height, depth, offset, rotation) on the parent cavity.</summary>
         Public Sub DrawUndercutFeature(ByVal parent As Object, ByVal compID As String, ByVal dia As Double, ByVal height As Double, ByVal depth As Double,

@@ -24,6 +24,7 @@ Namespace VESTReadCavityData975.Extensions.classes
             AdvHole
             Revolve
             Virtual
+            Slot
         End Enum
 
         Private swApp As SldWorks
@@ -97,6 +98,7 @@ Namespace VESTReadCavityData975.Extensions.classes
                             mAttr = att
                             mKind = If(IsSketchFeature(f) AndAlso ParamText(att, "IsVirtual") <> "0", Kind.Virtual, Kind.AdvHole)
                             mStruct = LoadStruct(s)
+                            If Str(f.GetTypeName2) = "Cut" Then mKind = Kind.Slot : ScaleSlot(mStruct, 1 / Utility.UnitFactor(mUnit))
                             mNormal = ParseVector(ParamText(att, "AdvanceHoleCavityNormal"))
                             mCavityVersion = Str(ParamText(att, "CavityVersion"))
                             mAddedOrifice = Str(ParamText(att, "AddedOrificeData"))
@@ -123,6 +125,15 @@ Namespace VESTReadCavityData975.Extensions.classes
 
         Private Sub R()
             Dim ok As Boolean = PrepareCavityForRead
+        End Sub
+
+        ''' <summary>A slot cut stores its diameter, depth and width (circle 0) in metres; they are
+        ''' read in the unit asked for and written back in metres.</summary>
+        Private Shared Sub ScaleSlot(ByVal st As CCavityStructure, ByVal k As Double)
+            Dim f As Func(Of Object, String) = Function(v) Math.Round(ToDbl(v) * k, 9).ToString(Globalization.CultureInfo.InvariantCulture)
+            st.SetCircleDia(0, f(st.GetCircleDia(0)))
+            st.SetCircleDepth(0, f(st.GetCircleDepth(0)))
+            st.SetCircleAngle(0, f(st.GetCircleAngle(0)))
         End Sub
 
         ''' <summary>A structure from its stored string (CCavityStructure.GetString).</summary>
@@ -227,6 +238,10 @@ Namespace VESTReadCavityData975.Extensions.classes
             Select Case mKind
                 Case Kind.AdvHole, Kind.Virtual
                     SetParamText(mAttr, "FeatureCavityStructure", mStruct.GetString)
+                Case Kind.Slot
+                    Dim st As CCavityStructure = LoadStruct(mStruct.GetString)
+                    ScaleSlot(st, Utility.UnitFactor(mUnit))
+                    SetParamText(mAttr, "FeatureCavityStructure", st.GetString)
                 Case Kind.Revolve
                     For Each n As String In {"CavityID", "CavityIDMachining", "FPEnvelopeAngle", "PortApplicationName", "Free1", "Free3",
                                              "Free5", "Free6", "Free7", "Free8", "Free9", "Free10", "EnvelopDimensions", "InsertionDepth",

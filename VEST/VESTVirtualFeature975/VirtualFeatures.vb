@@ -27,6 +27,14 @@ Namespace VESTVirtualFeature975
             doc.CreatePoint2(q(0), q(1), q(2))
             doc.InsertSketch2(True)
             Dim feat As Feature = CType(CObj(sk), Feature)
+            RecordCavity(app, doc, feat, face, struct, name, isVirtual)
+            Return feat
+        End Function
+
+        ''' <summary>Names the feature (name, or name-1, name-2... when taken) and writes the cavity
+        ''' attribute onto it.</summary>
+        Public Sub RecordCavity(ByVal app As SldWorks, ByVal doc As ModelDoc2, ByVal feat As Feature, ByVal face As Face2,
+                                ByVal struct As CCavityStructure, ByVal name As String, ByVal isVirtual As Boolean)
             If Not String.IsNullOrEmpty(name) Then
                 Dim n As String = name, i As Integer = 1
                 Do While doc.FeatureByName(n) IsNot Nothing AndAlso doc.FeatureByName(n) IsNot feat
@@ -40,15 +48,14 @@ Namespace VESTVirtualFeature975
             Next
             def.Register()
             Dim att As Attribute = def.CreateInstance5(doc, feat, "Att" & feat.Name, 0, swInConfigurationOpts_e.swAllConfiguration)
-            If att Is Nothing Then Return feat
+            If att Is Nothing Then Exit Sub
             Dim nrm As Object = face.Normal
             SetText(att, "CavityVersion", "6.0")
             SetText(att, "FeatureCavityStructure", struct.GetString)
             SetText(att, "AdvanceHoleCavityNormal", (-CDbl(nrm(0))) & ";" & (-CDbl(nrm(1))) & ";" & (-CDbl(nrm(2))))
             SetText(att, "IsVirtual", If(isVirtual, "1", "0"))
             doc.ClearSelection2(True)
-            Return feat
-        End Function
+        End Sub
 
         Private Sub SetText(ByVal a As Attribute, ByVal name As String, ByVal value As String)
             Dim p As Parameter = a.GetParameter(name)

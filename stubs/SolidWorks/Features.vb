@@ -427,6 +427,58 @@ Namespace SolidWorks.Interop.sldworks
         End Function
     End Class
 
+    ' An extruded cut ("Cut"): the profile sketch cut blind to Depth along Direction (into the material). Each
+    ' profile line gives a flat wall, each arc a round wall about its centre, and the profile a flat bottom.
+    Public Class ExtrudeCutFeatureClass
+        Inherits FeatureClass
+
+        Public Property ProfileSketch As SketchFeatureClass
+        Public Property Depth As Double
+        Public Property Direction As Double()
+
+        Public Sub New(doc As PartDocClass, name As String)
+            MyBase.New(doc, "Cut", name)
+        End Sub
+
+        Public Sub BuildFaces()
+            For Each f In Faces
+                If f.Body IsNot Nothing Then f.Body.Faces.Remove(f)
+            Next
+            Faces.Clear()
+            Dim toModel = ProfileSketch.ToModel, d = Direction
+            Dim lo = New Double() {Double.MaxValue, Double.MaxValue, Double.MaxValue}, hi = New Double() {Double.MinValue, Double.MinValue, Double.MinValue}
+            For Each s In ProfileSketch.Segments.Where(Function(x) Not x.ConstructionGeometry)
+                Dim ends = {toModel.ApplyToPoint(s.StartPoint.Coords), toModel.ApplyToPoint(s.EndPoint.Coords)}
+                For Each p In ends
+                    For i = 0 To 2
+                        lo(i) = Math.Min(lo(i), Math.Min(p(i), p(i) + d(i) * Depth)) : hi(i) = Math.Max(hi(i), Math.Max(p(i), p(i) + d(i) * Depth))
+                    Next
+                Next
+                Dim f As FaceClass
+                If s.Kind = "Line" Then
+                    Dim a = ends(0), b = ends(1)
+                    Dim n = MathVectorClass.Unit(MathVectorClass.CrossOf(New Double() {b(0) - a(0), b(1) - a(1), b(2) - a(2)}, d))
+                    f = FaceClass.Planar(Nothing, n, Enumerable.Range(0, 3).Select(Function(i) Math.Min(Math.Min(a(i), b(i)), Math.Min(a(i), b(i)) + d(i) * Depth)).ToArray(),
+                                         Enumerable.Range(0, 3).Select(Function(i) Math.Max(Math.Max(a(i), b(i)), Math.Max(a(i), b(i)) + d(i) * Depth)).ToArray())
+                ElseIf s.CenterPoint IsNot Nothing Then
+                    f = FaceClass.Revolved(toModel.ApplyToPoint(s.CenterPoint.Coords), d, s.Radius, s.Radius, 0, Depth)
+                Else
+                    Continue For
+                End If
+                f.Owner = Me : f.Doc = Doc
+                Faces.Add(f)
+            Next
+            If Faces.Count > 0 Then
+                Dim up = New Double() {-d(0), -d(1), -d(2)}
+                Dim bottom = FaceClass.Planar(Nothing, up, Enumerable.Range(0, 3).Select(Function(i) If(Math.Abs(d(i)) > 0.5, If(d(i) > 0, hi(i), lo(i)), lo(i))).ToArray(),
+                                              Enumerable.Range(0, 3).Select(Function(i) If(Math.Abs(d(i)) > 0.5, If(d(i) > 0, hi(i), lo(i)), hi(i))).ToArray())
+                bottom.Owner = Me : bottom.Doc = Doc
+                Faces.Add(bottom)
+            End If
+            If Doc IsNot Nothing Then Doc.AddFacesToBody(Faces)
+        End Sub
+    End Class
+
     Public Class RefPlaneFeatureDataClass
         Implements RefPlaneFeatureData
 

@@ -147,6 +147,7 @@ Namespace SolidWorks.Interop.sldworks
         Function AdvancedHole(NearSideElements As Object, FarSideElements As Object, LinkToTheSolid As Boolean, UseBaseLoc As Boolean, ByRef Status As Object) As Object
         Property EnableFeatureTree As Boolean
         Property EnableFeatureTreeWindow As Boolean
+        Function FeatureCut4(Sd As Boolean, Flip As Boolean, Dir As Boolean, T1 As Integer, T2 As Integer, D1 As Double, D2 As Double, Dchk1 As Boolean, Dchk2 As Boolean, Ddir1 As Boolean, Ddir2 As Boolean, Dang1 As Double, Dang2 As Double, OffsetReverse1 As Boolean, OffsetReverse2 As Boolean, TranslateSurface1 As Boolean, TranslateSurface2 As Boolean, NormalCut As Boolean, UseFeatScope As Boolean, UseAutoSelect As Boolean, AssemblyFeatureScope As Boolean, AutoSelectComponents As Boolean, PropagateFeatureToParts As Boolean, T0 As Integer, StartOffset As Double, FlipStartOffset As Boolean, OptimizeGeometry As Boolean) As Object
         Function FeatureRevolveCut(Angle As Double, ReverseDir As Boolean, Angle2 As Double, RevType As Integer, Options As Integer, Merge As Boolean, UseFeatScope As Boolean) As Object
         ReadOnly Property FeatureStatistics As Object
         Function InsertRefPlane(FirstConstraint As Integer, FirstConstraintAngleOrDistance As Double, SecondConstraint As Integer, SecondConstraintAngleOrDistance As Double, ThirdConstraint As Integer, ThirdConstraintAngleOrDistance As Double) As Object

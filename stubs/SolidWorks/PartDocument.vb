@@ -399,6 +399,9 @@ Namespace SolidWorks.Interop.sldworks
 
         Public Function EditRebuild3() As Boolean Implements ModelDoc2.EditRebuild3, PartDoc.EditRebuild3
             RebuildCount += 1
+            For Each c In AllFeatures().OfType(Of ExtrudeCutFeatureClass)()
+                c.BuildFaces()
+            Next
             Return True
         End Function
 
@@ -1003,6 +1006,23 @@ Namespace SolidWorks.Interop.sldworks
             doc.SelectionMgr.Clear()
             Status = 0
             Return hole
+        End Function
+
+        ' Cuts the selected (or open) sketch blind to D1 into the material (against the sketch normal; Flip: along it);
+        ' the sketch becomes the cut's sub-feature.
+        Public Function FeatureCut4(Sd As Boolean, Flip As Boolean, Dir As Boolean, T1 As Integer, T2 As Integer, D1 As Double, D2 As Double, Dchk1 As Boolean, Dchk2 As Boolean, Ddir1 As Boolean, Ddir2 As Boolean, Dang1 As Double, Dang2 As Double, OffsetReverse1 As Boolean, OffsetReverse2 As Boolean, TranslateSurface1 As Boolean, TranslateSurface2 As Boolean, NormalCut As Boolean, UseFeatScope As Boolean, UseAutoSelect As Boolean, AssemblyFeatureScope As Boolean, AutoSelectComponents As Boolean, PropagateFeatureToParts As Boolean, T0 As Integer, StartOffset As Double, FlipStartOffset As Boolean, OptimizeGeometry As Boolean) As Object Implements FeatureManager.FeatureCut4
+            Dim sk = If(doc.SelectionMgr.Items.Select(Function(i) i.Obj).OfType(Of SketchFeatureClass)().FirstOrDefault(), doc.ActiveSketch)
+            If sk Is Nothing OrElse D1 <= 0 OrElse Not sk.Segments.Any(Function(s) Not s.ConstructionGeometry) Then Return Nothing
+            Dim n = sk.ToModel.ApplyToVector(New Double() {0, 0, 1})
+            Dim cut As New ExtrudeCutFeatureClass(doc, doc.NextName("Cut-Extrude")) With {.ProfileSketch = sk, .Depth = D1,
+                .Direction = If(Flip, n, New Double() {-n(0), -n(1), -n(2)})}
+            If doc.ActiveSketch Is sk Then doc.ActiveSketch = Nothing
+            cut.Parents.Add(sk)
+            doc.AddFeature(cut)
+            doc.AddSubFeature(cut, sk)
+            cut.BuildFaces()
+            doc.SelectionMgr.Clear()
+            Return cut
         End Function
 
         ' Cuts by revolving the selected (or open) sketch about its selected line; the sketch becomes the cut's sub-feature.

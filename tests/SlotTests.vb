@@ -1,0 +1,92 @@
+Imports NorveTro
+Imports SolidWorks.Interop.sldworks
+Imports SolidWorks.Interop.swconst
+Imports VESTReadCavityData975.Extensions.classes
+Imports Xunit
+
+Public Class SlotTests
+    Private Shared Function Text(key As String) As String
+        Return New VestLocalization.ResManager().GetString(key)
+    End Function
+
+    Private Shared Function InsertCavity(app As SldWorksClass, doc As ModelDoc2, unit As swLengthUnit_e, libName As String, cavName As String, id As String,
+                                         face As Face2, x As Double, y As Double, z As Double) As List(Of String)
+        Dim frm As New frmInsertCavity(app, doc, unit)
+        Dim shown As List(Of String) = Messages(Sub() frm.ShowForm())
+        frm.lstLibraryName.SelectedItem = libName
+        frm.lstCavityName.SelectedItem = cavName
+        frm.txtComponentID.Text = id
+        shown.AddRange(Messages(Sub() frm.cmdOK.PerformClick()))
+        Dim loc As frmSpecifyLocation = Application.OpenForms.OfType(Of frmSpecifyLocation)().FirstOrDefault()
+        If loc Is Nothing Then frm.Close() : Return shown
+        shown.AddRange(Messages(Sub() CObj(doc).HostSelect(face, x, y, z)))
+        shown.AddRange(Messages(Sub() loc.cmdOK.PerformClick()))
+        Return shown
+    End Function
+
+    Private Shared Function Read(app As SldWorksClass, doc As ModelDoc2, name As String, Optional unit As swLengthUnit_e = swLengthUnit_e.swMM) As CavityData
+        Dim feat As Object = CObj(doc).FindFeature(name)
+        If feat Is Nothing Then Return Nothing
+        Dim cd As New CavityData(app, feat, doc, unit)
+        Assert.True(cd.PrepareCavityForRead)
+        Return cd
+    End Function
+
+    Private Shared Function Centre(cd As CavityData) As Double()
+        Dim p As MathPoint = Nothing
+        cd.CavityCenterModelCord(p)
+        Return CType(p.ArrayData, Double()).Select(Function(v) Math.Round(v, 6)).ToArray()
+    End Function
+
+    ''' <summary>The slots of the part: cut features read as cavities of type SLOT.</summary>
+    Private Shared Function Slots(app As SldWorksClass, doc As ModelDoc2, unit As swLengthUnit_e) As List(Of CavityData)
+        Return CType(CObj(doc).Features, IEnumerable(Of Object)).Where(Function(f) f.GetTypeName2() = "Cut") _
+            .Select(Function(f) New CavityData(app, f, doc, unit)).Where(Function(c) c.PrepareCavityForRead AndAlso c.CavityType = "SLOT").ToList()
+    End Function
+
+    ''' <summary>A block with a cartridge valve V1 on its +Z face at (30, -20) mm and slot S1 (dia, depth, width) at its centre.</summary>
+    Private Shared Function PartWithSlot(ByRef app As SldWorksClass, unit As swLengthUnit_e, dia As Double, depth As Double, width As Double) As ModelDoc2
+        Dim doc As ModelDoc2 = NewPart(app)
+        Assert.Empty(InsertCavity(app, doc, unit, If(unit = swLengthUnit_e.swMM, "Cartridge Valves (Metric)", "Cartridge Valves (SAE)"),
+                                  If(unit = swLengthUnit_e.swMM, "CV 2-Way M20x1.5", "CV 2-Way 7/8-14 UNF"), "V1", FaceWithNormal(doc, 0, 0, 1), 0.03, -0.02, 0))
+        Dim v1 As CavityData = Read(app, doc, "V1-CV", unit)
+        Dim c As MathPoint = Nothing
+        v1.CavityCenterModelCord(c)
+        Dim engine As New CavityByRevolution(app, doc, unit)
+        Dim shown As List(Of String) = Messages(Sub() engine.DrawSlot(c, v1.CavityID, dia, depth, width, 0, "", "S1", New String(27) {}))
+        Assert.Empty(shown)
+        Return doc
+    End Function
+
+    <Fact>
+    Public Sub CopyWithSlotGivesTheSlotItsOwnIdOnTheCopy()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = PartWithSlot(app, swLengthUnit_e.swMM, 6, 36, 7)
+        Dim s1 As CavityData = Slots(app, doc, swLengthUnit_e.swMM).Single()
+        Dim v1 As CavityData = Read(app, doc, "V1-CV")
+
+        Dim frm As frmCopyCavity = frmCopyCavity.GetInstance(app, doc, swLengthUnit_e.swMM)
+        Dim shown As List(Of String) = Messages(Sub() frm.ShowForm())
+        shown.AddRange(Messages(Sub() CObj(doc).HostSelect(CObj(doc).FindFeature("V1-CV"))))
+        Assert.True(frm.chkIncludeSlot.Visible)
+        frm.txtComponentID.Text = "V2"
+        frm.chkIncludeSlot.Checked = True
+        frm.txtSlotID.Text = "S2"
+        shown.AddRange(Messages(Sub() frm.cmdOK.PerformClick()))
+        Dim loc As frmSpecifySlotLocation = Application.OpenForms.OfType(Of frmSpecifySlotLocation)().FirstOrDefault()
+        Assert.NotNull(loc)
+        shown.AddRange(Messages(Sub() CObj(doc).HostSelect(FaceWithNormal(doc, 0, 0, 1), 0.07, -0.05, 0)))
+        shown.AddRange(Messages(Sub() loc.cmdOK.PerformClick()))
+        Assert.Empty(shown)
+
+        Dim v2 As CavityData = Read(app, doc, "V2-CV")
+        Dim all As List(Of CavityData) = Slots(app, doc, swLengthUnit_e.swMM)
+        Assert.Equal(2, all.Count)
+        Dim s2 As CavityData = all.Single(Function(s) s.Free1 = v2.CavityID)
+        Assert.Equal("S2", s2.ComponentID)
+        Assert.NotEqual(s1.CavityID, s2.CavityID)
+        Assert.Equal({0.07, -0.05, 0}, Centre(s2))
+        Assert.Equal({"6", "36", "7"}, {s2.Circle0Dia, s2.Circle0Depth, s2.Circle0Angle})
+        Assert.Equal(v1.CavityID, all.Single(Function(s) s.ComponentID = "S1").Free1)
+    End Sub
+End Class
