@@ -89,4 +89,29 @@ Public Class SlotTests
         Assert.Equal({"6", "36", "7"}, {s2.Circle0Dia, s2.Circle0Depth, s2.Circle0Angle})
         Assert.Equal(v1.CavityID, all.Single(Function(s) s.ComponentID = "S1").Free1)
     End Sub
+    <Fact>
+    Public Sub CutWithSlotMovesCavityAndSlotKeepingTheirIds()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = PartWithSlot(app, swLengthUnit_e.swInches, 0.25, 1.5, 0.25)
+        Dim s1 As CavityData = Slots(app, doc, swLengthUnit_e.swInches).Single()
+        Dim v1 As String = Read(app, doc, "V1-CV", swLengthUnit_e.swInches).CavityID
+
+        Dim frm As frmCutPaste = frmCutPaste.GetInstance(app, doc, swLengthUnit_e.swInches)
+        Dim shown As List(Of String) = Messages(Sub() frm.ShowForm())
+        shown.AddRange(Messages(Sub() CObj(doc).HostSelect(CObj(doc).FindFeature("V1-CV"))))
+        Dim loc As frmSpecifySlotLocation = Application.OpenForms.OfType(Of frmSpecifySlotLocation)().Single()
+        Assert.Equal({"0.25", "1.5", "0.25"}, {loc.TxtSlDia.Text, loc.TxtSlDepth.Text, loc.TxtSlwidth.Text})
+        shown.AddRange(Messages(Sub() CObj(doc).HostSelect(FaceWithNormal(doc, 0, 0, -1), 0.0508, -0.0254, -0.06)))
+        shown.AddRange(Messages(Sub() loc.cmdOK.PerformClick()))
+        Assert.Empty(shown)
+
+        Dim moved As CavityData = Read(app, doc, "V1-CV", swLengthUnit_e.swInches)
+        Assert.Equal({"V1", v1}, {moved.ComponentID, moved.CavityID})
+        Assert.Equal({0.0508, -0.0254, -0.06}, Centre(moved))
+        Dim s As CavityData = Slots(app, doc, swLengthUnit_e.swInches).Single()
+        Assert.Equal({"S1", s1.CavityID, v1}, {s.ComponentID, s.CavityID, s.Free1})
+        Assert.Equal({0.0508, -0.0254, -0.06}, Centre(s))
+        Assert.Equal("F", s.FaceLocation)
+        Assert.Equal({"0.25", "1.5", "0.25"}, {s.Circle0Dia, s.Circle0Depth, s.Circle0Angle})
+    End Sub
 End Class

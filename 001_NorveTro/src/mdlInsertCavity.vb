@@ -685,7 +685,9 @@ Module mdlInsertCavity
                         ' ID and its type is SLOT in any case.
                         If Trim(oCavity.Free1) = oCavData.CavityID And UCase(oCavity.CavityType) = "SLOT" Then
                             Dim oslotData As CCavityStructure = New CCavityStructure()
-                            CopyDataInStructureFromCavity(oCavity, oslotData, False, True)
+                            ' The slot keeps its own ID: a cut draws it again under that ID, and a
+                            ' copy gives it a fresh one when it is drawn.
+                            CopyDataInStructureFromCavity(oCavity, oslotData, False, False)
                             oslotData.IsBuiltInUC = oCavity.IsBulitInUC
                             ' Every matching slot is added to the caller's collection. The return
                             ' value is the last match, or Nothing if there is none.
