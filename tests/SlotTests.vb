@@ -114,4 +114,48 @@ Public Class SlotTests
         Assert.Equal("F", s.FaceLocation)
         Assert.Equal({"0.25", "1.5", "0.25"}, {s.Circle0Dia, s.Circle0Depth, s.Circle0Angle})
     End Sub
+    <Fact>
+    Public Sub CopySlotIdRules()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = PartWithSlot(app, swLengthUnit_e.swMM, 6, 36, 7)
+        Dim frm As frmCopyCavity = frmCopyCavity.GetInstance(app, doc, swLengthUnit_e.swMM)
+        frm.ShowForm()
+        ' Picking the slot itself copies its cavity and always takes the slot along.
+        Messages(Sub() CObj(doc).HostSelect(CObj(doc).FindFeature("S1-SLOT")))
+        Dim forced As Boolean() = {frm.chkIncludeSlot.Checked, frm.chkIncludeSlot.Enabled}
+        ' The slot ID defaults to the component ID with "_SL".
+        frm.txtComponentID.Text = "V2"
+        frm.chkIncludeSlot.Checked = False
+        frm.chkIncludeSlot.Checked = True
+        Dim defaultId As String = frm.txtSlotID.Text
+        Dim shown As New List(Of String)
+        For Each id As String In {" ", "v2", "s1"}
+            frm.txtSlotID.Text = id
+            shown.AddRange(Messages(Sub() frm.cmdOK.PerformClick()))
+        Next
+        Dim placing As Boolean = Application.OpenForms.OfType(Of frmSpecifySlotLocation)().Any()
+        frm.Close()
+
+        Assert.Equal({True, False}, forced)
+        Assert.Equal("V2_SL", defaultId)
+        Assert.Equal({Text("EnterSlotId"), Text("TheComponentIdHasAlreadyBeenUsed"), Text("TheSlotIdHasAlreadyBeenUsed")}, shown)
+        Assert.False(placing)
+    End Sub
+
+    <Fact>
+    Public Sub SlotInsideTheCavityIsRefused()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = PartWithSlot(app, swLengthUnit_e.swMM, 4, 30, 6)
+        Dim frm As frmCutPaste = frmCutPaste.GetInstance(app, doc, swLengthUnit_e.swMM)
+        frm.ShowForm()
+        Messages(Sub() CObj(doc).HostSelect(CObj(doc).FindFeature("V1-CV")))
+        Dim loc As frmSpecifySlotLocation = Application.OpenForms.OfType(Of frmSpecifySlotLocation)().Single()
+        Messages(Sub() CObj(doc).HostSelect(FaceWithNormal(doc, 0, 1, 0), 0.05, 0, -0.03))
+        Dim shown As List(Of String) = Messages(Sub() loc.cmdOK.PerformClick())
+        loc.Close()
+
+        Assert.Equal({Text("SlotLiesInsideTheCavityIncreaseSlotWidthOrHeight")}, shown)
+        Assert.Equal({0.03, -0.02, 0}, Centre(Read(app, doc, "V1-CV")))
+        Assert.Equal({0.03, -0.02, 0}, Centre(Slots(app, doc, swLengthUnit_e.swMM).Single()))
+    End Sub
 End Class
