@@ -158,4 +158,36 @@ Public Class SlotTests
         Assert.Equal({0.03, -0.02, 0}, Centre(Read(app, doc, "V1-CV")))
         Assert.Equal({0.03, -0.02, 0}, Centre(Slots(app, doc, swLengthUnit_e.swMM).Single()))
     End Sub
+    ''' <summary>Move dialog on the slot: type the offsets from the parent centre, OK; the texts it opened with.</summary>
+    Private Shared Function MoveSlot(app As SldWorksClass, doc As ModelDoc2, dx As String, dy As String, ByRef opened As String()) As List(Of String)
+        Dim frm As frmMove = Nothing
+        Dim shown As List(Of String) = Messages(Sub()
+                                                    frm = New frmMove(CType(app, SldWorks), doc, CType(CObj(doc).FindFeature("S1-SLOT"), Feature), swLengthUnit_e.swMM)
+                                                    frm.ShowForm()
+                                                End Sub)
+        opened = {frm.txtIncDistX.Text, frm.txtIncDistY.Text}
+        frm.txtIncDistX.Text = dx
+        frm.txtIncDistY.Text = dy
+        shown.AddRange(Messages(Sub() frm.cmdOk.PerformClick()))
+        If frm.Visible Then frm.Close()
+        Return shown
+    End Function
+
+    <Fact>
+    Public Sub MoveSlotRelativeToItsParent()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = PartWithSlot(app, swLengthUnit_e.swMM, 4, 40, 6)
+        Dim opened As String() = Nothing
+        Assert.Empty(MoveSlot(app, doc, "1", "0.5", opened))
+        Assert.Equal({"0", "0"}, opened)
+        Assert.Equal({0.031, -0.0195, 0}, Centre(Slots(app, doc, swLengthUnit_e.swMM).Single()))
+        ' The dialog shows the slot's offset from its parent; a move across the parent's centre line.
+        Assert.Empty(MoveSlot(app, doc, "1.5", "-1", opened))
+        Assert.Equal({"1", "0.5"}, opened)
+        Assert.Equal({0.0315, -0.021, 0}, Centre(Slots(app, doc, swLengthUnit_e.swMM).Single()))
+        Assert.Equal({0.03, -0.02, 0}, Centre(Read(app, doc, "V1-CV")))
+        ' Reaching past the parent's largest drill is refused (14 mm: 2.5 + 3 + 2 > 7 from the centre).
+        Assert.Equal({Text("SlotIsOutsideTheParentCavityMaximumDrillDiameter")}, MoveSlot(app, doc, "2.5", "0", opened))
+        Assert.Equal({0.0315, -0.021, 0}, Centre(Slots(app, doc, swLengthUnit_e.swMM).Single()))
+    End Sub
 End Class

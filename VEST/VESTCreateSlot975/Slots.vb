@@ -43,6 +43,18 @@ Namespace VESTCreateSlot975
             created = CutSlot(f, pt, width, depth, dia, New Utility().EvaluateCircleDia(alpha))
             If created Is Nothing Then Exit Sub
             RecordCavity(swApp, swModel, created, f, s, compID & "-SLOT", False)
+            TieToParent(created, p)
+        End Sub
+
+        ''' <summary>A slot centred on its parent is tied to the parent's centre point (coincident).</summary>
+        Private Sub TieToParent(ByVal slot As Feature, ByVal parent As CavityData)
+            Dim ps As Sketch = Nothing, c As MathPoint = Nothing
+            If parent Is Nothing OrElse Not parent.GetCavitySelectionSketch(ps) OrElse Not parent.CavityCenterModelCord(c) Then Exit Sub
+            Dim sk As Sketch = slot.GetFirstSubFeature.GetSpecificFeature2
+            Dim own As SketchPoint = sk.GetSketchPoints2(0), pp As SketchPoint = ps.GetSketchPoints2(0)
+            Dim q As Object = c.MultiplyTransform(sk.ModelToSketchTransform).ArrayData
+            If Math.Abs(q(0) - own.X) > Utility.Tolerance OrElse Math.Abs(q(1) - own.Y) > Utility.Tolerance Then Exit Sub
+            sk.RelationManager.AddRelation(New Object() {own, pp}, swConstraintType_e.swConstraintType_COINCIDENT)
         End Sub
 
         ''' <summary>Cuts a straight slot into the face: ends of diameter dia whose centres lie width
