@@ -190,4 +190,27 @@ Public Class SlotTests
         Assert.Equal({Text("SlotIsOutsideTheParentCavityMaximumDrillDiameter")}, MoveSlot(app, doc, "2.5", "0", opened))
         Assert.Equal({0.0315, -0.021, 0}, Centre(Slots(app, doc, swLengthUnit_e.swMM).Single()))
     End Sub
+    <Fact>
+    Public Sub SwapCarriesTheSlotWithItsCavity()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = PartWithSlot(app, swLengthUnit_e.swMM, 4, 40, 6)
+        Assert.Empty(InsertCavity(app, doc, swLengthUnit_e.swMM, "Cartridge Valves (Metric)", "CV 2-Way M20x1.5", "V2", FaceWithNormal(doc, 0, 0, 1), 0.07, -0.05, 0))
+        Dim s1 As CavityData = Slots(app, doc, swLengthUnit_e.swMM).Single()
+        Dim mu As MathUtility = app.GetMathUtility
+        Dim c1 As Feature = CObj(doc).FindFeature("V1-CV"), c2 As Feature = CObj(doc).FindFeature("V2-CV")
+        Dim p1 As MathPoint = mu.CreatePoint(New Double() {0.07, -0.05, 0}), p2 As MathPoint = mu.CreatePoint(New Double() {0.03, -0.02, 0})
+        Dim f As Face2 = FaceWithNormal(doc, 0, 0, 1)
+        Dim ok As Boolean
+        mdlCutOrCopyAndPasteCavity.SwapCavityArrCount = 0
+        Dim shown As List(Of String) = Messages(Sub() ok = New CavityByRevolution(app, doc, swLengthUnit_e.swMM).SwapTwoCavities(c1, p1, f, c2, p2, f))
+
+        Assert.True(ok)
+        Assert.Empty(shown)
+        Dim v1 As CavityData = Read(app, doc, "V1-CV")
+        Assert.Equal({0.07, -0.05, 0}, Centre(v1))
+        Assert.Equal({0.03, -0.02, 0}, Centre(Read(app, doc, "V2-CV")))
+        Dim s As CavityData = Slots(app, doc, swLengthUnit_e.swMM).Single()
+        Assert.Equal({"S1", s1.CavityID, v1.CavityID}, {s.ComponentID, s.CavityID, s.Free1})
+        Assert.Equal({0.07, -0.05, 0}, Centre(s))
+    End Sub
 End Class

@@ -131,7 +131,7 @@ Partial Public Class CavityByRevolution
                     If oCavityStructColl Is Nothing = False And oSlotCavityColl.Count > 0 Then
                         For intMainIndx As Short = 1 To oSlotCavityColl.Count
                             If oSlotCavityColl(intMainIndx).Free1.ToUpperInvariant() = oCavityStruct.CavityID.ToUpperInvariant() Then
-                                CreateSlotForCavity(oSlotCavityColl(intMainIndx).Free1.ToString, intMainIndx, oCavityStruct, CutAndPaste, oSlotCavityColl, oFace)
+                                CreateSlotForCavity(oSlotCavityColl(intMainIndx).Free1.ToString, intMainIndx, oCavityStruct, CutAndPaste, oSlotCavityColl, oFace, CP)
                             Else
                                 For intIndx As Short = 1 To oCavityStructColl.Count()
                                     If oSlotCavityColl(intMainIndx).Free1.ToUpperInvariant() = oCavityStructColl.Item(intIndx).CavityID.ToUpperInvariant() Then
@@ -151,7 +151,7 @@ ForSlotLoop:
                     ' For a single cavity, only the first matching slot is recreated.
                     For intIndx As Short = 1 To oSlotCavityColl.Count
                         If oSlotCavityColl(intIndx).Free1.ToUpperInvariant() = oCavityStruct.CavityID.ToUpperInvariant() Then
-                            CreateSlotForCavity(oSlotCavityColl(intIndx).Free1.ToString, intIndx, oCavityStruct, CutAndPaste, oSlotCavityColl, oFace)
+                            CreateSlotForCavity(oSlotCavityColl(intIndx).Free1.ToString, intIndx, oCavityStruct, CutAndPaste, oSlotCavityColl, oFace, CP)
                             Exit For
                         End If
                     Next
