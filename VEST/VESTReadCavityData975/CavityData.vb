@@ -14,7 +14,9 @@ Namespace VESTReadCavityData975.Extensions.classes
     '''   (CircleDia0.. as "dimName;value", empty as " "); its profile sketch starts at the centre
     '''   and ends with the axis line (deepest point to centre);
     ''' - a virtual cavity (virtual mode) is a sketch feature with one point and the same
-    '''   FeatureCavityStructure/AdvanceHoleCavityNormal parameters.
+    '''   FeatureCavityStructure/AdvanceHoleCavityNormal parameters;
+    ''' - a slot (VESTCreateSlot975.Slots) is a "Cut" feature with the same parameters, whose sketch
+    '''   starts with the slot centre.
     ''' Values are kept in a CCavityStructure; setters write back to the attribute.
     ''' </summary>
     Public Class CavityData

@@ -1,5 +1,5 @@
 ' Stand-in for SolidWorks (not rebuilt): the feature tree records (features, reference planes and axes, advanced holes,
-' revolve cuts, attribute features) and their dimensions. Each feature keeps the inputs it was made from.
+' revolve and extruded cuts, attribute features) and their dimensions. Each feature keeps the inputs it was made from.
 Namespace SolidWorks.Interop.sldworks
 
     Public Class FeatureClass
