@@ -1127,6 +1127,13 @@ Namespace SolidWorks.Interop.sldworks
         Public Property Orientation As MathTransformClass = MathTransformClass.Identity
         Public Property RedrawCount As Integer
 
+        ' The view's window handle: none unless the host sets one.
+        Public Property Handle As IntPtr
+
+        Public Function GetViewHWnd() As Integer
+            Return Handle.ToInt32()
+        End Function
+
         Public Sub GraphicsRedraw(RectArr As Object) Implements ModelView.GraphicsRedraw
             RedrawCount += 1
         End Sub
