@@ -92,4 +92,54 @@ Public Class OrificeTests
         For Each m In msgs : out.WriteLine("MSG " & m) : Next
         Dump(doc)
     End Sub
+    Private Sub Pick(app As SldWorksClass, doc As ModelDoc2, feat As Feature)
+        NorveTro.MOrificePlug.selectedFeature = feat
+        NorveTro.MOrificePlug.selectedCavityData = New CavityData(app, feat, doc, swLengthUnit_e.swMM)
+        Assert.True(NorveTro.MOrificePlug.selectedCavityData.PrepareCavityForRead)
+    End Sub
+
+    <Fact>
+    Public Sub ScratchOffset()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = NewPart(app)
+        app.FrameObject.Handle = New Form().Handle
+        Dim feat = Insert(app, doc, "Cartridge Valves (Metric)", "CV 2-Way M20x1.5", "V1", 0.05, -0.03)
+        Pick(app, doc, feat)
+        Dim msgs = Messages(Sub()
+                                NorveTro.FInsertOffsetHole.SetResourceManager(New VestLocalization.ResManager)
+                                Dim frm = NorveTro.FInsertOffsetHole.GetInstance(app, doc, swLengthUnit_e.swMM)
+                                frm.showForm()
+                                frm.lstLibraryName.SelectedItem = "Drill Holes"
+                                frm.lstCavityName.SelectedItem = "DH 6"
+                                frm.txtXVal.Text = "10"
+                                frm.txtYVal.Text = "5"
+                                out.WriteLine("id " & frm.txtComponentID.Text)
+                                frm.cmdOK.PerformClick()
+                                out.WriteLine("disposed " & frm.IsDisposed)
+                            End Sub)
+        For Each m In msgs : out.WriteLine("MSG " & m) : Next
+        Dump(doc)
+    End Sub
+
+    <Fact>
+    Public Sub ScratchReplace()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = NewPart(app)
+        app.FrameObject.Handle = New Form().Handle
+        Dim feat = Insert(app, doc, "Cartridge Valves (Metric)", "CV 2-Way M20x1.5", "V1", 0.05, -0.03)
+        Insert(app, doc, "Cartridge Valves (Metric)", "CV 2-Way M20x1.5", "V2", 0.02, -0.03)
+        Pick(app, doc, feat)
+        Dim msgs = Messages(Sub()
+                                NorveTro.FReplaceCavity.SetResourceManager(New VestLocalization.ResManager)
+                                Dim frm = New NorveTro.FReplaceCavity(app, doc, swLengthUnit_e.swMM)
+                                frm.ShowForm(True)
+                                frm.lstLibraryName.SelectedItem = "Cartridge Valves (Metric)"
+                                frm.lstCavityName.SelectedItem = "CV 3-Way M22x1.5"
+                                out.WriteLine("id " & frm.txtComponentID.Text)
+                                frm.cmdOK.PerformClick()
+                                out.WriteLine("disposed " & frm.IsDisposed)
+                            End Sub)
+        For Each m In msgs : out.WriteLine("MSG " & m) : Next
+        Dump(doc)
+    End Sub
 End Class

@@ -133,8 +133,10 @@ Partial Public Class FReplaceCavity
     End Sub
 
     Public Sub ShowForm(Optional ByVal forAllCavities_ As Boolean = False)
-        ' The dialog is shown modeless, owned by the SolidWorks main window.
+        ' The dialog is shown modeless, owned by the SolidWorks main window. For all cavities it
+        ' opens with "replace all" ticked.
         Me.Show(New SolidWorksWindow(swApp.Frame().GetHWnd()))
+        If forAllCavities_ Then chkReplaceAll.Checked = True
     End Sub
 
     Public Property IsCommandForAllCavities() As Boolean

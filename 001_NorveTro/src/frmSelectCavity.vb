@@ -717,6 +717,7 @@ ExitFunction:
                     End If
                 Else
                     selectedFeature = oCavityObjectCollection.Item(oCavityObjectCollection.Count)
+                    selectedCavityData = New CavityData(swApp, selectedFeature, partDoc, LengthUnit)
                 End If
                 ' Input of dimension values on create is off while the dialog runs. It is restored
                 ' from ToggleInputDimnValueOnCreate after showForm returns.
@@ -753,6 +754,7 @@ ExitFunction:
 
                 Else
                     selectedFeature = oCavityObjectCollection.Item(oCavityObjectCollection.Count)
+                    selectedCavityData = New CavityData(swApp, selectedFeature, partDoc, LengthUnit)
                 End If
                 If Not selectedFeature Is Nothing Then
                     swApp.SetUserPreferenceToggle(swUserPreferenceToggle_e.swInputDimValOnCreate, False)
