@@ -4,142 +4,123 @@ Imports VESTCavityStructure975
 Imports VESTDatabaseutility975
 Imports VESTReadCavityData975.Extensions.classes
 Imports Xunit
-Imports Xunit.Abstractions
+Imports NorveTro
 
+''' <summary>
+''' Orifice plug on a cavity, offset hole, counterbore, replace a cavity or all of its type: the
+''' forms frmSelectCavity opens for a picked cavity (commands 6, 7, 10, 9 and 11), started as its
+''' pick starts them (MOrificePlug.selectedFeature / selectedCavityData, then the form).
+''' </summary>
 Public Class OrificeTests
-    Private ReadOnly out As ITestOutputHelper
-    Public Sub New(o As ITestOutputHelper)
-        out = o
-    End Sub
+    Private Shared ReadOnly Res As New VestLocalization.ResManager()
 
-    Private Function Insert(app As SldWorksClass, doc As ModelDoc2, libName As String, cavName As String, id As String, x As Double, z As Double) As Feature
-        Dim face As Face2 = FaceWithNormal(doc, 0, 1, 0)
-        Dim lib1 As New CavityLibrary(VESTMDToolsSettings975.Settings.LibraryPath, "MM")
-        Dim rel() As VESTManifold975.Cavity = Nothing
-        Dim cav = lib1.GetSelectedCavity(libName, cavName, rel)
+    Private Shared Function NewBlock(ByRef app As SldWorksClass) As ModelDoc2
+        Dim doc As ModelDoc2 = NewPart(app)
+        app.FrameObject.Handle = New Form().Handle
+        Return doc
+    End Function
+
+    ''' <summary>A library cavity put on face A (+Y) at (x, 0, z) by the insert engine.</summary>
+    Private Shared Function Insert(app As SldWorksClass, doc As ModelDoc2, unit As swLengthUnit_e, libName As String, cavName As String, id As String, x As Double, z As Double) As Feature
+        Dim lib1 As New CavityLibrary(VESTMDToolsSettings975.Settings.LibraryPath, If(unit = swLengthUnit_e.swMM, "MM", "Inch"))
+        Dim related() As VESTManifold975.Cavity = Nothing
         Dim st As New CCavityStructure
-        NorveTro.frmInsertCavity.CopyDataFromWELRITOCavity(cav, st)
+        frmInsertCavity.CopyDataFromWELRITOCavity(lib1.GetSelectedCavity(libName, cavName, related), st)
+        lib1.CloseConn()
         st.ComponentID = id
-        NorveTro.mdlInsertCavity.oFaceToInsert = face
-        NorveTro.mdlInsertCavity.oPointToInsert = CType(app.GetMathUtility(), MathUtility).CreatePoint(New Double() {x, 0, z})
-        Dim msgs = Messages(Sub() Call New NorveTro.CavityByRevolution(app, doc, swLengthUnit_e.swMM).InsertCavity(st, New CCavityStructs, st.CavityName, 0, 0, Nothing))
-        For Each m In msgs : out.WriteLine("MSG " & m) : Next
+        mdlInsertCavity.oFaceToInsert = FaceWithNormal(doc, 0, 1, 0)
+        mdlInsertCavity.oPointToInsert = CType(app.GetMathUtility(), MathUtility).CreatePoint(New Double() {x, 0, z})
+        Messages(Sub() Call New CavityByRevolution(app, doc, unit).InsertCavity(st, New CCavityStructs, st.CavityName, 0, 0, Nothing))
         Return doc.FeatureByName(id & "-" & st.PortApplicationName)
     End Function
 
-    Private Sub Dump(doc As ModelDoc2)
-        For Each f In CType(doc, Object).AllFeatures()
-            out.WriteLine(f.GetTypeName & " " & f.Name)
-            If f.GetTypeName = "AdvHoleWzd" Then
-                For Each el In f.Elements
-                    out.WriteLine("    " & el.Diameter & " " & el.BlindDepth)
-                Next
-            End If
-        Next
+    ''' <summary>What frmSelectCavity does with a picked cavity before it opens the command's form.</summary>
+    Private Shared Sub Pick(app As SldWorksClass, doc As ModelDoc2, feat As Feature, unit As swLengthUnit_e)
+        MOrificePlug.selectedFeature = feat
+        MOrificePlug.selectedCavityData = New CavityData(app, feat, doc, unit)
+        Assert.True(MOrificePlug.selectedCavityData.PrepareCavityForRead)
     End Sub
 
+    Private Shared Function Data(app As SldWorksClass, doc As ModelDoc2, name As String, unit As swLengthUnit_e) As CavityData
+        Dim d As New CavityData(app, doc.FeatureByName(name), doc, unit)
+        Assert.True(d.PrepareCavityForRead)
+        Return d
+    End Function
+
+    Private Shared Function Holes(doc As ModelDoc2) As List(Of AdvancedHoleFeatureClass)
+        Return CType(doc, PartDocClass).AllFeatures().OfType(Of AdvancedHoleFeatureClass)().ToList()
+    End Function
+
     ''' <summary>Clicks the button of the first open form of type T once it shows.</summary>
-    Private Sub ClickWhenShown(Of T As Form)(ByVal pick As Func(Of T, Button))
+    Private Shared Sub ClickWhenShown(Of T As Form)(ByVal button As Func(Of T, Button))
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick, Sub()
                                    Dim frm As T = Application.OpenForms.OfType(Of T)().FirstOrDefault()
                                    If frm Is Nothing OrElse Not frm.Visible Then Exit Sub
                                    timer.Stop()
                                    timer.Dispose()
-                                   pick(frm).PerformClick()
+                                   button(frm).PerformClick()
                                End Sub
         timer.Start()
     End Sub
 
+    ''' <summary>The plug form on the picked cavity: library, plug, merge (a user's click), ID, OK.</summary>
+    Private Shared Function Plug(app As SldWorksClass, doc As ModelDoc2, unit As swLengthUnit_e, plugName As String, merge As Boolean, id As String, Optional net As String = Nothing) As List(Of String)
+        Return Messages(Sub()
+                            FInsertOrificePlugOnCavity.SetResourceManager(Res)
+                            Dim frm As FInsertOrificePlugOnCavity = FInsertOrificePlugOnCavity.GetInstance(app, doc, unit)
+                            frm.ShowForm()
+                            frm.lstLibraryName.SelectedItem = "Orifice Plugs"
+                            frm.lstCavityName.SelectedItem = plugName
+                            frm.optMergeCavities.CheckState = If(merge, CheckState.Unchecked, CheckState.Checked)
+                            frm.optMergeCavities.CheckState = If(merge, CheckState.Checked, CheckState.Unchecked)
+                            If id IsNot Nothing Then frm.txtComponentID.Text = id
+                            If net IsNot Nothing Then frm.txtNet1.Text = net
+                            ClickWhenShown(Of frmMachiningSequence)(Function(m) m.cmdOK)
+                            frm.cmdOK.PerformClick()
+                            If Not frm.IsDisposed Then frm.Close()
+                        End Sub)
+    End Function
+
     <Fact>
-    Public Sub Scratch()
+    Public Sub AnOrificePlugMergedIntoACavityAddsItsStepsBelowTheCavityAndItsRecord()
         Dim app As SldWorksClass = Nothing
-        Dim doc As ModelDoc2 = NewPart(app)
-        app.FrameObject.Handle = New Form().Handle
-        Dim feat = Insert(app, doc, "Cartridge Valves (Metric)", "CV 2-Way M20x1.5", "V1", 0.05, -0.03)
-        out.WriteLine("feat " & (feat IsNot Nothing))
-        NorveTro.MOrificePlug.selectedFeature = feat
-        NorveTro.MOrificePlug.selectedCavityData = New CavityData(app, feat, doc, swLengthUnit_e.swMM)
-        out.WriteLine("prep " & NorveTro.MOrificePlug.selectedCavityData.PrepareCavityForRead)
-        Dim msgs = Messages(Sub()
-                                NorveTro.FInsertOrificePlugOnCavity.SetResourceManager(New VestLocalization.ResManager)
-                                Dim frm = NorveTro.FInsertOrificePlugOnCavity.GetInstance(app, doc, swLengthUnit_e.swMM)
-                                out.WriteLine("after new " & frm.txtComponentID.Text)
-                                AddHandler frm.optMergeCavities.CheckStateChanged, Sub() out.WriteLine("fired " & frm.optMergeCavities.CheckState.ToString() & " " & frm.txtComponentID.Text)
-                                frm.optMergeCavities.Checked = False
-                                frm.optMergeCavities.Checked = True
-                                out.WriteLine("after toggle " & frm.txtComponentID.Text)
-                                Try
-                                    out.WriteLine("dci " & frm.GetType().GetMethod("DefaultComponentID", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, Nothing))
-                                    frm.GetType().GetMethod("optMergeCavities_CheckStateChanged", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, New Object() {Nothing, Nothing})
-                                    out.WriteLine("after call " & frm.txtComponentID.Text)
-                                Catch ex As Exception
-                                    out.WriteLine(ex.ToString())
-                                End Try
-                                frm.optMergeCavities.CheckState = CheckState.Unchecked
-                                frm.optMergeCavities.CheckState = CheckState.Checked
-                                out.WriteLine("after set " & frm.txtComponentID.Text)
-                                frm.ShowForm()
-                                out.WriteLine("after show " & frm.txtComponentID.Text & NorveTro.My.MySettings.Default.MergeOrifcieChecked.ToString())
-                                frm.optMergeCavities.Checked = True
-                                frm.lstLibraryName.SelectedItem = "Orifice Plugs"
-                                frm.lstCavityName.SelectedItem = "Orifice Plug M8x1"
-                                out.WriteLine("id " & frm.txtComponentID.Text & " chk " & frm.optMergeCavities.Checked & " cid " & NorveTro.MOrificePlug.selectedCavityData.ComponentID & " sel " & CStr(frm.lstCavityName.SelectedItem) & " libs " & frm.lstLibraryName.Items.Count & " " & CStr(frm.lstLibraryName.SelectedItem))
-                                ClickWhenShown(Of NorveTro.frmMachiningSequence)(Function(m) m.cmdOK)
-                                frm.cmdOK.PerformClick()
-                                out.WriteLine("visible " & frm.Visible & frm.IsDisposed)
-                            End Sub)
-        For Each m In msgs : out.WriteLine("MSG " & m) : Next
-        Dump(doc)
-    End Sub
-    Private Sub Pick(app As SldWorksClass, doc As ModelDoc2, feat As Feature)
-        NorveTro.MOrificePlug.selectedFeature = feat
-        NorveTro.MOrificePlug.selectedCavityData = New CavityData(app, feat, doc, swLengthUnit_e.swMM)
-        Assert.True(NorveTro.MOrificePlug.selectedCavityData.PrepareCavityForRead)
+        Dim doc As ModelDoc2 = NewBlock(app)
+        Pick(app, doc, Insert(app, doc, swLengthUnit_e.swMM, "Cartridge Valves (Metric)", "CV 2-Way M20x1.5", "V1", 0.05, -0.03), swLengthUnit_e.swMM)
+        Dim shown As List(Of String) = Plug(app, doc, swLengthUnit_e.swMM, "Orifice Plug M8x1", True, Nothing)
+        Assert.Empty(shown)
+        Assert.Single(Holes(doc))
+        Dim v1 As CavityData = Data(app, doc, "V1-CV", swLengthUnit_e.swMM)
+        Assert.Contains("Orifice Plug M8x1", v1.AddedOrificeData)
+        Assert.Equal({32.0, 20.0, 17.0}, {0, 1, 2}.Select(Function(i) CDbl(v1.GetCircleDia(i))))
+        Assert.Equal(6.8, CDbl(v1.Circle12Dia))
+        Assert.True(CDbl(v1.Circle12Depth) > 35)
     End Sub
 
     <Fact>
-    Public Sub ScratchOffset()
+    Public Sub AnOrificePlugNotMergedStandsInTheBoreAsItsOwnCavityTiedToTheHost()
         Dim app As SldWorksClass = Nothing
-        Dim doc As ModelDoc2 = NewPart(app)
-        app.FrameObject.Handle = New Form().Handle
-        Dim feat = Insert(app, doc, "Cartridge Valves (Metric)", "CV 2-Way M20x1.5", "V1", 0.05, -0.03)
-        Pick(app, doc, feat)
-        Dim msgs = Messages(Sub()
-                                NorveTro.FInsertOffsetHole.SetResourceManager(New VestLocalization.ResManager)
-                                Dim frm = NorveTro.FInsertOffsetHole.GetInstance(app, doc, swLengthUnit_e.swMM)
-                                frm.showForm()
-                                frm.lstLibraryName.SelectedItem = "Drill Holes"
-                                frm.lstCavityName.SelectedItem = "DH 6"
-                                frm.txtXVal.Text = "10"
-                                frm.txtYVal.Text = "5"
-                                out.WriteLine("id " & frm.txtComponentID.Text)
-                                frm.cmdOK.PerformClick()
-                                out.WriteLine("disposed " & frm.IsDisposed)
-                            End Sub)
-        For Each m In msgs : out.WriteLine("MSG " & m) : Next
-        Dump(doc)
+        Dim doc As ModelDoc2 = NewBlock(app)
+        Dim host As Feature = Insert(app, doc, swLengthUnit_e.swINCHES, "Ports (SAE)", "SAE-6 Port 9/16-18", "P1", 0.05, -0.03)
+        Pick(app, doc, host, swLengthUnit_e.swINCHES)
+        Dim hostId As String = MOrificePlug.selectedCavityData.CavityID
+        Assert.Empty(Plug(app, doc, swLengthUnit_e.swINCHES, "Orifice Plug 5/16-24", False, "OR1", "P"))
+        Dim plugData As CavityData = Data(app, doc, "OR1-Port", swLengthUnit_e.swINCHES)
+        Assert.Equal(hostId, plugData.Free1)
+        Assert.Equal("P", plugData.Port1NetName)
+        Dim hole As AdvancedHoleFeatureClass = CType(doc.FeatureByName("OR1-Port"), AdvancedHoleFeatureClass)
+        Assert.Equal(0.3346 * 0.0254, hole.Elements(0).Diameter, 6)
+        Assert.True(hole.Elements(0).BlindDepth > 0.5 * 0.0254)
     End Sub
 
     <Fact>
-    Public Sub ScratchReplace()
+    Public Sub APlugIsRefusedInABoltHoleAndWithoutAComponentId()
         Dim app As SldWorksClass = Nothing
-        Dim doc As ModelDoc2 = NewPart(app)
-        app.FrameObject.Handle = New Form().Handle
-        Dim feat = Insert(app, doc, "Cartridge Valves (Metric)", "CV 2-Way M20x1.5", "V1", 0.05, -0.03)
-        Insert(app, doc, "Cartridge Valves (Metric)", "CV 2-Way M20x1.5", "V2", 0.02, -0.03)
-        Pick(app, doc, feat)
-        Dim msgs = Messages(Sub()
-                                NorveTro.FReplaceCavity.SetResourceManager(New VestLocalization.ResManager)
-                                Dim frm = New NorveTro.FReplaceCavity(app, doc, swLengthUnit_e.swMM)
-                                frm.ShowForm(True)
-                                frm.lstLibraryName.SelectedItem = "Cartridge Valves (Metric)"
-                                frm.lstCavityName.SelectedItem = "CV 3-Way M22x1.5"
-                                out.WriteLine("id " & frm.txtComponentID.Text)
-                                frm.cmdOK.PerformClick()
-                                out.WriteLine("disposed " & frm.IsDisposed)
-                            End Sub)
-        For Each m In msgs : out.WriteLine("MSG " & m) : Next
-        Dump(doc)
+        Dim doc As ModelDoc2 = NewBlock(app)
+        Pick(app, doc, Insert(app, doc, swLengthUnit_e.swMM, "Bolt Holes (Metric)", "M8 Tapped", "B1", 0.02, -0.02), swLengthUnit_e.swMM)
+        Assert.Equal({Res.GetString("CannotInsertAOrificePlugInThisTypeOfCavity")}, Plug(app, doc, swLengthUnit_e.swMM, "Orifice Plug M8x1", True, Nothing))
+        Pick(app, doc, Insert(app, doc, swLengthUnit_e.swMM, "Ports (Metric)", "Port M14x1.5", "P1", 0.05, -0.03), swLengthUnit_e.swMM)
+        Assert.Equal({Res.GetString("EnterComponentId")}, Plug(app, doc, swLengthUnit_e.swMM, "Orifice Plug M8x1", False, Nothing))
+        Assert.Equal(2, Holes(doc).Count)
     End Sub
 End Class

@@ -164,6 +164,8 @@ Namespace SolidWorks.Interop.sldworks
             Dim feat As New FeatureClass(doc, "Attribute", NameIn) With {.Specific = att}
             att.Feature = feat
             doc.AddFeature(feat)
+            ' On a feature the attribute shows as that feature's sub-feature.
+            If TypeOf OwnerObj Is FeatureClass Then doc.AddSubFeature(CType(OwnerObj, FeatureClass), feat)
             Return att
         End Function
     End Class
