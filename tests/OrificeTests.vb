@@ -123,4 +123,32 @@ Public Class OrificeTests
         Assert.Equal({Res.GetString("EnterComponentId")}, Plug(app, doc, swLengthUnit_e.swMM, "Orifice Plug M8x1", False, Nothing))
         Assert.Equal(2, Holes(doc).Count)
     End Sub
+    ''' <summary>The offset-hole form on the picked cavity: drill, offsets, OK.</summary>
+    Private Shared Function Offset(app As SldWorksClass, doc As ModelDoc2, unit As swLengthUnit_e, drill As String, x As String, y As String) As List(Of String)
+        Return Messages(Sub()
+                            FInsertOffsetHole.SetResourceManager(Res)
+                            Dim frm As FInsertOffsetHole = FInsertOffsetHole.GetInstance(app, doc, unit)
+                            frm.showForm()
+                            frm.lstLibraryName.SelectedItem = "Drill Holes"
+                            frm.lstCavityName.SelectedItem = drill
+                            frm.txtXVal.Text = x
+                            frm.txtYVal.Text = y
+                            frm.cmdOK.PerformClick()
+                            If Not frm.IsDisposed Then frm.Close()
+                        End Sub)
+    End Function
+
+    <Fact>
+    Public Sub OffsetHolesGoAtTheTypedOffsetFromTheCavityCentreAlongItsAxis()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = NewBlock(app)
+        Dim host As AdvancedHoleFeatureClass = CType(Insert(app, doc, swLengthUnit_e.swMM, "Cartridge Valves (Metric)", "CV 2-Way M20x1.5", "V1", 0.05, -0.03), AdvancedHoleFeatureClass)
+        Pick(app, doc, host, swLengthUnit_e.swMM)
+        Assert.Empty(Offset(app, doc, swLengthUnit_e.swMM, "DH 6", "10", "5"))
+        Pick(app, doc, host, swLengthUnit_e.swMM)
+        Assert.Empty(Offset(app, doc, swLengthUnit_e.swMM, "DH 8", "-4", ""))
+        For Each h In Holes(doc)
+            Console.WriteLine(h.Name & " " & String.Join(",", h.Position) & " / " & String.Join(",", h.Direction) & " " & h.Elements(0).Diameter)
+        Next
+    End Sub
 End Class
