@@ -1,7 +1,5 @@
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
-Imports VESTCavityStructure975
-Imports VESTDatabaseutility975
 Imports VESTReadCavityData975.Extensions.classes
 Imports Xunit
 Imports NorveTro
@@ -14,24 +12,18 @@ Imports NorveTro
 Public Class OrificeTests
     Private Shared ReadOnly Res As New VestLocalization.ResManager()
 
-    Private Shared Function NewBlock(ByRef app As SldWorksClass) As ModelDoc2
-        Dim doc As ModelDoc2 = NewPart(app)
-        app.FrameObject.Handle = New Form().Handle
-        Return doc
-    End Function
-
-    ''' <summary>A library cavity put on face A (+Y) at (x, 0, z) by the insert engine.</summary>
+    ''' <summary>A library cavity put on face A (+Y) at (x, 0, z) through the insert dialogs.</summary>
     Private Shared Function Insert(app As SldWorksClass, doc As ModelDoc2, unit As swLengthUnit_e, libName As String, cavName As String, id As String, x As Double, z As Double) As Feature
-        Dim lib1 As New CavityLibrary(VESTMDToolsSettings975.Settings.LibraryPath, If(unit = swLengthUnit_e.swMM, "MM", "Inch"))
-        Dim related() As VESTManifold975.Cavity = Nothing
-        Dim st As New CCavityStructure
-        frmInsertCavity.CopyDataFromWELRITOCavity(lib1.GetSelectedCavity(libName, cavName, related), st)
-        lib1.CloseConn()
-        st.ComponentID = id
-        mdlInsertCavity.oFaceToInsert = FaceWithNormal(doc, 0, 1, 0)
-        mdlInsertCavity.oPointToInsert = CType(app.GetMathUtility(), MathUtility).CreatePoint(New Double() {x, 0, z})
-        Messages(Sub() Call New CavityByRevolution(app, doc, unit).InsertCavity(st, New CCavityStructs, st.CavityName, 0, 0, Nothing))
-        Return doc.FeatureByName(id & "-" & st.PortApplicationName)
+        Dim frm As New frmInsertCavity(app, doc, unit)
+        Messages(Sub() frm.ShowForm())
+        frm.lstLibraryName.SelectedItem = libName
+        frm.lstCavityName.SelectedItem = cavName
+        frm.txtComponentID.Text = id
+        Messages(Sub() frm.cmdOK.PerformClick())
+        Dim loc As frmSpecifyLocation = Application.OpenForms.OfType(Of frmSpecifyLocation)().Single()
+        Messages(Sub() CType(doc, PartDocClass).HostSelect(FaceWithNormal(doc, 0, 1, 0), x, 0, z))
+        Messages(Sub() loc.cmdOK.PerformClick())
+        Return Holes(doc).Last()
     End Function
 
     ''' <summary>What frmSelectCavity does with a picked cavity before it opens the command's form.</summary>
@@ -85,7 +77,7 @@ Public Class OrificeTests
     <Fact>
     Public Sub AnOrificePlugMergedIntoACavityAddsItsStepsBelowTheCavityAndItsRecord()
         Dim app As SldWorksClass = Nothing
-        Dim doc As ModelDoc2 = NewBlock(app)
+        Dim doc As ModelDoc2 = NewPart(app)
         Pick(app, doc, Insert(app, doc, swLengthUnit_e.swMM, "Cartridge Valves (Metric)", "CV 2-Way M20x1.5", "V1", 0.05, -0.03), swLengthUnit_e.swMM)
         Dim shown As List(Of String) = Plug(app, doc, swLengthUnit_e.swMM, "Orifice Plug M8x1", True, Nothing)
         Assert.Empty(shown)
@@ -100,8 +92,8 @@ Public Class OrificeTests
     <Fact>
     Public Sub AnOrificePlugNotMergedStandsInTheBoreAsItsOwnCavityTiedToTheHost()
         Dim app As SldWorksClass = Nothing
-        Dim doc As ModelDoc2 = NewBlock(app)
-        Dim host As Feature = Insert(app, doc, swLengthUnit_e.swINCHES, "Ports (SAE)", "SAE-6 Port 9/16-18", "P1", 0.05, -0.03)
+        Dim doc As ModelDoc2 = NewPart(app)
+        Dim host As Feature = Insert(app, doc, swLengthUnit_e.swINCHES, "Ports (SAE)", "SAE-6 Port 9/16-18", "P1", 0.0508, -0.03048)
         Pick(app, doc, host, swLengthUnit_e.swINCHES)
         Dim hostId As String = MOrificePlug.selectedCavityData.CavityID
         Assert.Empty(Plug(app, doc, swLengthUnit_e.swINCHES, "Orifice Plug 5/16-24", False, "OR1", "P"))
@@ -116,7 +108,7 @@ Public Class OrificeTests
     <Fact>
     Public Sub APlugIsRefusedInABoltHoleAndWithoutAComponentId()
         Dim app As SldWorksClass = Nothing
-        Dim doc As ModelDoc2 = NewBlock(app)
+        Dim doc As ModelDoc2 = NewPart(app)
         Pick(app, doc, Insert(app, doc, swLengthUnit_e.swMM, "Bolt Holes (Metric)", "M8 Tapped", "B1", 0.02, -0.02), swLengthUnit_e.swMM)
         Assert.Equal({Res.GetString("CannotInsertAOrificePlugInThisTypeOfCavity")}, Plug(app, doc, swLengthUnit_e.swMM, "Orifice Plug M8x1", True, Nothing))
         Pick(app, doc, Insert(app, doc, swLengthUnit_e.swMM, "Ports (Metric)", "Port M14x1.5", "P1", 0.05, -0.03), swLengthUnit_e.swMM)
@@ -141,14 +133,117 @@ Public Class OrificeTests
     <Fact>
     Public Sub OffsetHolesGoAtTheTypedOffsetFromTheCavityCentreAlongItsAxis()
         Dim app As SldWorksClass = Nothing
-        Dim doc As ModelDoc2 = NewBlock(app)
-        Dim host As AdvancedHoleFeatureClass = CType(Insert(app, doc, swLengthUnit_e.swMM, "Cartridge Valves (Metric)", "CV 2-Way M20x1.5", "V1", 0.05, -0.03), AdvancedHoleFeatureClass)
+        Dim doc As ModelDoc2 = NewPart(app)
+        Dim host As Feature = Insert(app, doc, swLengthUnit_e.swMM, "Cartridge Valves (Metric)", "CV 2-Way M20x1.5", "V1", 0.05, -0.03)
         Pick(app, doc, host, swLengthUnit_e.swMM)
         Assert.Empty(Offset(app, doc, swLengthUnit_e.swMM, "DH 6", "10", "5"))
         Pick(app, doc, host, swLengthUnit_e.swMM)
         Assert.Empty(Offset(app, doc, swLengthUnit_e.swMM, "DH 8", "-4", ""))
-        For Each h In Holes(doc)
-            Console.WriteLine(h.Name & " " & String.Join(",", h.Position) & " / " & String.Join(",", h.Direction) & " " & h.Elements(0).Diameter)
-        Next
+        ' Face A's frame: X along +x, Y along -z.
+        Dim xd1 = CType(doc.FeatureByName("XD1-DH"), AdvancedHoleFeatureClass)
+        Dim xd2 = CType(doc.FeatureByName("XD2-DH"), AdvancedHoleFeatureClass)
+        Assert.Equal({0.06, 0, -0.035}, xd1.Position.Select(Function(v) Math.Round(v, 6)))
+        Assert.Equal({0.046, 0, -0.03}, xd2.Position.Select(Function(v) Math.Round(v, 6)))
+        Assert.Equal({0.0, -1.0, 0.0}, xd1.Direction)
+        Assert.Equal(0.008, xd2.Elements(0).Diameter, 9)
+    End Sub
+
+    <Fact>
+    Public Sub AnInchOffsetHoleIsPlacedInInches()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = NewPart(app)
+        Pick(app, doc, Insert(app, doc, swLengthUnit_e.swINCHES, "Ports (SAE)", "SAE-6 Port 9/16-18", "P1", 0.0508, -0.03048), swLengthUnit_e.swINCHES)
+        Assert.Empty(Offset(app, doc, swLengthUnit_e.swINCHES, "DH 1/4", "0.2", "0"))
+        Dim hole = CType(Holes(doc).Last(), AdvancedHoleFeatureClass)
+        Assert.Equal(2.2 * 0.0254, hole.Position(0), 6)
+        Assert.Equal(0.25 * 0.0254, hole.Elements(0).Diameter, 6)
+    End Sub
+
+    <Fact>
+    Public Sub AnOffsetThatIsNoNumberOrAHoleAsWideAsTheCavityIsRefused()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = NewPart(app)
+        Dim host As Feature = Insert(app, doc, swLengthUnit_e.swMM, "Drill Holes", "DH 8", "D1", 0.05, -0.03)
+        Pick(app, doc, host, swLengthUnit_e.swMM)
+        Assert.Equal({Res.GetString("PleaseEnterAValidNumberForXOffset")}, Offset(app, doc, swLengthUnit_e.swMM, "DH 6", "1o", "0"))
+        Pick(app, doc, host, swLengthUnit_e.swMM)
+        Assert.Equal({Res.GetString("OffsetHoleDiaIsGreaterThanMaxDiaOfTheFirstCavity")}, Offset(app, doc, swLengthUnit_e.swMM, "DH 8", "3", "0"))
+        Assert.Single(Holes(doc))
+    End Sub
+
+    ''' <summary>The replace form on the picked cavity: new cavity, kept values, OK.</summary>
+    Private Shared Function Replace(app As SldWorksClass, doc As ModelDoc2, forAll As Boolean, libName As String, cavName As String, Optional id As String = Nothing, Optional keepDrill As Boolean = False) As List(Of String)
+        Return Messages(Sub()
+                            FReplaceCavity.SetResourceManager(Res)
+                            Dim frm As New FReplaceCavity(app, doc, swLengthUnit_e.swMM)
+                            frm.ShowForm(forAll)
+                            frm.lstLibraryName.SelectedItem = libName
+                            frm.lstCavityName.SelectedItem = cavName
+                            If id IsNot Nothing Then frm.txtComponentID.Text = id
+                            frm.drillDiaCheckBox.Checked = keepDrill
+                            frm.drillDepthCheckBox.Checked = keepDrill
+                            frm.cmdOK.PerformClick()
+                            If Not frm.IsDisposed Then frm.Close()
+                        End Sub)
+    End Function
+
+    <Fact>
+    Public Sub AReplacedCavityTakesTheNewLibraryCavityAtTheOldCentreKeepingTheTickedDrill()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = NewPart(app)
+        Pick(app, doc, Insert(app, doc, swLengthUnit_e.swMM, "Ports (Metric)", "Port M14x1.5", "P1", 0.05, -0.03), swLengthUnit_e.swMM)
+        Assert.Empty(Replace(app, doc, False, "Cartridge Valves (Metric)", "CV 2-Way M20x1.5", keepDrill:=True))
+        Dim hole = CType(Holes(doc).Single(), AdvancedHoleFeatureClass)
+        Dim p1 As CavityData = Data(app, doc, hole.Name, swLengthUnit_e.swMM)
+        Assert.Equal({"P1-Port", "CV 2-Way M20x1.5", "32", "11"}, {hole.Name, p1.CavityName, p1.Circle0Dia, p1.Circle12Dia})
+        Assert.Equal({0.05, 0, -0.03}, hole.Position.Select(Function(v) Math.Round(v, 6)))
+        Assert.Equal(0.011, hole.Elements.Last().Diameter, 4)
+    End Sub
+
+    <Fact>
+    Public Sub ReplaceAllReplacesEveryCavityOfThatTypeOnly()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = NewPart(app)
+        Pick(app, doc, Insert(app, doc, swLengthUnit_e.swMM, "Cartridge Valves (Metric)", "CV 2-Way M20x1.5", "V1", 0.05, -0.03), swLengthUnit_e.swMM)
+        Insert(app, doc, swLengthUnit_e.swMM, "Cartridge Valves (Metric)", "CV 2-Way M20x1.5", "V2", 0.02, -0.02)
+        Insert(app, doc, swLengthUnit_e.swMM, "Drill Holes", "DH 8", "D1", 0.085, -0.045)
+        Pick(app, doc, doc.FeatureByName("V1-CV"), swLengthUnit_e.swMM)
+        Assert.Empty(Replace(app, doc, True, "Cartridge Valves (Metric)", "CV 3-Way M22x1.5"))
+        Assert.Equal("CV 3-Way M22x1.5", Data(app, doc, "V1-CV", swLengthUnit_e.swMM).CavityName)
+        Assert.Equal("CV 3-Way M22x1.5", Data(app, doc, "V2-CV", swLengthUnit_e.swMM).CavityName)
+        Assert.Equal("DH 8", Data(app, doc, "D1-DH", swLengthUnit_e.swMM).CavityName)
+    End Sub
+
+    <Fact>
+    Public Sub ReplacingNeedsAComponentIdThatIsNotTaken()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = NewPart(app)
+        Insert(app, doc, swLengthUnit_e.swMM, "Drill Holes", "DH 8", "D1", 0.085, -0.045)
+        Pick(app, doc, Insert(app, doc, swLengthUnit_e.swMM, "Cartridge Valves (Metric)", "CV 2-Way M20x1.5", "V1", 0.05, -0.03), swLengthUnit_e.swMM)
+        Assert.Equal({Res.GetString("EnterComponentId")}, Replace(app, doc, False, "Ports (Metric)", "Port M14x1.5", " "))
+        Pick(app, doc, doc.FeatureByName("V1-CV"), swLengthUnit_e.swMM)
+        Assert.Equal({Res.GetString("CavityIdAlreadyExists") & " " & Res.GetString("EnterADifferentCavityId")}, Replace(app, doc, False, "Ports (Metric)", "Port M14x1.5", "D1"))
+        Assert.Equal("CV 2-Way M20x1.5", Data(app, doc, "V1-CV", swLengthUnit_e.swMM).CavityName)
+    End Sub
+
+    <Fact>
+    Public Sub ACounterboreBecomesTheCavitysTopStep()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = NewPart(app)
+        Pick(app, doc, Insert(app, doc, swLengthUnit_e.swMM, "Cartridge Valves (Metric)", "CV 2-Way M20x1.5", "V1", 0.05, -0.03), swLengthUnit_e.swMM)
+        Dim shown As List(Of String) = Messages(Sub()
+                                                    Dim frm As New frmAddCounterBore(app, doc, swLengthUnit_e.swMM, Nothing)
+                                                    frm.ShowForm()
+                                                    frm.txtDia.Text = "x"
+                                                    frm.cmdOK.PerformClick()
+                                                    frm.txtDia.Text = "40"
+                                                    frm.txtDepth.Text = "0.5"
+                                                    frm.cmdOK.PerformClick()
+                                                End Sub)
+        Assert.Equal({"Enter a numeric diameter."}, shown)
+        Dim v1 As CavityData = Data(app, doc, "V1-CV", swLengthUnit_e.swMM)
+        Assert.Equal({40.0, 32.0, 20.0}, {0, 1, 2}.Select(Function(i) CDbl(v1.GetCircleDia(i))))
+        Assert.Equal("Counterbore", v1.GetMachineOperation(5))
+        Assert.Equal(0.04, CType(Holes(doc).Single(), AdvancedHoleFeatureClass).Elements(0).Diameter, 9)
     End Sub
 End Class
