@@ -727,7 +727,7 @@ ExitFunction:
 
                 If Not selectedFeature Is Nothing Then
                     FInsertOffsetHole.SetResourceManager(oResManager)
-                    ' No feature is passed to GetInstance; the pick is left in selectedFeature.
+                    ' No feature is passed to GetInstance; the pick is left in selectedFeature and selectedCavityData.
                     oPlug = FInsertOffsetHole.GetInstance(swApp, partDoc, LengthUnit)
                     oPlug.showForm()
                     partDoc.ClearSelection2(True)
