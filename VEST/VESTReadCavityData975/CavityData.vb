@@ -1495,10 +1495,21 @@ Namespace VESTReadCavityData975.Extensions.classes
         End Function
 
         ''' <summary>The last feature tagged for this cavity: an attribute named prefix... on it holds this
-        ''' cavity's ID as REFFEATUREID (CavityByRevolution.AddRefIDToFeature).</summary>
+        ''' cavity's ID as REFFEATUREID (CavityByRevolution.AddRefIDToFeature). An attribute on a feature
+        ''' is listed among that feature's sub-features, so those are searched too.</summary>
         Private Function TaggedFeature(ByVal prefix As String) As Feature
             Dim res As Feature = Nothing
-            For Each f As Feature In AllFeatures(swModel)
+            Dim all As New List(Of Feature)
+            Dim walk As Action(Of Feature) = Sub(x)
+                                                 all.Add(x)
+                                                 Dim s As Feature = x.GetFirstSubFeature
+                                                 Do While s IsNot Nothing
+                                                     walk(s)
+                                                     s = s.GetNextSubFeature
+                                                 Loop
+                                             End Sub
+            AllFeatures(swModel).ForEach(walk)
+            For Each f As Feature In all
                 If Not UCase(f.Name).StartsWith(UCase(prefix)) OrElse Str(f.GetTypeName2) <> "Attribute" Then Continue For
                 Dim a As Attribute = TryCast(f.GetSpecificFeature2, Attribute)
                 If a IsNot Nothing AndAlso TypeOf a.GetEntity2 Is Feature AndAlso ParamText(a, "REFFEATUREID") = Str(mStruct.CavityID) Then res = a.GetEntity2
