@@ -73,7 +73,7 @@ Partial Public Class frmInsertCavity
 End Class
 
 Partial Public Class frmInsetMHnew
-    Friend oCavityStruct As CCavityStructure
+    Friend oCavityStruct As New CCavityStructure
     Friend oGraphics As VESTCavityGraphics975.CreateGraphics
     Friend oLVariable As LayoutVariables
     Friend oUtility As Utility

@@ -31,8 +31,8 @@ Partial Public Class frmInsertMountingHole
         ' Only one dialog may exist at a time. While one is open a second call returns Nothing, so
         ' callers must check the result before showing it.
         If myInstance Is Nothing Then
-            myInstance = New frmInsertMountingHole(Value, oDocument, nLengthUnit)
             resManager = New VestLocalization.ResManager()
+            myInstance = New frmInsertMountingHole(Value, oDocument, nLengthUnit)
             Return myInstance
         Else
             Return Nothing
@@ -75,9 +75,8 @@ Partial Public Class frmInsertMountingHole
     Public Sub New(ByRef Value As SW.SldWorks, ByRef oDocument As SW.ModelDoc2, ByVal nLengthUnit As SWCONST.swLengthUnit_e)
         MyBase.New()
         InitializeComponent()
-        ' The shared resource manager must already be set before the constructor runs, for example
-        ' through SetResourceManager. GetInstance assigns its own manager only after construction,
-        ' and FormClosed clears it again.
+        ' The shared resource manager must already be set before the constructor runs: GetInstance
+        ' assigns its own manager first, and FormClosed clears it again.
         resManager.UpdateFromResourceFile(Controls, Me.Text)
         resManager.UpdateToolTipFromResourseFile(Controls, ToolTip1)
 

@@ -137,7 +137,11 @@ Public Class frmInsetMHnew
     End Sub
     Private Sub frmInsetMHnew_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         Try
-            SetDialogPosition(Me, oSWApp, True, False)
+            ' Failure to position the dialog must not stop it from loading.
+            Try
+                SetDialogPosition(Me, oSWApp, True, False)
+            Catch ex As Exception
+            End Try
             txtComponentID.Text = My.Settings.MHcompID
             Dim LengthUnitName As String = String.Empty
             Dim DefaultLib As String = String.Empty

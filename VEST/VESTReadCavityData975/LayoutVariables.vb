@@ -172,9 +172,9 @@ Namespace VESTReadCavityData975.Extensions.classes
             Return o
         End Function
 
-        ''' <summary>The block's size along X, Y, Z in the part unit, and its minimum corner.</summary>
-        Public Sub GetManifoldSize(ByVal app As Object, ByVal d As Object, ByRef x As Double, ByRef y As Double, ByRef z As Double,
-                                   Optional ByRef x0 As Double = 0, Optional ByRef y0 As Double = 0, Optional ByRef z0 As Double = 0)
+        ''' <summary>The block's size in the part unit along X, Z (its height) and Y, in the callers' order, and its minimum corner in the same order.</summary>
+        Public Sub GetManifoldSize(ByVal app As Object, ByVal d As Object, ByRef x As Double, ByRef z As Double, ByRef y As Double,
+                                   Optional ByRef x0 As Double = 0, Optional ByRef z0 As Double = 0, Optional ByRef y0 As Double = 0)
             Dim m As ModelDoc2 = Doc(d)
             Dim k As Double = Utility.UnitFactor(getMDToolsUnitOfMeasurement(app, m))
             Try

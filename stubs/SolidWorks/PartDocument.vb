@@ -921,7 +921,7 @@ Namespace SolidWorks.Interop.sldworks
             Return best
         End Function
 
-        ' Selects the first planar face of the part hit by the ray (or passing within RayRadius of its start).
+        ' Selects the first planar face of the part hit by the ray, from its start on (faces behind the start are not hit).
         Public Function SelectByRay(PointX As Double, PointY As Double, PointZ As Double, RayVecX As Double, RayVecY As Double, RayVecZ As Double, RayRadius As Double, TypeWanted As Integer, Append As Boolean, Mark As Integer, SelOption As Integer) As Boolean Implements ModelDocExtension.SelectByRay
             If doc.Body Is Nothing OrElse TypeWanted <> swconst.swSelectType_e.swSelFACES Then Return False
             Dim p = New Double() {PointX, PointY, PointZ}, v = MathVectorClass.Unit(New Double() {RayVecX, RayVecY, RayVecZ})
@@ -932,7 +932,7 @@ Namespace SolidWorks.Interop.sldworks
                 Dim t As Double
                 If Math.Abs(den) < 0.000000001 Then Continue For
                 t = dist / den
-                If t < -RayRadius OrElse t >= bestT Then Continue For
+                If t < -0.000000001 OrElse t >= bestT Then Continue For
                 Dim hit = New Double() {p(0) + v(0) * t, p(1) + v(1) * t, p(2) + v(2) * t}
                 If Not f.Contains(hit) Then Continue For
                 best = f : bestT = t : bestHit = hit
