@@ -4,7 +4,8 @@ Imports NorveTro
 Imports Xunit
 
 Public Class MoveTests
-    Private Shared Function Part(ByRef app As SldWorksClass, ByVal unit As swLengthUnit_e) As ModelDoc2
+    ''' <summary>A block part in the given unit (an inch part says so in its block attribute), the frame a window.</summary>
+    Friend Shared Function Part(ByRef app As SldWorksClass, ByVal unit As swLengthUnit_e) As ModelDoc2
         Dim doc As ModelDoc2 = NewPart(app)
         CType(app.Frame(), FrameClass).Handle = New Form().Handle
         If unit = swLengthUnit_e.swINCHES Then
@@ -17,91 +18,104 @@ Public Class MoveTests
         Return doc
     End Function
 
+    ''' <summary>A clearance bolt hole from the library at (x, y) on the top face, built by the engine.</summary>
     Private Shared Function Hole(ByVal app As SldWorksClass, ByVal doc As ModelDoc2, ByVal unit As swLengthUnit_e, ByVal id As String, ByVal x As Double, ByVal y As Double) As Feature
         Dim mm As Boolean = unit = swLengthUnit_e.swMM
         Dim clib As New VESTDatabaseutility975.CavityLibrary(VESTReadCavityData975.Extensions.classes.LayoutVariables.LibraryPath, If(mm, "MM", "Inch"))
         Dim cav As VESTManifold975.Cavity = clib.GetSelectedCavity(If(mm, "Bolt Holes (Metric)", "Bolt Holes (UNC)"), If(mm, "M8 Clearance", "5/16 Clearance"), Nothing)
         Dim pt As MathPoint = app.GetMathUtility().CreatePoint(New Double() {x, y, 0})
-        Dim eng As New CavityByRevolution(app, doc, unit)
-        Dim shown = Messages(Sub() eng.CreateMountingHole(cav, FaceWithNormal(doc, 0, 0, 1), pt, id, 0, 0))
-        For Each s In shown : Console.WriteLine("MSGH " & s) : Next
+        Assert.Empty(Messages(Sub() Call New CavityByRevolution(app, doc, unit).CreateMountingHole(cav, FaceWithNormal(doc, 0, 0, 1), pt, id, 0, 0)))
         Return CObj(doc).FindFeature(id & "-BH")
     End Function
 
+    ''' <summary>The cavity's centre read back through CavityData, in the top face's frame, in the unit.</summary>
     Private Shared Function Centre(ByVal app As SldWorksClass, ByVal doc As ModelDoc2, ByVal name As String, ByVal unit As swLengthUnit_e) As Double()
         Dim cd As New VESTReadCavityData975.Extensions.classes.CavityData(app, CObj(doc).FindFeature(name), doc, unit)
-        Dim ok As Boolean = cd.PrepareCavityForRead
+        Assert.True(cd.PrepareCavityForRead)
         Dim c As MathPoint = Nothing
         cd.CavityCenterModelCord(c)
-        Return c.ArrayData
+        Dim frame As New VESTCavityGraphics975.CoordinateSystem(app, doc)
+        frame.GetCoordinateSystemFromFace(FaceWithNormal(doc, 0, 0, 1), Nothing, True)
+        Dim k As Double = If(unit = swLengthUnit_e.swMM, 0.001, 0.0254)
+        Dim p As Double() = c.MultiplyTransform(frame.GetTransformation().Inverse()).ArrayData
+        Return {Math.Round(p(0) / k, 4), Math.Round(p(1) / k, 4)}
+    End Function
+
+    Private Shared Function Open(ByVal app As SldWorksClass, ByVal doc As ModelDoc2, ByVal cavity As Object, ByVal unit As swLengthUnit_e) As frmMove
+        Dim frm As frmMove = Nothing
+        Assert.Empty(Messages(Sub()
+                                  frm = If(TypeOf cavity Is Face2, New frmMove(CType(app, SldWorks), doc, CType(cavity, Face2), unit), New frmMove(CType(app, SldWorks), doc, CType(cavity, Feature), unit))
+                                  frm.ShowForm()
+                              End Sub))
+        Return frm
     End Function
 
     <Fact>
-    Public Sub Explore2()
-        Dim unit = swLengthUnit_e.swMM
-        Dim app As SldWorksClass = Nothing
-        Dim doc As ModelDoc2 = Part(app, unit)
-        Dim feat As Feature = Hole(app, doc, unit, "H1", 0.03, -0.02)
-        Dim face As Face2 = CObj(feat).Faces(0)
-        Dim frm As frmMove = Nothing
-        Dim shown = Messages(Sub()
-                                 frm = New frmMove(CType(app, SldWorks), doc, face, unit)
-                                 frm.ShowForm()
-                             End Sub)
-        For Each s In shown : Console.WriteLine("MSG1 " & s) : Next
-        Console.WriteLine("x " & frm.txtDistX.Text & " y " & frm.txtDistY.Text)
-        Later(Sub()
-                  For Each f In Application.OpenForms.OfType(Of frmChangeOrigin)().ToList()
-                      f.txtX.Text = "10" : f.txtY.Text = "-5"
-                      f.cmdOK.PerformClick()
-                  Next
-              End Sub)
-        shown = Messages(Sub() frm.cmdChangeOrigin.PerformClick())
-        For Each s In shown : Console.WriteLine("MSG2 " & s) : Next
-        Console.WriteLine("after origin x " & frm.txtDistX.Text & " y " & frm.txtDistY.Text & " vis " & frm.Visible)
-        frm.txtDistX.Text = "abc"
-        shown = Messages(Sub() frm.cmdOk.PerformClick())
-        For Each s In shown : Console.WriteLine("MSG3 " & s) : Next
-        frm.txtDistX.Text = "30" : frm.txtDistY.Text = "-30"
-        shown = Messages(Sub() frm.cmdOk.PerformClick())
-        For Each s In shown : Console.WriteLine("MSG4 " & s) : Next
-        Console.WriteLine("centre " & String.Join(",", Centre(app, doc, "H1-BH", unit)))
-    End Sub
-
-    <Fact>
-    Public Sub Explore()
+    Public Sub OkMovesTheCavityToTheTypedDistancePlusIncrementInMmAndInch()
         For Each unit In {swLengthUnit_e.swMM, swLengthUnit_e.swINCHES}
             Dim app As SldWorksClass = Nothing
             Dim doc As ModelDoc2 = Part(app, unit)
             Dim feat As Feature = Hole(app, doc, unit, "H1", 0.03, -0.02)
             Hole(app, doc, unit, "H2", 0.07, -0.05)
-            Console.WriteLine("feat " & (feat IsNot Nothing) & " unit " & unit & " doc unit " & New VESTReadCavityData975.Extensions.classes.LayoutVariables(app, doc).getMDToolsUnitOfMeasurement(app, doc) & " prec " & New VESTReadCavityData975.Extensions.classes.LayoutVariables(app, doc).GetCurrentPrecision(app, doc, 0))
-            Dim frm As frmMove = Nothing
-            Dim shown = Messages(Sub()
-                                     frm = New frmMove(CType(app, SldWorks), doc, feat, unit)
-                                     frm.ShowForm()
-                                 End Sub)
-            For Each s In shown : Console.WriteLine("MSG1 " & s) : Next
-            Console.WriteLine("x " & frm.txtDistX.Text & " y " & frm.txtDistY.Text & " ix " & frm.txtIncDistX.Text & " iy " & frm.txtIncDistY.Text & " vis " & frm.Visible)
-            Dim m = CObj(doc).ViewManager.Manipulators
-            Console.WriteLine("manips " & m.Count)
-            For Each mm In m : Console.WriteLine("manip " & If(mm.Handler Is Nothing, "-", mm.Handler.GetType().Name) & " removed " & mm.Removed) : Next
-            If m.Count > 0 Then
-                shown = Messages(Sub() m(m.Count - 1).HostDrag(1, 0.05, -0.03, 0))
-                For Each s In shown : Console.WriteLine("MSGD " & s) : Next
-                Console.WriteLine("after drag x " & frm.txtDistX.Text & " y " & frm.txtDistY.Text)
-            End If
-            If unit = swLengthUnit_e.swMM Then
-                frm.txtDistX.Text = "40" : frm.txtIncDistX.Text = "5"
-                frm.txtDistY.Text = "-25" : frm.txtIncDistY.Text = "-5"
-            Else
-                frm.txtDistX.Text = "1.5" : frm.txtIncDistX.Text = "0.25"
-                frm.txtDistY.Text = "-1" : frm.txtIncDistY.Text = "-0.5"
-            End If
-            shown = Messages(Sub() frm.cmdOk.PerformClick())
-            For Each s In shown : Console.WriteLine("MSG2 " & s) : Next
-            Console.WriteLine("centre " & String.Join(",", Centre(app, doc, "H1-BH", unit)) & " other " & String.Join(",", Centre(app, doc, "H2-BH", unit)))
-            Console.WriteLine("undo " & String.Join("|", CObj(doc).UndoRecords) & " notes " & CObj(doc).Notes.Count)
+            Dim frm As frmMove = Open(app, doc, feat, unit)
+            Dim typed As Double() = If(unit = swLengthUnit_e.swMM, {40, 5, -25, -5}, {1.5, 0.25, -1, -0.5})
+            frm.txtDistX.Text = CStr(typed(0)) : frm.txtIncDistX.Text = CStr(typed(1))
+            frm.txtDistY.Text = CStr(typed(2)) : frm.txtIncDistY.Text = CStr(typed(3))
+            Assert.Empty(Messages(Sub() frm.cmdOk.PerformClick()))
+            Assert.Equal({typed(0) + typed(1), typed(2) + typed(3)}, Centre(app, doc, "H1-BH", unit))
+            Assert.Equal(If(unit = swLengthUnit_e.swMM, {70.0, -50.0}, {2.7559, -1.9685}), Centre(app, doc, "H2-BH", unit))
         Next
+    End Sub
+
+    <Fact>
+    Public Sub TheFormShowsTheCentreAndADragWritesThePointProjectedOnTheFaceAlongItsHandle()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = Part(app, swLengthUnit_e.swMM)
+        Dim frm As frmMove = Open(app, doc, Hole(app, doc, swLengthUnit_e.swMM, "H1", 0.03, -0.02), swLengthUnit_e.swMM)
+        Assert.Equal({"30", "-20"}, {frm.txtDistX.Text, frm.txtDistY.Text})
+        Dim triad As ManipulatorClass = CType(doc, PartDocClass).ViewManager.Manipulators.Single(Function(m) TypeOf m.Handler Is swTriadManipHdlrMoveCavity)
+        triad.HostDrag(0, 0.05, -0.03, 0.01)
+        Assert.Equal({"50", "-30"}, {frm.txtDistX.Text, frm.txtDistY.Text})
+        triad.HostDrag(1, 0.06, -0.07, 0)
+        Assert.Equal({"60", "-30"}, {frm.txtDistX.Text, frm.txtDistY.Text})
+        triad.HostDrag(2, 0.02, -0.04, 0)
+        Assert.Equal({"60", "-40"}, {frm.txtDistX.Text, frm.txtDistY.Text})
+        Assert.Empty(Messages(Sub() frm.cmdOk.PerformClick()))
+        Assert.Equal({60.0, -40.0}, Centre(app, doc, "H1-BH", swLengthUnit_e.swMM))
+    End Sub
+
+    <Fact>
+    Public Sub AfterChangeOriginTheDistancesAreFromTheNewOrigin()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = Part(app, swLengthUnit_e.swMM)
+        Dim feat As Feature = Hole(app, doc, swLengthUnit_e.swMM, "H1", 0.03, -0.02)
+        Dim frm As frmMove = Open(app, doc, CObj(feat).Faces(0), swLengthUnit_e.swMM)
+        Later(Sub()
+                  Dim origin As frmChangeOrigin = Application.OpenForms.OfType(Of frmChangeOrigin)().Single()
+                  origin.txtX.Text = "10" : origin.txtY.Text = "-5"
+                  origin.cmdOK.PerformClick()
+              End Sub)
+        Assert.Empty(Messages(Sub() frm.cmdChangeOrigin.PerformClick()))
+        Assert.Equal({"20", "-15"}, {frm.txtDistX.Text, frm.txtDistY.Text})
+        frm.txtDistX.Text = "30" : frm.txtDistY.Text = "-30"
+        Assert.Empty(Messages(Sub() frm.cmdOk.PerformClick()))
+        Assert.Equal({40.0, -35.0}, Centre(app, doc, "H1-BH", swLengthUnit_e.swMM))
+    End Sub
+
+    <Fact>
+    Public Sub ANonNumericOrOffTheFaceDistanceIsRefusedAndTheCavityStays()
+        Dim res As New VestLocalization.ResManager()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = Part(app, swLengthUnit_e.swMM)
+        Dim frm As frmMove = Open(app, doc, Hole(app, doc, swLengthUnit_e.swMM, "H1", 0.03, -0.02), swLengthUnit_e.swMM)
+        For Each box In {frm.txtDistX, frm.txtIncDistY}
+            Dim old As String = box.Text
+            box.Text = "abc"
+            Assert.Equal({res.GetString("PleaseEnterANumericValue")}, Messages(Sub() frm.cmdOk.PerformClick()))
+            box.Text = old
+        Next
+        frm.txtDistY.Text = "25"
+        Assert.Equal({res.GetString("TheCavityCouldNotBeMovedBeyondTheBlockFace")}, Messages(Sub() frm.cmdOk.PerformClick()))
+        Assert.Equal({30.0, -20.0}, Centre(app, doc, "H1-BH", swLengthUnit_e.swMM))
     End Sub
 End Class
