@@ -85,6 +85,29 @@ Public Class MountingHoleTests
         Assert.Equal(4, Holes(doc).Count)
     End Sub
 
+    <Fact>
+    Public Sub SchematicPresetsOpenTheDialogWithTheirCavityHoleCountDepthAndDistance()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = NewPart(app)
+        Dim clib As New VESTDatabaseutility975.CavityLibrary(VESTReadCavityData975.Extensions.classes.LayoutVariables.LibraryPath, "MM")
+        Dim frm As frmInsetMHnew = Nothing
+        Assert.Empty(Messages(Sub()
+                                  ' As EditCavity.InsertMountingHolesHyDrawInterface sets them before DisplayForm.
+                                  frmInsetMHnew.SetResourceManager(New VestLocalization.ResManager())
+                                  frm = frmInsetMHnew.GetInstance(app, doc, swLengthUnit_e.swMM)
+                                  frm.oMHoleCavity = clib.GetSelectedCavity("Bolt Holes (Metric)", "M8 Clearance", Nothing)
+                                  frm.NumberofMH = 2
+                                  frm.chkThrough.Checked = False
+                                  frm.PopulateDataFromLibrary = True
+                                  frm.txtDist.Text = CStr(12.5)
+                                  frm.DisplayForm()
+                                  CObj(doc).HostSelect(FaceWithNormal(doc, 0, 0, 1), 0.05, -0.04, 0)
+                                  frm.txtComponentID.Text = "MH"
+                                  frm.btnOK.PerformClick()
+                              End Sub))
+        Assert.Equal({"MH1-BH 12.5,-12.5,0 9x30", "MH2-BH 87.5,-67.5,0 9x30"}, Holes(doc))
+    End Sub
+
     ''' <summary>The old dialog from its GetInstance: library cavity, edge distance, OK, then the face in SysaVo's face picker.</summary>
     Private Shared Function OldDialog(ByVal app As SldWorksClass, ByVal doc As ModelDoc2, ByVal unit As swLengthUnit_e, ByVal cavity As String, ByVal dist As String, ByVal face As Face2) As List(Of String)
         Dim frm As frmInsertMountingHole = frmInsertMountingHole.GetInstance(app, doc, unit)
