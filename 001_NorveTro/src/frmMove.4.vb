@@ -148,7 +148,12 @@ Partial Class frmMove
 			End If
 
 			If IsSlotSelected = False Then
-				oCavData.MoveCavity(oNewCavityCenter, oCavData.IsSunCavity)
+				' A footprint moves whole: its members keep their offsets from the parent.
+				If oCavData.IsFootPrint Then
+					oCavData.MoveFootprintUsingChildCavity(oNewCavityCenter)
+				Else
+					oCavData.MoveCavity(oNewCavityCenter, oCavData.IsSunCavity)
+				End If
 			Else
 				If oCavData.IsVirtual Then
 					oCavData.MoveCavity(oNewCavityCenter, oCavData.IsSunCavity)
