@@ -69,4 +69,43 @@ Public Class FootprintMoveTests
             Assert.Equal(f2, Centres(app, doc, "F2", unit))
         Next
     End Sub
+
+    <Fact>
+    Public Sub TypingAMembersPlaceOnItsFaceMovesItsParentAndAllMembersByTheSameOffset()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = TwoFootprints(app, swLengthUnit_e.swMM)
+        Dim f1 = Centres(app, doc, "F1", swLengthUnit_e.swMM), f2 = Centres(app, doc, "F2", swLengthUnit_e.swMM)
+        Dim frm As frmMove = Open(app, doc, CObj(CObj(doc).FindFeature("F1-A")).Faces(0), swLengthUnit_e.swMM)
+        Assert.Equal({"43.7", "-28.9"}, {frm.txtDistX.Text, frm.txtDistY.Text})
+        frm.txtDistX.Text = "60" : frm.txtDistY.Text = "-20"
+        Assert.Empty(Messages(Sub() frm.cmdOk.PerformClick()))
+        Assert.Equal(Shifted(f1, 16.3, 8.9), Centres(app, doc, "F1", swLengthUnit_e.swMM))
+        Assert.Equal(f2, Centres(app, doc, "F2", swLengthUnit_e.swMM))
+    End Sub
+
+    <Fact>
+    Public Sub AMemberWhoseParentWouldLeaveTheFaceClosesTheFormAndTheFootprintStays()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = TwoFootprints(app, swLengthUnit_e.swMM)
+        Dim f1 = Centres(app, doc, "F1", swLengthUnit_e.swMM)
+        Dim frm As frmMove = Open(app, doc, CObj(doc).FindFeature("F1-A"), swLengthUnit_e.swMM)
+        frm.txtDistY.Text = "-75"
+        Assert.Empty(Messages(Sub() frm.cmdOk.PerformClick()))
+        Assert.True(frm.IsDisposed)
+        Assert.Equal(f1, Centres(app, doc, "F1", swLengthUnit_e.swMM))
+    End Sub
+
+    <Fact>
+    Public Sub ASuppressedMemberMovesWithItsFootprintAndStaysSuppressed()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = TwoFootprints(app, swLengthUnit_e.swMM)
+        Dim f1 = Centres(app, doc, "F1", swLengthUnit_e.swMM)
+        Dim t As Feature = CObj(doc).FindFeature("F1-T")
+        Assert.True(New LayoutVariables(app, doc).SuppressUnSuppressCavityOrFP(app, t, False))
+        Dim frm As frmMove = Open(app, doc, CObj(doc).FindFeature("F1-P"), swLengthUnit_e.swMM)
+        frm.txtIncDistX.Text = "-20"
+        Assert.Empty(Messages(Sub() frm.cmdOk.PerformClick()))
+        Assert.Equal(Shifted(f1, -20, 0), Centres(app, doc, "F1", swLengthUnit_e.swMM))
+        Assert.True(CBool(t.IsSuppressed2(swInConfigurationOpts_e.swThisConfiguration, doc.GetConfigurationNames())(0)))
+    End Sub
 End Class
