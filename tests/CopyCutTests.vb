@@ -9,21 +9,6 @@ Public Class CopyCutTests
         Return New VestLocalization.ResManager().GetString(key)
     End Function
 
-    Private Shared Function InsertCavity(app As SldWorksClass, doc As ModelDoc2, unit As swLengthUnit_e, libName As String, cavName As String, id As String,
-                                         face As Face2, x As Double, y As Double, z As Double) As List(Of String)
-        Dim frm As New frmInsertCavity(app, doc, unit)
-        Dim shown As List(Of String) = Messages(Sub() frm.ShowForm())
-        frm.lstLibraryName.SelectedItem = libName
-        frm.lstCavityName.SelectedItem = cavName
-        frm.txtComponentID.Text = id
-        shown.AddRange(Messages(Sub() frm.cmdOK.PerformClick()))
-        Dim loc As frmSpecifyLocation = Application.OpenForms.OfType(Of frmSpecifyLocation)().FirstOrDefault()
-        If loc Is Nothing Then frm.Close() : Return shown
-        shown.AddRange(Messages(Sub() CObj(doc).HostSelect(face, x, y, z)))
-        shown.AddRange(Messages(Sub() loc.cmdOK.PerformClick()))
-        Return shown
-    End Function
-
     ''' <summary>A block with a drill hole D1 on its +X face and a cartridge valve V1 on its +Z face.</summary>
     Private Shared Function PartWithTwoCavities(ByRef app As SldWorksClass, unit As swLengthUnit_e) As ModelDoc2
         Dim doc As ModelDoc2 = NewPart(app)

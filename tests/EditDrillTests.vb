@@ -9,22 +9,6 @@ Imports Xunit
 Public Class EditDrillTests
     Private Shared ReadOnly Res As New ResManager()
 
-    ''' <summary>Puts a library cavity on the face through the insert dialogs; returns the messages shown.</summary>
-    Friend Shared Function InsertCavity(app As SldWorksClass, doc As ModelDoc2, unit As swLengthUnit_e, libName As String, cavName As String, id As String,
-                                        face As Face2, x As Double, y As Double, z As Double) As List(Of String)
-        Dim frm As New frmInsertCavity(app, doc, unit)
-        Dim shown As List(Of String) = Messages(Sub() frm.ShowForm())
-        frm.lstLibraryName.SelectedItem = libName
-        frm.lstCavityName.SelectedItem = cavName
-        frm.txtComponentID.Text = id
-        shown.AddRange(Messages(Sub() frm.cmdOK.PerformClick()))
-        Dim loc As frmSpecifyLocation = Application.OpenForms.OfType(Of frmSpecifyLocation)().FirstOrDefault()
-        If loc Is Nothing Then frm.Close() : Return shown
-        shown.AddRange(Messages(Sub() CObj(doc).HostSelect(face, x, y, z)))
-        shown.AddRange(Messages(Sub() loc.cmdOK.PerformClick()))
-        Return shown
-    End Function
-
     ''' <summary>A cavity read back from the part.</summary>
     Private Shared Function Read(app As SldWorksClass, doc As ModelDoc2, name As String, unit As swLengthUnit_e) As CavityData
         Dim cd As New CavityData(app, CObj(doc).FindFeature(name), doc, unit)

@@ -5,22 +5,6 @@ Imports NorveTro
 Imports Xunit
 
 Public Class FootprintTests
-    ''' <summary>A user's insert from the library (frmInsertCavity, face pick, frmSpecifyLocation); returns the message texts.</summary>
-    Private Shared Function InsertCavity(app As SldWorksClass, doc As ModelDoc2, unit As swLengthUnit_e, libName As String, cavName As String, id As String,
-                                         face As Face2, x As Double, y As Double, z As Double) As List(Of String)
-        Dim frm As New frmInsertCavity(app, doc, unit)
-        Dim shown As List(Of String) = Messages(Sub() frm.ShowForm())
-        frm.lstLibraryName.SelectedItem = libName
-        frm.lstCavityName.SelectedItem = cavName
-        frm.txtComponentID.Text = id
-        shown.AddRange(Messages(Sub() frm.cmdOK.PerformClick()))
-        Dim loc As frmSpecifyLocation = Application.OpenForms.OfType(Of frmSpecifyLocation)().FirstOrDefault()
-        If loc Is Nothing Then frm.Close() : Return shown
-        shown.AddRange(Messages(Sub() CObj(doc).HostSelect(face, x, y, z)))
-        shown.AddRange(Messages(Sub() loc.cmdOK.PerformClick()))
-        Return shown
-    End Function
-
     ''' <summary>A block with the D03 footprint in mm on the top face (F1) and in inch on face A (F2).</summary>
     Private Shared Function TwoFootprints(ByRef app As SldWorksClass) As ModelDoc2
         Dim doc As ModelDoc2 = NewPart(app)

@@ -5,29 +5,6 @@ Imports NorveTro
 Imports Xunit
 
 Public Class InsertTests
-    ''' <summary>A user's insert: the dialog's library, cavity, ID and nets, OK, the face pick, then the location dialog's OK.
-    ''' Returns the texts of the message boxes shown.</summary>
-    Friend Shared Function InsertCavity(app As SldWorksClass, doc As ModelDoc2, unit As swLengthUnit_e, libName As String, cavName As String, id As String,
-                                        face As Face2, x As Double, y As Double, z As Double, ParamArray nets() As String) As List(Of String)
-        Dim frm As New frmInsertCavity(app, doc, unit)
-        Dim shown As List(Of String) = Messages(Sub() frm.ShowForm())
-        frm.lstLibraryName.SelectedItem = libName
-        frm.lstCavityName.SelectedItem = cavName
-        frm.txtComponentID.Text = id
-        For i As Integer = 0 To nets.Length - 1
-            frm.Controls.Find("_txtNetName_" & i, True)(0).Text = nets(i)
-        Next
-        shown.AddRange(Messages(Sub() frm.cmdOK.PerformClick()))
-        Dim loc As frmSpecifyLocation = Application.OpenForms.OfType(Of frmSpecifyLocation)().FirstOrDefault()
-        If loc Is Nothing Then
-            frm.Close()
-            Return shown
-        End If
-        shown.AddRange(Messages(Sub() CObj(doc).HostSelect(face, x, y, z)))
-        shown.AddRange(Messages(Sub() loc.cmdOK.PerformClick()))
-        Return shown
-    End Function
-
     Private Shared Sub AssertHoleAt(feat As Object, x As Double, y As Double, z As Double, nx As Double, ny As Double, nz As Double)
         Dim hole As AdvancedHoleFeatureClass = CType(feat, AdvancedHoleFeatureClass)
         Assert.Equal({x, y, z}, hole.Position.Select(Function(v) Math.Round(v, 4)))

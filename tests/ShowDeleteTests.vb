@@ -7,24 +7,6 @@ Imports Xunit
 Public Class ShowDeleteTests
     Private Shared ReadOnly Res As New VestLocalization.ResManager()
 
-    Friend Shared Function InsertCavity(app As SldWorksClass, doc As ModelDoc2, unit As swLengthUnit_e, libName As String, cavName As String, id As String,
-                                        face As Face2, x As Double, y As Double, z As Double, ParamArray nets() As String) As List(Of String)
-        Dim frm As New frmInsertCavity(app, doc, unit)
-        Dim shown As List(Of String) = Messages(Sub() frm.ShowForm())
-        frm.lstLibraryName.SelectedItem = libName
-        frm.lstCavityName.SelectedItem = cavName
-        frm.txtComponentID.Text = id
-        For i As Integer = 0 To nets.Length - 1
-            frm.Controls.Find("_txtNetName_" & i, True)(0).Text = nets(i)
-        Next
-        shown.AddRange(Messages(Sub() frm.cmdOK.PerformClick()))
-        Dim loc As frmSpecifyLocation = Application.OpenForms.OfType(Of frmSpecifyLocation)().FirstOrDefault()
-        If loc Is Nothing Then frm.Close() : Return shown
-        shown.AddRange(Messages(Sub() CObj(doc).HostSelect(face, x, y, z)))
-        shown.AddRange(Messages(Sub() loc.cmdOK.PerformClick()))
-        Return shown
-    End Function
-
     ''' <summary>A block with a valve on top (V1, mm), a drill on the right face (D1, mm) and one on the front (D2, inch).</summary>
     Private Shared Function ThreeCavities(ByRef app As SldWorksClass) As ModelDoc2
         Dim doc As ModelDoc2 = NewPart(app)

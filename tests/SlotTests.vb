@@ -9,21 +9,6 @@ Public Class SlotTests
         Return New VestLocalization.ResManager().GetString(key)
     End Function
 
-    Private Shared Function InsertCavity(app As SldWorksClass, doc As ModelDoc2, unit As swLengthUnit_e, libName As String, cavName As String, id As String,
-                                         face As Face2, x As Double, y As Double, z As Double) As List(Of String)
-        Dim frm As New frmInsertCavity(app, doc, unit)
-        Dim shown As List(Of String) = Messages(Sub() frm.ShowForm())
-        frm.lstLibraryName.SelectedItem = libName
-        frm.lstCavityName.SelectedItem = cavName
-        frm.txtComponentID.Text = id
-        shown.AddRange(Messages(Sub() frm.cmdOK.PerformClick()))
-        Dim loc As frmSpecifyLocation = Application.OpenForms.OfType(Of frmSpecifyLocation)().FirstOrDefault()
-        If loc Is Nothing Then frm.Close() : Return shown
-        shown.AddRange(Messages(Sub() CObj(doc).HostSelect(face, x, y, z)))
-        shown.AddRange(Messages(Sub() loc.cmdOK.PerformClick()))
-        Return shown
-    End Function
-
     Private Shared Function Read(app As SldWorksClass, doc As ModelDoc2, name As String, Optional unit As swLengthUnit_e = swLengthUnit_e.swMM) As CavityData
         Dim feat As Object = CObj(doc).FindFeature(name)
         If feat Is Nothing Then Return Nothing

@@ -1,5 +1,7 @@
 Imports System.Reflection
 Imports SolidWorks.Interop.sldworks
+Imports SolidWorks.Interop.swconst
+Imports NorveTro
 
 ''' <summary>What a user does around the code under test: picks in the part and answers message boxes.</summary>
 Friend Module Ui
@@ -52,5 +54,28 @@ Friend Module Ui
             timer.Dispose()
         End Try
         Return texts
+    End Function
+
+    ''' <summary>A user's insert: the dialog's library, cavity, ID and nets, OK, the face pick, then the location dialog's OK.
+    ''' Returns the texts of the message boxes shown.</summary>
+    Friend Function InsertCavity(app As SldWorksClass, doc As ModelDoc2, unit As swLengthUnit_e, libName As String, cavName As String, id As String,
+                                        face As Face2, x As Double, y As Double, z As Double, ParamArray nets() As String) As List(Of String)
+        Dim frm As New frmInsertCavity(app, doc, unit)
+        Dim shown As List(Of String) = Messages(Sub() frm.ShowForm())
+        frm.lstLibraryName.SelectedItem = libName
+        frm.lstCavityName.SelectedItem = cavName
+        frm.txtComponentID.Text = id
+        For i As Integer = 0 To nets.Length - 1
+            frm.Controls.Find("_txtNetName_" & i, True)(0).Text = nets(i)
+        Next
+        shown.AddRange(Messages(Sub() frm.cmdOK.PerformClick()))
+        Dim loc As frmSpecifyLocation = Application.OpenForms.OfType(Of frmSpecifyLocation)().FirstOrDefault()
+        If loc Is Nothing Then
+            frm.Close()
+            Return shown
+        End If
+        shown.AddRange(Messages(Sub() CObj(doc).HostSelect(face, x, y, z)))
+        shown.AddRange(Messages(Sub() loc.cmdOK.PerformClick()))
+        Return shown
     End Function
 End Module
