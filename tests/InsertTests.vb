@@ -71,6 +71,12 @@ Public Class InsertTests
         frm.txtLibraryPath.Text = IO.Path.GetTempPath()
         Assert.Equal({"Library database does not exist."}, Messages(Sub() frm.cmdApply.PerformClick()))
         frm.Close()
+
+        ' A SolidWorks older than 2019 (revision 27): the location dialog refuses and closes.
+        app.Revision = "26.0.0"
+        Dim res As New VestLocalization.ResManager()
+        Assert.Equal({res.GetString("Mdtools975SupportsSolidworks2019AndHigher") & res.GetString("AS4") & vbCrLf & res.GetString("PleaseUpgradeYourSolidworksToUseMdtools975")},
+                     InsertCavity(app, doc, swLengthUnit_e.swMM, "Drill Holes", "DH 8", "D3", top, 0.02, -0.02, 0))
         Assert.Equal(1, CType(CObj(doc).AllFeatures(), IEnumerable(Of Object)).Count(Function(f) f.GetTypeName2() = "AdvHoleWzd"))
     End Sub
 

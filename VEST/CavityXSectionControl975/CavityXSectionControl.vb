@@ -19,7 +19,6 @@ Namespace CavityXSectionControl975
         Public Property ShowLSLabel As Boolean
         Public Property ShowDimensionFromLS As Boolean
         Public Property ShowPlugProfile As Boolean
-        Public Property DrawingScale As Double = 1
         ''' <summary>Unit of the cavity's values, "MM" or "INCH"; labels carry it.</summary>
         Public Property Unit As String = "MM"
 
@@ -63,7 +62,7 @@ Namespace CavityXSectionControl975
             If st.Count = 0 Then Return 1
             Dim depth As Double = st(st.Count - 1)(2), r As Double = st.Max(Function(s) s(0))
             Dim w As Double = If(ActualWidth > 0, ActualWidth, 300), h As Double = If(ActualHeight > 0, ActualHeight, 300)
-            Return Math.Min((w - 40) / Math.Max(r, 0.000001), (h - 40) / Math.Max(depth, 0.000001)) * DrawingScale
+            Return Math.Min((w - 40) / Math.Max(r, 0.000001), (h - 40) / Math.Max(depth, 0.000001))
         End Function
 
         Private Function Pt(ByVal r As Double, ByVal depth As Double, ByVal k As Double) As Point

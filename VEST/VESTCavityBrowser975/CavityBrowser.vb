@@ -15,7 +15,6 @@ Namespace VESTCavityBrowser975
 
         Public Property differUpdate As Boolean
         Public ReadOnly Property Items As New List(Of String)
-        Public Event BrowserUpdated As EventHandler
 
         Public Sub New(Optional ByVal app As Object = Nothing, Optional ByVal doc As Object = Nothing)
             swApp = TryCast(app, SldWorks) : swModel = TryCast(doc, ModelDoc2)
@@ -29,7 +28,6 @@ Namespace VESTCavityBrowser975
             For Each c As CavityData In New LayoutVariables(swApp, m).GetAllCavityDataCollection(swApp, m)
                 Items.Add(c.DisplayName & " | " & c.CavityType & " | " & c.GetPortNetName(1))
             Next
-            RaiseEvent BrowserUpdated(Me, EventArgs.Empty)
         End Sub
 
     End Class

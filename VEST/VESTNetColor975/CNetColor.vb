@@ -70,10 +70,6 @@ Namespace VESTNetColor975
             pressure = Param(NetAttribute(app, TryCast(doc, ModelDoc2), Trim(net), False), "VESTNETMAXPRESSURE")
         End Sub
 
-        Public Sub SetNetMaxPressure(ByVal app As SldWorks, ByVal net As String, ByVal pressure As String, ByVal doc As ModelDoc2)
-            SetParam(NetAttribute(app, doc, Trim(net), True), "VESTNETMAXPRESSURE", pressure)
-        End Sub
-
     End Class
 
 End Namespace

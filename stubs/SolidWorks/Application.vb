@@ -212,8 +212,11 @@ Namespace SolidWorks.Interop.sldworks
             Preferences(UserPreferenceValue) = OnFlag
         End Sub
 
+        ' The release this stand-in answers for (SolidWorks 2019 is 27); a test may set an older one.
+        Public Property Revision As String = "27.0.0"
+
         Public Function RevisionNumber() As String Implements SldWorks.RevisionNumber
-            Return "27.0.0"
+            Return Revision
         End Function
 
         ' Commands run by number are recorded; 3113 (flip a selected plane's normal) acts on the selected planes.

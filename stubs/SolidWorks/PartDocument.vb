@@ -1304,14 +1304,6 @@ Namespace SolidWorks.Interop.sldworks
             CallHandler("OnUpdateDrag", Me, handle, New MathPointClass(New Double() {x, y, z}))
             CallHandler("OnEndDrag", Me, handle)
         End Sub
-
-        Public Sub HostDoubleClick()
-            CallHandler("OnDoubleClick", Me)
-        End Sub
-
-        Public Sub HostDelete()
-            CallHandler("OnDelete", Me)
-        End Sub
     End Class
 
 End Namespace
