@@ -346,12 +346,21 @@ Namespace VESTReadCavityData975.Extensions.classes
             Dim c As New CavityData(If(app, swApp), cavity, m)
             If Not c.PrepareCavityForRead Then Return False
             Dim targets As New List(Of Feature)
+            Dim sketches As New List(Of Sketch)
             If wholeFootprint AndAlso c.IsFootPrint Then
                 Dim members As New Collection
                 c.GetAllCavitiesOfFootprint(members)
                 For Each f As Feature In members
                     targets.Add(f)
                 Next
+                ' The footprint's own sketches (selection and envelope) are tagged on its parent.
+                Dim parent As Feature = Nothing, sk As Sketch = Nothing
+                If c.GetFootPrintParentCavity(parent) Then
+                    Dim pd As New CavityData(If(app, swApp), parent, m)
+                    If pd.GetFootPrintSelectionSketch(sk) Then sketches.Add(sk)
+                    sk = Nothing
+                    If pd.GetFootPrintEnvelopeSketch(sk) Then sketches.Add(sk)
+                End If
             Else
                 targets.Add(c.swFeature)
             End If
@@ -366,6 +375,9 @@ Namespace VESTReadCavityData975.Extensions.classes
                     Next
                 End If
                 ok = DeleteFeature(m, f) And ok
+            Next
+            For Each sk As Sketch In sketches
+                DeleteFeature(m, CObj(sk))
             Next
             If rebuild Then m.EditRebuild3()
             Return ok

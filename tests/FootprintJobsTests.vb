@@ -1,0 +1,111 @@
+Imports SolidWorks.Interop.sldworks
+Imports SolidWorks.Interop.swconst
+Imports VESTReadCavityData975.Extensions.classes
+Imports NorveTro
+Imports Xunit
+
+Public Class FootprintJobsTests
+    Private Shared ReadOnly Res As New VestLocalization.ResManager()
+
+    Private Shared Function InsertCavity(app As SldWorksClass, doc As ModelDoc2, unit As swLengthUnit_e, libName As String, cavName As String, id As String,
+                                         face As Face2, x As Double, y As Double, z As Double) As List(Of String)
+        Dim frm As New frmInsertCavity(app, doc, unit)
+        Dim shown As List(Of String) = Messages(Sub() frm.ShowForm())
+        frm.lstLibraryName.SelectedItem = libName
+        frm.lstCavityName.SelectedItem = cavName
+        frm.txtComponentID.Text = id
+        shown.AddRange(Messages(Sub() frm.cmdOK.PerformClick()))
+        Dim loc As frmSpecifyLocation = Application.OpenForms.OfType(Of frmSpecifyLocation)().FirstOrDefault()
+        If loc Is Nothing Then frm.Close() : Return shown
+        shown.AddRange(Messages(Sub() CObj(doc).HostSelect(face, x, y, z)))
+        shown.AddRange(Messages(Sub() loc.cmdOK.PerformClick()))
+        Return shown
+    End Function
+
+    ''' <summary>A block with the D03 footprint in mm on top (F1), the inch one on face A (F2) and a drill on the right face (D1).</summary>
+    Private Shared Function TwoFootprints(ByRef app As SldWorksClass) As ModelDoc2
+        Dim doc As ModelDoc2 = NewPart(app)
+        Assert.Empty(InsertCavity(app, doc, swLengthUnit_e.swMM, "Cartridge Valves (Metric)", "D03 Footprint", "F1", FaceWithNormal(doc, 0, 0, 1), 0.05, -0.04, 0))
+        Assert.Empty(InsertCavity(app, doc, swLengthUnit_e.swINCHES, "Cartridge Valves (SAE)", "D03 Footprint (SAE)", "F2", FaceWithNormal(doc, 0, 1, 0), 0.05, 0, -0.03))
+        Assert.Empty(InsertCavity(app, doc, swLengthUnit_e.swMM, "Drill Holes", "DH 8", "D1", FaceWithNormal(doc, 1, 0, 0), 0.1, -0.03, -0.02))
+        Return doc
+    End Function
+
+    Private Shared Function Part(doc As ModelDoc2) As PartDocClass
+        Return CType(doc, PartDocClass)
+    End Function
+
+    Private Shared Function Feat(doc As ModelDoc2, name As String) As Object
+        Return Part(doc).FindFeature(name)
+    End Function
+
+    ''' <summary>Display names of the part's cavities, active ones only when told.</summary>
+    Private Shared Function IDs(app As SldWorksClass, doc As ModelDoc2, Optional activeOnly As Boolean = False) As List(Of String)
+        Return New LayoutVariables(app, doc).GetAllCavityDataCollection(app, doc).Cast(Of CavityData)().Where(Function(c) Not activeOnly OrElse c.IsActiveCavity).
+            Select(Function(c) c.DisplayName).OrderBy(Function(t) t).ToList()
+    End Function
+
+    ''' <summary>Names of the part's features and attributes that belong to the footprint with that ID.</summary>
+    Private Shared Function FootprintFeatures(doc As ModelDoc2, id As String) As List(Of String)
+        Return Part(doc).AllFeatures().Where(Function(f) f.Name.StartsWith(id & "-") OrElse (f.TypeName = "Attribute" AndAlso f.Name.Contains(id & "-"))).Select(Function(f) f.Name).ToList()
+    End Function
+
+    ''' <summary>Runs the code answering Yes to every question; returns the questions.</summary>
+    Private Shared Function AnswerYes(code As Action) As List(Of String)
+        Dim texts As New List(Of String)
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick, Sub()
+                                   For Each frm As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                       If frm.GetType().Name <> "MessageBoxForm" Then Continue For
+                                       texts.Add(CStr(frm.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm)))
+                                       frm.DialogResult = DialogResult.Yes
+                                   Next
+                               End Sub
+        timer.Start()
+        Try
+            code()
+        Finally
+            timer.Stop()
+            timer.Dispose()
+        End Try
+        Return texts
+    End Function
+
+    <Fact>
+    Public Sub WholeFootprintDeleteRemovesEveryMemberWithItsSketchesAndAttributesAndKeepsTheOthers()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = TwoFootprints(app)
+        Dim ed As New EditCavity(app, doc, "", isDeleteFromBrowser:=True)
+        Assert.Empty(Messages(Sub() ed.deleteCavity(New Collection From {Feat(doc, "F1-A")}, isCommandForWholeFootprint:=True)))
+        Assert.Empty(FootprintFeatures(doc, "F1"))
+        Assert.Equal({"D1-DH", "F2-A", "F2-BHGroup1", "F2-P", "F2-T"}, IDs(app, doc))
+        Assert.NotEmpty(FootprintFeatures(doc, "F2"))
+        Assert.Contains("DeleteCavity", CType(CObj(doc).UndoRecords, List(Of String)))
+    End Sub
+
+    <Fact>
+    Public Sub FlyoutDeleteOfAFootprintParentAsksForTheWholeFootprintAndANoKeepsIt()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = TwoFootprints(app)
+        Dim ed As New EditCavity(app, doc, "", isDeleteFromBrowser:=True)
+        Dim question = Res.GetString("DoYouWantToDeleteTheWholeFootprint") & " F2?"
+        Assert.Equal({question}, Messages(Sub() ed.deleteCavityFromFlyout(New Collection From {Feat(doc, "F2-P")}, False, True)))
+        Assert.Equal(9, IDs(app, doc).Count)
+        Assert.Equal({question}, AnswerYes(Sub() ed.deleteCavityFromFlyout(New Collection From {Feat(doc, "F2-P")}, False, True)))
+        Assert.Empty(FootprintFeatures(doc, "F2"))
+        Assert.Equal({"D1-DH", "F1-A", "F1-BHGroup1", "F1-P", "F1-T"}, IDs(app, doc))
+    End Sub
+
+    <Fact>
+    Public Sub WholeFootprintSuppressSuppressesEveryMemberAndAgainBringsThemBack()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = TwoFootprints(app)
+        Dim ed As New EditCavity(app, doc, "", isDeleteFromBrowser:=True)
+        Assert.Empty(Messages(Sub() ed.SuppressUnsuppressCavity(New Collection From {Feat(doc, "F1-T")}, True)))
+        Assert.Equal({"D1-DH", "F2-A", "F2-BHGroup1", "F2-P", "F2-T"}, IDs(app, doc, True))
+        Assert.All({"F1-P", "F1-A", "F1-T", "F1-BHGroup1"}, Sub(n) Assert.True(CBool(Feat(doc, n).Suppressed)))
+        Assert.Empty(Messages(Sub() ed.SuppressUnsuppressCavity(New Collection From {Feat(doc, "F1-P")}, True)))
+        Assert.Equal(9, IDs(app, doc, True).Count)
+        Assert.Contains("SuppressUnsuppressCavity", CType(CObj(doc).UndoRecords, List(Of String)))
+    End Sub
+End Class
