@@ -108,4 +108,42 @@ Public Class FootprintJobsTests
         Assert.Equal(9, IDs(app, doc, True).Count)
         Assert.Contains("SuppressUnsuppressCavity", CType(CObj(doc).UndoRecords, List(Of String)))
     End Sub
+
+    ''' <summary>The circle drawn for a suppressed member: its centre in the model and its diameter, or Nothing.</summary>
+    Private Shared Function SuppressedCircle(doc As ModelDoc2, name As String) As Double()
+        Dim sk = TryCast(Feat(doc, name & "-SuppressedCircle"), SketchFeatureClass)
+        If sk Is Nothing Then Return Nothing
+        Dim c = sk.Segments.Single()
+        Return sk.ToModel.ApplyToPoint(c.CenterPoint.Coords).Concat({2 * c.Radius}).Select(Function(v) Math.Round(v, 6)).ToArray()
+    End Function
+
+    ''' <summary>The hole's centre and its first diameter, as the stand-in built it.</summary>
+    Private Shared Function Hole(doc As ModelDoc2, name As String) As Double()
+        Dim h = CType(Feat(doc, name), AdvancedHoleFeatureClass)
+        Return h.Position.Concat({h.Elements(0).Diameter}).Select(Function(v) Math.Round(v, 6)).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub SuppressedFootprintMembersGetACircleAtTheirCentreWithTheirDiameterWhileAMemberIsActive()
+        For Each mm In {True, False}
+            Dim app As SldWorksClass = Nothing
+            Dim unit = If(mm, swLengthUnit_e.swMM, swLengthUnit_e.swINCHES)
+            Dim doc As ModelDoc2 = MoveTests.Part(app, unit)
+            Assert.Empty(InsertCavity(app, doc, unit, If(mm, "Cartridge Valves (Metric)", "Cartridge Valves (SAE)"), If(mm, "D03 Footprint", "D03 Footprint (SAE)"), "F1", FaceWithNormal(doc, 0, 0, 1), 0.05, -0.04, 0))
+            Assert.Empty(InsertCavity(app, doc, unit, "Drill Holes", If(mm, "DH 8", "DH 5/16"), "D1", FaceWithNormal(doc, 1, 0, 0), 0.1, -0.03, -0.02))
+            Dim ed As New EditCavity(app, doc, "", isDeleteFromBrowser:=True)
+            Assert.Empty(Messages(Sub() ed.SuppressUnsuppressCavity(New Collection From {Feat(doc, "F1-A"), Feat(doc, "F1-P"), Feat(doc, "D1-DH")})))
+            Dim drawn = {"F1-A", "F1-P", "D1-DH"}.Select(Function(n) DisplayCircleForSuppressedFPCavities.DisplaySuppressesFootprintCavityAsCircle(Feat(doc, n), app, doc, False, False)).ToList()
+            Assert.Equal({True, True, False}, drawn)
+            Assert.Equal(Hole(doc, "F1-A"), SuppressedCircle(doc, "F1-A"))
+            Assert.Equal(Hole(doc, "F1-P"), SuppressedCircle(doc, "F1-P"))
+            Assert.Null(SuppressedCircle(doc, "D1-DH"))
+
+            ' Once no member of the footprint is active, its circles go.
+            Messages(Sub() ed.SuppressUnsuppressCavity(New Collection From {Feat(doc, "F1-T"), Feat(doc, "F1-BHGroup1")}))
+            Assert.False(DisplayCircleForSuppressedFPCavities.DisplaySuppressesFootprintCavityAsCircle(Feat(doc, "F1-A"), app, doc, False, False))
+            Assert.Null(SuppressedCircle(doc, "F1-A"))
+            Assert.Null(SuppressedCircle(doc, "F1-P"))
+        Next
+    End Sub
 End Class
