@@ -146,4 +146,49 @@ Public Class FootprintJobsTests
             Assert.Null(SuppressedCircle(doc, "F1-P"))
         Next
     End Sub
+
+    ''' <summary>The cavity's centre read back through CavityData, in metres.</summary>
+    Private Shared Function Centre(app As SldWorksClass, doc As ModelDoc2, name As String) As Double()
+        Dim c As MathPoint = Nothing
+        Assert.True(New CavityData(app, Feat(doc, name), doc, swLengthUnit_e.swMM).CavityCenterModelCord(c))
+        Return CType(c.ArrayData, Double()).Select(Function(v) Math.Round(v, 6)).ToArray()
+    End Function
+
+    ''' <summary>The point turned by the angle (degrees) about the z axis through the centre.</summary>
+    Private Shared Function Turned(p As Double(), c As Double(), angle As Double) As Double()
+        Dim a = angle * Math.PI / 180
+        Return {c(0) + (p(0) - c(0)) * Math.Cos(a) - (p(1) - c(1)) * Math.Sin(a), c(1) + (p(0) - c(0)) * Math.Sin(a) + (p(1) - c(1)) * Math.Cos(a), p(2)}.Select(Function(v) Math.Round(v, 6)).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub RotatedFootprintTurnsItsMembersAboutTheParentByTheSumOfTheAngles()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = TwoFootprints(app)
+        Dim ed As New EditCavity(app, doc, "", isDeleteFromBrowser:=True)
+        Dim ports = {"F1-P", "F1-A", "F1-T"}
+        Dim before = ports.Select(Function(n) Centre(app, doc, n)).ToList()
+        Dim other = Centre(app, doc, "F2-A")
+        Assert.Empty(Messages(Sub() ed.RotateFootprint(New Collection From {Feat(doc, "F1-A")}, "90")))
+        Assert.Empty(Messages(Sub() ed.RotateFootprintForXML(New Collection From {Feat(doc, "F1-T")}, "30")))
+        Assert.Equal(before.Select(Function(p) Turned(p, before(0), 120)), ports.Select(Function(n) Centre(app, doc, n)))
+        Assert.Equal("120", New CavityData(app, Feat(doc, "F1-A"), doc, swLengthUnit_e.swMM).FPEnvelopeAngle)
+        Assert.Equal(other, Centre(app, doc, "F2-A"))
+    End Sub
+
+    <Fact>
+    Public Sub RotateWithoutAnAngleAsksForItAndRefusesANonNumericOne()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = TwoFootprints(app)
+        Dim ed As New EditCavity(app, doc, "", isDeleteFromBrowser:=True)
+        Dim before = {"F1-P", "F1-A"}.Select(Function(n) Centre(app, doc, n)).ToList()
+        Later(Sub()
+                  Dim frm As Object = Application.OpenForms.Cast(Of Form)().First(Function(f) f.GetType().Name = "frmSelectCavity")
+                  frm.TxtRotationAngle.Text = "abc"
+                  frm.cmdOK.PerformClick()
+                  frm.TxtRotationAngle.Text = "45"
+                  frm.cmdOK.PerformClick()
+              End Sub)
+        Assert.Equal({Res.GetString("PleaseEnterANumericValue")}, Messages(Sub() ed.RotateFootprint(New Collection From {Feat(doc, "F1-A")})))
+        Assert.Equal(Turned(before(1), before(0), 45), Centre(app, doc, "F1-A"))
+    End Sub
 End Class

@@ -1568,7 +1568,7 @@ handler:
                                 ParentCavFP = Nothing
                                 If Not (swfeat_d.GetTypeName().ToUpperInvariant() = "RevCut".ToUpperInvariant And EvaluateToDoubleT(ExstCavData.CavityVersion) >= 6) Then
                                     ' Convert the rotationangle from Iso to other orientations.
-                                    ExstCavData.FPEnvelopeAngle = ExstCavData.GetCorrectFPEnvelopeAngle(CDbl(ExstCavData.FPEnvelopeAngle + strFPRotAngle), True)
+                                    ExstCavData.FPEnvelopeAngle = ExstCavData.GetCorrectFPEnvelopeAngle(EvaluateToDoubleT(ExstCavData.FPEnvelopeAngle) + EvaluateToDoubleT(strFPRotAngle), True)
                                     ExstCavData.Update(True)
                                 Else
                                     ParentCavFP = FPAngle(ExstCavData)
@@ -1588,7 +1588,7 @@ handler:
                                                     ' angle dimension. Every other member only gets a
                                                     ' new stored angle.
                                                     If Not (oCavData.CavityID = oCavData.FootPrintID) Then
-                                                        oCavData.FPEnvelopeAngle = ExstCavData.GetCorrectFPEnvelopeAngle(CDbl(ParentCavFP + strFPRotAngle), True)
+                                                        oCavData.FPEnvelopeAngle = ExstCavData.GetCorrectFPEnvelopeAngle(EvaluateToDoubleT(ParentCavFP) + EvaluateToDoubleT(strFPRotAngle), True)
                                                         oCavData.Update(True)
                                                     Else
 

@@ -1564,7 +1564,10 @@ Namespace VESTReadCavityData975.Extensions.classes
             Return IsFootPrint AndAlso TaggedSketch("FOOTPRINT", oSketch)
         End Function
         Public Function GetCavityOffsetSketch(ByRef oSketch As Sketch) As Boolean
-            Return TaggedSketch("PLANEPLACEMENTSKETCH", oSketch)
+            If TaggedSketch("PLANEPLACEMENTSKETCH", oSketch) Then Return True
+            ' An upright advanced-hole footprint parent is placed by its own hole sketch.
+            If IsAdvanceHoleCavity AndAlso IsFootPrint AndAlso FootPrintID = CavityID Then oSketch = CenterSketch()
+            Return oSketch IsNot Nothing
         End Function
         Public Function GetParentCavityOffsetSketchForFootPrint(ByRef oSketch As Sketch) As Boolean
             Dim parent As Feature = Nothing

@@ -57,9 +57,14 @@ Namespace SolidWorks.Interop.sldworks
         End Function
 
         ' Applies a change of sketch coordinates to every point of the sketch.
+        ' Points of other sketches held coincident with a moved point follow it.
         Public Sub Transform(change As Func(Of Double(), Double()), description As String)
             For Each p In Points
+                Dim before = p.ModelCoords
                 p.Coords = change(p.Coords)
+                For Each q In p.Relations.Where(Function(r) r.RelationType = swconst.swConstraintType_e.swConstraintType_COINCIDENT).SelectMany(Function(r) r.Entities).OfType(Of SketchPointClass)()
+                    If q.Sketch IsNot Me AndAlso RevolveCutFeatureClass.Distance(q.ModelCoords, before) < 0.0000001 Then q.Coords = DirectCast(q.Sketch.ToModel.Inverse(), MathTransformClass).ApplyToPoint(p.ModelCoords)
+                Next
             Next
             Modifications.Add(description)
         End Sub
