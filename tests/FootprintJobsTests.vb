@@ -191,4 +191,34 @@ Public Class FootprintJobsTests
         Assert.Equal({Res.GetString("PleaseEnterANumericValue")}, Messages(Sub() ed.RotateFootprint(New Collection From {Feat(doc, "F1-A")})))
         Assert.Equal(Turned(before(1), before(0), 45), Centre(app, doc, "F1-A"))
     End Sub
+
+    ''' <summary>Blanked state of each footprint's envelope sketch (F1, F2).</summary>
+    Private Shared Function EnvelopesBlanked(app As SldWorksClass, doc As ModelDoc2) As Boolean()
+        Return {"F1-P", "F2-P"}.Select(Function(n)
+                                           Dim sk As Sketch = Nothing
+                                           Assert.True(New CavityData(app, Feat(doc, n), doc, swLengthUnit_e.swMM).GetFootPrintEnvelopeSketch(sk))
+                                           Return CType(sk, SketchFeatureClass).Blanked
+                                       End Function).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub EnvelopeDialogAndTheCallWithoutDialogHideAndShowTheFootprintEnvelopes()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = TwoFootprints(app)
+        For Each show In {False, True}
+            frmDisplayFPEnvelope.SetResourceManager(Res)
+            Dim frm As frmDisplayFPEnvelope = frmDisplayFPEnvelope.GetInstance(app, doc, swLengthUnit_e.swMM)
+            frm.Show()
+            frm.chkFootprintEnv.Checked = True
+            frm.Option1.Checked = show
+            frm.Option2.Checked = Not show
+            Assert.Empty(Messages(Sub() frm.cmdOK.PerformClick()))
+            Assert.Equal({Not show, Not show}, EnvelopesBlanked(app, doc))
+        Next
+        Dim ed As New EditCavity(app, doc, "", isDeleteFromBrowser:=True)
+        ed.ManageFPEnvelopeVisibility(doc, False)
+        Assert.Equal({True, True}, EnvelopesBlanked(app, doc))
+        ed.ManageFPEnvelopeVisibility(doc, True)
+        Assert.Equal({False, False}, EnvelopesBlanked(app, doc))
+    End Sub
 End Class

@@ -211,14 +211,13 @@ Namespace VESTReadCavityData975.Extensions.classes
             Return res
         End Function
 
-        ''' <summary>Cavities without their undercuts, O-rings and slots (CavityData).</summary>
-        Public Function GetCavitiesOnlyCollection(ByVal app As Object, ByVal d As Object, Optional ByVal unit As Object = -1, Optional ByVal activeOnly As Boolean = False) As Collection
+        ''' <summary>Cavities without their undercuts, O-rings and slots (CavityData, or their features when asFeatures).</summary>
+        Public Function GetCavitiesOnlyCollection(ByVal app As Object, ByVal d As Object, Optional ByVal unit As Object = -1, Optional ByVal asFeatures As Boolean = False) As Collection
             Dim res As New Collection
             For Each c As CavityData In GetAllCavityDataCollection(app, d, unit)
                 Dim t As String = UCase(c.CavityType)
                 If t.StartsWith("UC") OrElse t.StartsWith("OR") OrElse t.StartsWith("SL") Then Continue For
-                If activeOnly AndAlso Not c.IsActiveCavity Then Continue For
-                res.Add(c)
+                res.Add(If(asFeatures, CObj(c.swFeature), c))
             Next
             Return res
         End Function
