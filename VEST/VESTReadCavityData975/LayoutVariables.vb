@@ -211,14 +211,13 @@ Namespace VESTReadCavityData975.Extensions.classes
             Return res
         End Function
 
-        ''' <summary>Cavities without their undercuts, O-rings and slots (CavityData).</summary>
-        Public Function GetCavitiesOnlyCollection(ByVal app As Object, ByVal d As Object, Optional ByVal unit As Object = -1, Optional ByVal activeOnly As Boolean = False) As Collection
+        ''' <summary>Cavities without their undercuts, O-rings and slots (CavityData, or their features when asFeatures).</summary>
+        Public Function GetCavitiesOnlyCollection(ByVal app As Object, ByVal d As Object, Optional ByVal unit As Object = -1, Optional ByVal asFeatures As Boolean = False) As Collection
             Dim res As New Collection
             For Each c As CavityData In GetAllCavityDataCollection(app, d, unit)
                 Dim t As String = UCase(c.CavityType)
                 If t.StartsWith("UC") OrElse t.StartsWith("OR") OrElse t.StartsWith("SL") Then Continue For
-                If activeOnly AndAlso Not c.IsActiveCavity Then Continue For
-                res.Add(c)
+                res.Add(If(asFeatures, CObj(c.swFeature), c))
             Next
             Return res
         End Function
@@ -346,12 +345,21 @@ Namespace VESTReadCavityData975.Extensions.classes
             Dim c As New CavityData(If(app, swApp), cavity, m)
             If Not c.PrepareCavityForRead Then Return False
             Dim targets As New List(Of Feature)
+            Dim sketches As New List(Of Sketch)
             If wholeFootprint AndAlso c.IsFootPrint Then
                 Dim members As New Collection
                 c.GetAllCavitiesOfFootprint(members)
                 For Each f As Feature In members
                     targets.Add(f)
                 Next
+                ' The footprint's own sketches (selection and envelope) are tagged on its parent.
+                Dim parent As Feature = Nothing, sk As Sketch = Nothing
+                If c.GetFootPrintParentCavity(parent) Then
+                    Dim pd As New CavityData(If(app, swApp), parent, m)
+                    If pd.GetFootPrintSelectionSketch(sk) Then sketches.Add(sk)
+                    sk = Nothing
+                    If pd.GetFootPrintEnvelopeSketch(sk) Then sketches.Add(sk)
+                End If
             Else
                 targets.Add(c.swFeature)
             End If
@@ -366,6 +374,9 @@ Namespace VESTReadCavityData975.Extensions.classes
                     Next
                 End If
                 ok = DeleteFeature(m, f) And ok
+            Next
+            For Each sk As Sketch In sketches
+                DeleteFeature(m, CObj(sk))
             Next
             If rebuild Then m.EditRebuild3()
             Return ok
