@@ -7,21 +7,6 @@ Imports Xunit
 Public Class FootprintJobsTests
     Private Shared ReadOnly Res As New VestLocalization.ResManager()
 
-    Private Shared Function InsertCavity(app As SldWorksClass, doc As ModelDoc2, unit As swLengthUnit_e, libName As String, cavName As String, id As String,
-                                         face As Face2, x As Double, y As Double, z As Double) As List(Of String)
-        Dim frm As New frmInsertCavity(app, doc, unit)
-        Dim shown As List(Of String) = Messages(Sub() frm.ShowForm())
-        frm.lstLibraryName.SelectedItem = libName
-        frm.lstCavityName.SelectedItem = cavName
-        frm.txtComponentID.Text = id
-        shown.AddRange(Messages(Sub() frm.cmdOK.PerformClick()))
-        Dim loc As frmSpecifyLocation = Application.OpenForms.OfType(Of frmSpecifyLocation)().FirstOrDefault()
-        If loc Is Nothing Then frm.Close() : Return shown
-        shown.AddRange(Messages(Sub() CObj(doc).HostSelect(face, x, y, z)))
-        shown.AddRange(Messages(Sub() loc.cmdOK.PerformClick()))
-        Return shown
-    End Function
-
     ''' <summary>A block with the D03 footprint in mm on top (F1), the inch one on face A (F2) and a drill on the right face (D1).</summary>
     Private Shared Function TwoFootprints(ByRef app As SldWorksClass) As ModelDoc2
         Dim doc As ModelDoc2 = NewPart(app)
