@@ -150,12 +150,15 @@ Public Class FootprintJobsTests
         Dim app As SldWorksClass = Nothing
         Dim doc As ModelDoc2 = TwoFootprints(app)
         Dim ed As New EditCavity(app, doc, "", isDeleteFromBrowser:=True)
-        Dim ports = {"F1-P", "F1-A", "F1-T"}
+        Dim ports = {"F1-P", "F1-A", "F1-T", "F1-BHGroup1"}
         Dim before = ports.Select(Function(n) Centre(app, doc, n)).ToList()
+        Dim holes = FootprintTests.GroupHoles(doc, "F1-BHGroup1")
         Dim other = Centre(app, doc, "F2-A")
         Assert.Empty(Messages(Sub() ed.RotateFootprint(New Collection From {Feat(doc, "F1-A")}, "90")))
         Assert.Empty(Messages(Sub() ed.RotateFootprintForXML(New Collection From {Feat(doc, "F1-T")}, "30")))
         Assert.Equal(before.Select(Function(p) Turned(p, before(0), 120)), ports.Select(Function(n) Centre(app, doc, n)))
+        Dim mm = before(0).Select(Function(v) v * 1000).ToArray()
+        Assert.Equal(holes.Select(Function(p) Turned(p, mm, 120).Select(Function(v) Math.Round(v, 3)).ToArray()), FootprintTests.GroupHoles(doc, "F1-BHGroup1"))
         Assert.Equal("120", New CavityData(app, Feat(doc, "F1-A"), doc, swLengthUnit_e.swMM).FPEnvelopeAngle)
         Assert.Equal(other, Centre(app, doc, "F2-A"))
     End Sub

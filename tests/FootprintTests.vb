@@ -86,7 +86,26 @@ Public Class FootprintTests
             Next
             Assert.Equal(4, MemberCount(app, doc, id & "-T"))
         Next
+        ' The bolt holes stand at the picked point (the parent's centre) plus their library offsets:
+        ' on top X, Y go to x, y; on face A to x, -z.
+        Dim mm = 0.001, inch = 0.0254
+        Assert.Equal(Offset(app, doc, "F1-P", {-13 * mm, 20.6 * mm, 0}, {27 * mm, 20.6 * mm, 0}), GroupHoles(doc, "F1-BHGroup1"))
+        Assert.Equal(Offset(app, doc, "F2-P", {-0.5118 * inch, 0, -0.811 * inch}, {1.063 * inch, 0, -0.811 * inch}), GroupHoles(doc, "F2-BHGroup1"))
     End Sub
+
+    ''' <summary>The model points of the bolt-hole group's hole sketch, in mm rounded to 3 places.</summary>
+    Friend Shared Function GroupHoles(doc As ModelDoc2, name As String) As List(Of Double())
+        Dim sk = CType(CObj(Part(doc).FindFeature(name)).GetFirstSubFeature, SketchFeatureClass)
+        Return sk.Points.Select(Function(p) p.ModelCoords.Select(Function(v) Math.Round(v * 1000, 3)).ToArray()).ToList()
+    End Function
+
+    ''' <summary>The cavity's centre read back through CavityData plus each offset, in mm rounded to 3 places.</summary>
+    Private Shared Function Offset(app As SldWorksClass, doc As ModelDoc2, name As String, ParamArray offsets As Double()()) As List(Of Double())
+        Dim c As MathPoint = Nothing
+        Assert.True(Data(app, doc, name).CavityCenterModelCord(c))
+        Dim centre = CType(c.ArrayData, Double())
+        Return offsets.Select(Function(o) o.Select(Function(v, i) Math.Round((centre(i) + v) * 1000, 3)).ToArray()).ToList()
+    End Function
 
     <Fact>
     Public Sub RevolvedMemberReadsItsBetaFromItsWorkPlaneAndIsRebuiltTheSame()

@@ -371,11 +371,15 @@ Namespace SolidWorks.Interop.sldworks
             If Entities Is Nothing Then Return Nothing
             Dim list = DirectCast(Entities, Array).Cast(Of Object).Where(Function(e) e IsNot Nothing).ToArray()
             If list.Length = 0 Then Return Nothing
-            ' A point of this sketch made coincident with a point of another sketch is solved onto it.
+            ' A point of this sketch made coincident with a point of another sketch is solved onto
+            ' that point as seen in this sketch's plane.
             Dim pts = list.OfType(Of SketchPointClass)().ToArray()
             If RelationType = swconst.swConstraintType_e.swConstraintType_COINCIDENT AndAlso sketch.AutomaticSolve AndAlso pts.Length = 2 AndAlso pts(0).Sketch IsNot pts(1).Sketch Then
                 Dim own = pts.FirstOrDefault(Function(p) p.Sketch Is sketch), other = pts.FirstOrDefault(Function(p) p.Sketch IsNot sketch)
-                If own IsNot Nothing Then own.Coords = DirectCast(sketch.ToModel.Inverse(), MathTransformClass).ApplyToPoint(other.ModelCoords)
+                If own IsNot Nothing Then
+                    Dim c = DirectCast(sketch.ToModel.Inverse(), MathTransformClass).ApplyToPoint(other.ModelCoords)
+                    own.Coords = {c(0), c(1), own.Coords(2)}
+                End If
             End If
             Return sketch.AddRelation(RelationType, list)
         End Function
