@@ -93,6 +93,22 @@ Public Class FootprintTests
         Assert.Equal(Offset(app, doc, "F2-P", {-0.5118 * inch, 0, -0.811 * inch}, {1.063 * inch, 0, -0.811 * inch}), GroupHoles(doc, "F2-BHGroup1"))
     End Sub
 
+    <Fact>
+    Public Sub CopiedFootprintTakesItsBoltHoleGroupAlong()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = TwoFootprints(app)
+        Dim frm As frmCopyCavity = frmCopyCavity.GetInstance(app, doc, swLengthUnit_e.swMM)
+        Assert.Empty(Messages(Sub() frm.ShowForm()))
+        Assert.Empty(Messages(Sub() CObj(doc).HostSelect(Part(doc).FindFeature("F1-A"))))
+        frm.txtComponentID.Text = "F3"
+        Assert.Empty(Messages(Sub() frm.cmdOK.PerformClick()))
+        Dim loc As frmSpecifyLocation = Application.OpenForms.OfType(Of frmSpecifyLocation)().Single()
+        Assert.Empty(Messages(Sub() CObj(doc).HostSelect(FaceWithNormal(doc, 0, 0, 1), 0.03, -0.03, 0)))
+        Assert.Empty(Messages(Sub() loc.cmdOK.PerformClick()))
+        Assert.Equal(Offset(app, doc, "F3-P", {-0.013, 0.0206, 0}).First(), GroupHoles(doc, "F3-BHGroup1").First())
+        Assert.Equal(Data(app, doc, "F3-P").CavityID, Data(app, doc, "F3-BHGroup1").FootPrintID)
+    End Sub
+
     ''' <summary>The model points of the bolt-hole group's hole sketch, in mm rounded to 3 places.</summary>
     Friend Shared Function GroupHoles(doc As ModelDoc2, name As String) As List(Of Double())
         Dim sk = CType(CObj(Part(doc).FindFeature(name)).GetFirstSubFeature, SketchFeatureClass)

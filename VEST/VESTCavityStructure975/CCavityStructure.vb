@@ -463,15 +463,14 @@ Namespace VESTCavityStructure975
                           (p.PropertyType Is GetType(String) OrElse p.PropertyType.IsPrimitive))
         End Function
 
-        ''' <summary>The whole structure as one XML text (see SetFromString).</summary>
+        ''' <summary>The whole structure as one XML text, one element per value named after it (callers look FootPrintID up by tag name; see SetFromString).</summary>
         Public ReadOnly Property GetString As String
             Get
                 Dim doc As New XmlDocument()
                 Dim root As XmlElement = doc.CreateElement("CavityStructure")
                 doc.AppendChild(root)
                 Dim add = Sub(name As String, value As String)
-                              Dim e As XmlElement = doc.CreateElement("P")
-                              e.SetAttribute("n", name)
+                              Dim e As XmlElement = doc.CreateElement(name)
                               e.InnerText = If(value, "")
                               root.AppendChild(e)
                           End Sub
@@ -505,8 +504,8 @@ Namespace VESTCavityStructure975
             End Try
             If doc.DocumentElement Is Nothing OrElse doc.DocumentElement.Name <> "CavityStructure" Then Return False
             Dim values As New Dictionary(Of String, String)
-            For Each e As XmlElement In doc.DocumentElement.SelectNodes("P")
-                values(e.GetAttribute("n")) = e.InnerText
+            For Each e As XmlElement In doc.DocumentElement.ChildNodes.OfType(Of XmlElement)()
+                values(e.Name) = e.InnerText
             Next
             For Each p As PropertyInfo In StoredProperties()
                 Dim v As String = Nothing
