@@ -93,20 +93,47 @@ Public Class FootprintTests
         Assert.Equal(Offset(app, doc, "F2-P", {-0.5118 * inch, 0, -0.811 * inch}, {1.063 * inch, 0, -0.811 * inch}), GroupHoles(doc, "F2-BHGroup1"))
     End Sub
 
-    <Fact>
-    Public Sub CopiedFootprintTakesItsBoltHoleGroupAlong()
-        Dim app As SldWorksClass = Nothing
-        Dim doc As ModelDoc2 = TwoFootprints(app)
+    ''' <summary>Copies footprint F1 through frmCopyCavity as F3 to the point (x, y) on top.</summary>
+    Private Shared Sub CopyF1(app As SldWorksClass, doc As ModelDoc2, x As Double, y As Double)
         Dim frm As frmCopyCavity = frmCopyCavity.GetInstance(app, doc, swLengthUnit_e.swMM)
         Assert.Empty(Messages(Sub() frm.ShowForm()))
         Assert.Empty(Messages(Sub() CObj(doc).HostSelect(Part(doc).FindFeature("F1-A"))))
         frm.txtComponentID.Text = "F3"
         Assert.Empty(Messages(Sub() frm.cmdOK.PerformClick()))
         Dim loc As frmSpecifyLocation = Application.OpenForms.OfType(Of frmSpecifyLocation)().Single()
-        Assert.Empty(Messages(Sub() CObj(doc).HostSelect(FaceWithNormal(doc, 0, 0, 1), 0.03, -0.03, 0)))
+        Assert.Empty(Messages(Sub() CObj(doc).HostSelect(FaceWithNormal(doc, 0, 0, 1), x, y, 0)))
         Assert.Empty(Messages(Sub() loc.cmdOK.PerformClick()))
+    End Sub
+
+    <Fact>
+    Public Sub CopiedFootprintTakesItsBoltHoleGroupAlong()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = TwoFootprints(app)
+        CopyF1(app, doc, 0.03, -0.03)
         Assert.Equal(Offset(app, doc, "F3-P", {-0.013, 0.0206, 0}).First(), GroupHoles(doc, "F3-BHGroup1").First())
         Assert.Equal(Data(app, doc, "F3-P").CavityID, Data(app, doc, "F3-BHGroup1").FootPrintID)
+    End Sub
+
+    <Fact>
+    Public Sub CopiedRotatedFootprintPutsEveryMemberAndBoltHoleTurnedAroundTheNewPoint()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = TwoFootprints(app)
+        Dim ed As New EditCavity(app, doc, "", isDeleteFromBrowser:=True)
+        Assert.Empty(Messages(Sub() ed.RotateFootprint(New Collection From {Part(doc).FindFeature("F1-A")}, "90")))
+        CopyF1(app, doc, 0.03, -0.03)
+        ' Every member keeps its place relative to the parent, which lands on the picked point (in mm).
+        Dim centre = Function(n As String) Offset(app, doc, n, {0, 0, 0}).Single()
+        Dim f1 = centre("F1-P"), f3 = New Double() {30, -30, 0}
+        Dim moved = Function(p As Double()) p.Select(Function(v, i) Math.Round(v - f1(i) + f3(i), 3)).ToArray()
+        For Each port In {"P", "A", "T", "BHGroup1"}
+            Assert.Equal(moved(centre("F1-" & port)), centre("F3-" & port))
+        Next
+        Dim holes = GroupHoles(doc, "F3-BHGroup1")
+        Assert.Equal(2, holes.Count)
+        Assert.Equal(GroupHoles(doc, "F1-BHGroup1").Select(moved), holes)
+        ' The group cuts a hole at each of its points: its faces stand on both.
+        Dim key = Function(p As IEnumerable(Of Double)) String.Join(";", p.Select(Function(v) Math.Round(v, 3)))
+        Assert.Equal(holes.Select(key), Part(doc).FindFeature("F3-BHGroup1").Faces.Select(Function(f) key(f.AxisPoint.Select(Function(v) v * 1000))).Distinct())
     End Sub
 
     ''' <summary>The model points of the bolt-hole group's hole sketch, in mm rounded to 3 places.</summary>

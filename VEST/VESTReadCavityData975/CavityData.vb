@@ -41,6 +41,7 @@ Namespace VESTReadCavityData975.Extensions.classes
         Private mUnit As swLengthUnit_e = swLengthUnit_e.swMM
         Private mCavityVersion As String = ""
         Private mAddedOrifice As String = ""
+        Private mFace As Entity
 
         ''' <summary>The Lite edition flag; this build is the full edition.</summary>
         Public Shared ReadOnly Property IsMDToolsLite As Boolean
@@ -64,6 +65,7 @@ Namespace VESTReadCavityData975.Extensions.classes
             End If
             If swModel Is Nothing AndAlso swApp IsNot Nothing Then swModel = TryCast(swApp.ActiveDoc, ModelDoc2)
             mFeature = ResolveFeature(cav)
+            If TypeOf cav Is Face2 Then mFace = TryCast(cav, Entity)
         End Sub
 
         Private Function ResolveFeature(ByVal cav As Object) As Feature
@@ -104,6 +106,7 @@ Namespace VESTReadCavityData975.Extensions.classes
                             mNormal = ParseVector(ParamText(att, "AdvanceHoleCavityNormal"))
                             mCavityVersion = Str(ParamText(att, "CavityVersion"))
                             mAddedOrifice = Str(ParamText(att, "AddedOrificeData"))
+                            ReadHoleFace()
                             mFeature = f : mRead = True : Return True
                         End If
                         If ParamText(att, "CavityID") IsNot Nothing Then
@@ -124,6 +127,24 @@ Namespace VESTReadCavityData975.Extensions.classes
                 Return False
             End Get
         End Property
+
+        ''' <summary>A face of a bolt-hole group reads as its own hole: its attribute holds the hole's ID, port, machining ID and dimensions.</summary>
+        Private Sub ReadHoleFace()
+            If mFace Is Nothing OrElse swApp Is Nothing Then Exit Sub
+            Dim att As Attribute = Nothing
+            For Each setName As String In {"MDToolsGroupBH1", "MDToolsGroupBH"}
+                Try
+                    att = TryCast(mFace.FindAttribute(swApp.DefineAttribute(setName), 0), Attribute)
+                Catch ex As Exception
+                End Try
+                If att IsNot Nothing Then Exit For
+            Next
+            If att Is Nothing Then Exit Sub
+            For Each n As String() In {({"HoleCavityID", "CavityID"}), ({"PortApplicationName", "PortApplicationName"}), ({"HoleMachiningID", "CavityIDMachining"}), ({"CavityXDim", "CavityXDim"}), ({"CavityYDim", "CavityYDim"})}
+                Dim v As String = ParamText(att, n(0))
+                If v IsNot Nothing Then LetMember(mStruct, n(1), v.Trim)
+            Next
+        End Sub
 
         Private Sub R()
             Dim ok As Boolean = PrepareCavityForRead

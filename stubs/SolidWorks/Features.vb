@@ -297,23 +297,28 @@ Namespace SolidWorks.Interop.sldworks
             Definition = New AdvancedHoleFeatureDataClass(Me)
         End Sub
 
-        ' One face per element along the axis: a cylinder for a straight element, a cone for a countersink.
+        ' At every point of the placement sketch (else at Position), one face per element along the axis:
+        ' a cylinder for a straight element, a cone for a countersink.
         Public Sub BuildFaces()
             For Each f In Faces
                 If f.Body IsNot Nothing Then f.Body.Faces.Remove(f)
             Next
             Faces.Clear()
-            Dim depth = 0.0
-            For Each el In Elements
-                Dim r1 = el.Diameter / 2, r2 = r1
-                If el.IsCountersink AndAlso el.Angle > 0 Then
-                    Dim shrink = el.BlindDepth * Math.Tan(el.Angle / 2)
-                    r2 = If(el.Orientation = 1, r1 + shrink, Math.Max(0, r1 - shrink))
-                End If
-                Dim f = FaceClass.Revolved(Position, Direction, r1, r2, depth, depth + el.BlindDepth)
-                f.Owner = Me : f.Doc = Doc
-                Faces.Add(f)
-                depth += el.BlindDepth
+            Dim sk = SubFeatures.OfType(Of SketchFeatureClass)().FirstOrDefault()
+            Dim centres = If(sk Is Nothing OrElse sk.Points.Count = 0, New List(Of Double()) From {Position}, sk.Points.Select(Function(p) p.ModelCoords).ToList())
+            For Each c In centres
+                Dim depth = 0.0
+                For Each el In Elements
+                    Dim r1 = el.Diameter / 2, r2 = r1
+                    If el.IsCountersink AndAlso el.Angle > 0 Then
+                        Dim shrink = el.BlindDepth * Math.Tan(el.Angle / 2)
+                        r2 = If(el.Orientation = 1, r1 + shrink, Math.Max(0, r1 - shrink))
+                    End If
+                    Dim f = FaceClass.Revolved(c, Direction, r1, r2, depth, depth + el.BlindDepth)
+                    f.Owner = Me : f.Doc = Doc
+                    Faces.Add(f)
+                    depth += el.BlindDepth
+                Next
             Next
             If Doc IsNot Nothing Then Doc.AddFacesToBody(Faces)
         End Sub

@@ -541,6 +541,8 @@ Namespace SolidWorks.Interop.sldworks
         ' Opens a sketch on the selected plane or face, edits a selected sketch, or closes the open one.
         Public Sub InsertSketch2(UpdateEditRebuild As Boolean) Implements ModelDoc2.InsertSketch2
             If ActiveSketch IsNot Nothing Then
+                ' Leaving a hole's placement sketch cuts the hole at its points again.
+                If TypeOf ActiveSketch.ParentFeature Is AdvancedHoleFeatureClass Then DirectCast(ActiveSketch.ParentFeature, AdvancedHoleFeatureClass).BuildFaces()
                 ActiveSketch = Nothing
                 Exit Sub
             End If

@@ -56,14 +56,17 @@ Namespace SolidWorks.Interop.sldworks
             Return Segments.FirstOrDefault(Function(x) String.Equals(x.Name, name, StringComparison.OrdinalIgnoreCase))
         End Function
 
-        ' Applies a change of sketch coordinates to every point of the sketch.
-        ' Points of other sketches held coincident with a moved point follow it.
+        ' Moves the sketch as a whole, its frame (origin and axes) included, by a change of sketch coordinates:
+        ' the points keep their sketch coordinates. Points of other sketches held coincident with a moved point follow it.
         Public Sub Transform(change As Func(Of Double(), Double()), description As String)
-            For Each p In Points
-                Dim before = p.ModelCoords
-                p.Coords = change(p.Coords)
+            Dim before = Points.Select(Function(p) p.ModelCoords).ToList()
+            Dim o = change(New Double() {0, 0, 0})
+            Dim axis = Function(x As Double, y As Double, z As Double) ToModel.ApplyToVector(change(New Double() {x, y, z}).Select(Function(v, i) v - o(i)).ToArray())
+            ToModel = MathTransformClass.FromFrame(ToModel.ApplyToPoint(o), axis(1, 0, 0), axis(0, 1, 0), axis(0, 0, 1))
+            For i = 0 To Points.Count - 1
+                Dim p = Points(i)
                 For Each q In p.Relations.Where(Function(r) r.RelationType = swconst.swConstraintType_e.swConstraintType_COINCIDENT).SelectMany(Function(r) r.Entities).OfType(Of SketchPointClass)()
-                    If q.Sketch IsNot Me AndAlso RevolveCutFeatureClass.Distance(q.ModelCoords, before) < 0.0000001 Then q.Coords = DirectCast(q.Sketch.ToModel.Inverse(), MathTransformClass).ApplyToPoint(p.ModelCoords)
+                    If q.Sketch IsNot Me AndAlso RevolveCutFeatureClass.Distance(q.ModelCoords, before(i)) < 0.0000001 Then q.Coords = DirectCast(q.Sketch.ToModel.Inverse(), MathTransformClass).ApplyToPoint(p.ModelCoords)
                 Next
             Next
             Modifications.Add(description)
