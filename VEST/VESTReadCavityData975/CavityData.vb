@@ -1596,7 +1596,7 @@ Namespace VESTReadCavityData975.Extensions.classes
             Return New CavityData(swApp, parent, swModel, mUnit).GetCavityOffsetSketch(oSketch)
         End Function
         Public Function GetFootPrintEnvelopeSketch(ByRef oSketch As Sketch) As Boolean
-            Return TaggedSketch("FPENVELOPE", oSketch) OrElse TaggedSketch("ENVELOPE", oSketch) OrElse TaggedSketch("EID-", oSketch)
+            Return TaggedSketch("FPENVELOPE", oSketch) OrElse TaggedSketch("EID-", oSketch)
         End Function
         Public Function GetAssyEnvelopeSketch(ByRef oSketch As Sketch) As Boolean
             Return TaggedSketch("ASSYENVELOPE", oSketch)

@@ -384,6 +384,10 @@ Namespace SolidWorks.Interop.sldworks
                     own.Coords = {c(0), c(1), own.Coords(2)}
                 End If
             End If
+            ' A relation to another sketch's point is an external reference: that sketch becomes a parent.
+            For Each q In pts
+                If q.Sketch IsNot sketch AndAlso Not sketch.Parents.Contains(q.Sketch) Then sketch.Parents.Add(q.Sketch)
+            Next
             Return sketch.AddRelation(RelationType, list)
         End Function
     End Class
