@@ -13,8 +13,10 @@ Namespace VESTCavityStructure975
     ''' added operations.
     ''' GetString writes all of it as one XML text; SetFromString reads such a text back, so a
     ''' structure stored in an attribute comes back equal.
+    ''' The values it shares with the library cavity (VESTManifold975.Cavity) are in CCavityCommon.
     ''' </summary>
     Public Class CCavityStructure
+        Inherits CCavityCommon
 
         ''' <summary>Kind of an operation added to a cavity after insertion.</summary>
         Public Enum OpType
@@ -28,79 +30,41 @@ Namespace VESTCavityStructure975
             Public OperationType As OpType
         End Structure
 
-        Private Const MaxPorts As Integer = 6
         Private Const MaxAddedOperations As Integer = 12
 
-        Private m_PortFlow(MaxPorts) As Double
-        Private m_PortType(MaxPorts) As String
-        Private m_PortConnectingCavity(MaxPorts) As String
         Private m_PortRank(MaxPorts) As Integer
         Private m_AddedOperations(MaxAddedOperations) As AddedOperation
         Private m_CavityCenter As Object
         Private m_CavityAxis As Object
 
         Public Sub New()
-            For i As Integer = 0 To MaxPorts
-                m_PortType(i) = ""
-                m_PortConnectingCavity(i) = ""
-            Next
             For i As Integer = 0 To MaxAddedOperations
                 m_AddedOperations(i).StepIndex = -1
             Next
         End Sub
 
 #Region "Identity, footprint and general data"
-        Public Property CavityID As String = ""
-        Public Property CavityIDMachining As String = ""
-        Public Property CavityName As String = ""
-        Public Property CavityType As String = ""
         Public Property CavityVersion As String = ""
-        Public Property ComponentID As String = ""
-        Public Property LibraryName As String = ""
         Public Property AssemblyName As String = ""
         Public Property FaceLocation As String = ""
-        Public Property IsFootPrint As Boolean
-        Public Property FootPrintID As String = ""
-        Public Property FootPrintOEMName As String = ""
         Public Property FPEnvelopeAngle As String = ""
-        Public Property PortApplicationName As String = ""
-        Public Property CavityXDim As String = ""
-        Public Property CavityYDim As String = ""
-        Public Property EnvelopDimensions As String = ""
         Public Property PreferredFaces As Integer
-        Public Property IsDimensionedFromThisCav As Boolean
         Public Property IsBuiltInUC As Boolean
         Public Property AngleAlpha As Double
         Public Property AngleBeta As Double
         Public Property NumberofPorts As Short
-        Public Property NumberOfSteps As Short
-        Public Property InsertionDepth As String = ""
-        Public Property PlugHeadHeight As String = ""
-        Public Property PlugPort As String = ""
-        Public Property MaxPressure As String = ""
-        Public Property MaxCircle12Dia As String = ""
-        Public Property OffsetDistance As String = ""
         Public Property StandardSpotfaceDia As String = ""
         Public Property StandardSpotfaceDepth As String = ""
-        Public Property Step0Dia As String = ""
-        Public Property Step0Depth As String = ""
-        Public Property Step0Angle As String = ""
         Public Property ThreadCircle As String = ""
         Public Property ThreadSize As String = ""
         Public Property ThreadPitch As String = ""
         Public Property ThreadClass As String = ""
-        Public Property ThreadCircle1 As String = ""
-        Public Property ThreadSize1 As String = ""
-        Public Property ThreadPitch1 As String = ""
-        Public Property ThreadClass1 As String = ""
         Public Property AddedOrificeData As String = ""
         Public Property NoOfAddedOperation As Integer
-        Public Property Free1 As String = ""
         Public Property Free2 As String = ""
         Public Property Free3 As String = ""
         Public Property Free4 As String = ""
         Public Property Free5 As String = ""
-        Public Property Free6 As String = ""
         Public Property Free7 As String = ""
         Public Property Free8 As String = ""
         Public Property Free9 As String = ""
@@ -108,78 +72,11 @@ Namespace VESTCavityStructure975
 #End Region
 
 #Region "Sun cavity (a cavity whose upper steps are set below the face)"
-        Public Property IsSunCavity As Boolean
         Public Property LSCircleNumber As Short
         Public Property LSDepth As String = ""
-        Public Property MinLSDepth As String = ""
-        Public Property MaxLSDepth As String = ""
 #End Region
 
-#Region "Circles 0 to 12"
-        Public Property Circle0Dia As String = ""
-        Public Property Circle0Depth As String = ""
-        Public Property Circle0Angle As String = ""
-        Public Property Circle1Dia As String = ""
-        Public Property Circle1Depth As String = ""
-        Public Property Circle1Angle As String = ""
-        Public Property Circle2Dia As String = ""
-        Public Property Circle2Depth As String = ""
-        Public Property Circle2Angle As String = ""
-        Public Property Circle3Dia As String = ""
-        Public Property Circle3Depth As String = ""
-        Public Property Circle3Angle As String = ""
-        Public Property Circle4Dia As String = ""
-        Public Property Circle4Depth As String = ""
-        Public Property Circle4Angle As String = ""
-        Public Property Circle5Dia As String = ""
-        Public Property Circle5Depth As String = ""
-        Public Property Circle5Angle As String = ""
-        Public Property Circle6Dia As String = ""
-        Public Property Circle6Depth As String = ""
-        Public Property Circle6Angle As String = ""
-        Public Property Circle7Dia As String = ""
-        Public Property Circle7Depth As String = ""
-        Public Property Circle7Angle As String = ""
-        Public Property Circle8Dia As String = ""
-        Public Property Circle8Depth As String = ""
-        Public Property Circle8Angle As String = ""
-        Public Property Circle9Dia As String = ""
-        Public Property Circle9Depth As String = ""
-        Public Property Circle9Angle As String = ""
-        Public Property Circle10Dia As String = ""
-        Public Property Circle10Depth As String = ""
-        Public Property Circle10Angle As String = ""
-        Public Property Circle11Dia As String = ""
-        Public Property Circle11Depth As String = ""
-        Public Property Circle11Angle As String = ""
-        Public Property Circle12Dia As String = ""
-        Public Property Circle12Depth As String = ""
-        Public Property Circle12Angle As String = ""
-
-        Private Function CircleProperty(ByVal index As Integer, ByVal part As String) As String
-            If index < 0 OrElse index > 12 Then Throw New ArgumentOutOfRangeException("index", "Circle index must be 0 to 12.")
-            Return "Circle" & index & part
-        End Function
-
-        Public Function GetCircleDia(ByVal index As Integer) As String
-            Return CStr(CallByName(Me, CircleProperty(index, "Dia"), CallType.Get))
-        End Function
-        Public Function GetCircleDepth(ByVal index As Integer) As String
-            Return CStr(CallByName(Me, CircleProperty(index, "Depth"), CallType.Get))
-        End Function
-        Public Function GetCircleAngle(ByVal index As Integer) As String
-            Return CStr(CallByName(Me, CircleProperty(index, "Angle"), CallType.Get))
-        End Function
-        Public Sub SetCircleDia(ByVal index As Integer, ByVal value As String)
-            CallByName(Me, CircleProperty(index, "Dia"), CallType.Let, If(value, ""))
-        End Sub
-        Public Sub SetCircleDepth(ByVal index As Integer, ByVal value As String)
-            CallByName(Me, CircleProperty(index, "Depth"), CallType.Let, If(value, ""))
-        End Sub
-        Public Sub SetCircleAngle(ByVal index As Integer, ByVal value As String)
-            CallByName(Me, CircleProperty(index, "Angle"), CallType.Let, If(value, ""))
-        End Sub
-
+#Region "Drill step"
         ''' <summary>The drill step: circle 12 when the cavity has one, else circle 0 (a plain drill).</summary>
         Private ReadOnly Property DrillCircle As Integer
             Get
@@ -205,60 +102,11 @@ Namespace VESTCavityStructure975
 #End Region
 
 #Region "Ports 1 to 6"
-        Public Property Port1Diameter As String = ""
-        Public Property Port1Depth As String = ""
-        Public Property Port1NetName As String = ""
-        Public Property Port2Diameter As String = ""
-        Public Property Port2Depth As String = ""
-        Public Property Port2NetName As String = ""
-        Public Property Port3Diameter As String = ""
-        Public Property Port3Depth As String = ""
-        Public Property Port3NetName As String = ""
-        Public Property Port4Diameter As String = ""
-        Public Property Port4Depth As String = ""
-        Public Property Port4NetName As String = ""
-        Public Property Port5Diameter As String = ""
-        Public Property Port5Depth As String = ""
-        Public Property Port5NetName As String = ""
-        Public Property Port6Diameter As String = ""
-        Public Property Port6Depth As String = ""
-        Public Property Port6NetName As String = ""
-
-        Private Function PortProperty(ByVal index As Integer, ByVal part As String) As String
-            CheckPort(index)
-            Return "Port" & index & part
-        End Function
-        Private Shared Sub CheckPort(ByVal index As Integer)
-            If index < 1 OrElse index > MaxPorts Then Throw New ArgumentOutOfRangeException("index", "Port index must be 1 to 6.")
-        End Sub
-
         Public Function GetPortDiameter(ByVal index As Integer) As String
-            Return CStr(CallByName(Me, PortProperty(index, "Diameter"), CallType.Get))
-        End Function
-        Public Function GetPortDepth(ByVal index As Integer) As String
-            Return CStr(CallByName(Me, PortProperty(index, "Depth"), CallType.Get))
-        End Function
-        Public Function GetPortNetName(ByVal index As Integer) As String
-            Return CStr(CallByName(Me, PortProperty(index, "NetName"), CallType.Get))
+            Return GetByName(PortProperty(index, "Diameter"))
         End Function
         Public Sub SetPortDiameter(ByVal index As Integer, ByVal value As String)
-            CallByName(Me, PortProperty(index, "Diameter"), CallType.Let, If(value, ""))
-        End Sub
-        Public Sub SetPortDepth(ByVal index As Integer, ByVal value As String)
-            CallByName(Me, PortProperty(index, "Depth"), CallType.Let, If(value, ""))
-        End Sub
-        Public Sub SetPortNetName(ByVal index As Integer, ByVal value As String)
-            CallByName(Me, PortProperty(index, "NetName"), CallType.Let, If(value, ""))
-        End Sub
-
-        ''' <summary>Flow through the port (0 when none is set).</summary>
-        Public Function GetPortFlow(ByVal index As Integer) As Double
-            CheckPort(index)
-            Return m_PortFlow(index)
-        End Function
-        Public Sub SetPortFlow(ByVal index As Integer, ByVal value As Object)
-            CheckPort(index)
-            m_PortFlow(index) = ToDouble(value)
+            SetByName(PortProperty(index, "Diameter"), value)
         End Sub
         ''' <summary>Connection type of the port, e.g. "Pressure", "Tank", "Drain", "Pilot", "Suction".</summary>
         Public Function GetPortType(ByVal index As Integer) As String
@@ -268,14 +116,6 @@ Namespace VESTCavityStructure975
         Public Sub SetPortType(ByVal index As Integer, ByVal value As String)
             CheckPort(index)
             m_PortType(index) = If(value, "")
-        End Sub
-        Public Function GetPortConnectingCavity(ByVal index As Integer) As String
-            CheckPort(index)
-            Return m_PortConnectingCavity(index)
-        End Function
-        Public Sub SetPortConnectingCavity(ByVal index As Integer, ByVal value As String)
-            CheckPort(index)
-            m_PortConnectingCavity(index) = If(value, "")
         End Sub
         Public Function GetPortRank(ByVal index As Integer) As Integer
             CheckPort(index)
@@ -287,108 +127,19 @@ Namespace VESTCavityStructure975
         End Sub
 #End Region
 
-#Region "Machining steps 1 to 7, O-rings 1 to 10, tool chart 1 to 7"
-        Public Property MachineOperation1 As String = ""
-        Public Property MachineTool1 As String = ""
-        Public Property MachineDia1 As String = ""
-        Public Property MachineDepth1 As String = ""
-        Public Property MachineOperation2 As String = ""
-        Public Property MachineTool2 As String = ""
-        Public Property MachineDia2 As String = ""
-        Public Property MachineDepth2 As String = ""
-        Public Property MachineOperation3 As String = ""
-        Public Property MachineTool3 As String = ""
-        Public Property MachineDia3 As String = ""
-        Public Property MachineDepth3 As String = ""
-        Public Property MachineOperation4 As String = ""
-        Public Property MachineTool4 As String = ""
-        Public Property MachineDia4 As String = ""
-        Public Property MachineDepth4 As String = ""
-        Public Property MachineOperation5 As String = ""
-        Public Property MachineTool5 As String = ""
-        Public Property MachineDia5 As String = ""
-        Public Property MachineDepth5 As String = ""
-        Public Property MachineOperation6 As String = ""
-        Public Property MachineTool6 As String = ""
-        Public Property MachineDia6 As String = ""
-        Public Property MachineDepth6 As String = ""
-        Public Property MachineOperation7 As String = ""
-        Public Property MachineTool7 As String = ""
-        Public Property MachineDia7 As String = ""
-        Public Property MachineDepth7 As String = ""
-
-        Private Function MachineProperty(ByVal index As Integer, ByVal part As String) As String
-            If index < 1 OrElse index > 7 Then Throw New ArgumentOutOfRangeException("index", "Machining step index must be 1 to 7.")
-            Return "Machine" & part & index
-        End Function
-        Public Function GetMachineOperation(ByVal index As Integer) As String
-            Return CStr(CallByName(Me, MachineProperty(index, "Operation"), CallType.Get))
-        End Function
-        Public Function GetMachineTool(ByVal index As Integer) As String
-            Return CStr(CallByName(Me, MachineProperty(index, "Tool"), CallType.Get))
-        End Function
-        Public Function GetMachineDia(ByVal index As Integer) As String
-            Return CStr(CallByName(Me, MachineProperty(index, "Dia"), CallType.Get))
-        End Function
-        Public Function GetMachineDepth(ByVal index As Integer) As String
-            Return CStr(CallByName(Me, MachineProperty(index, "Depth"), CallType.Get))
-        End Function
-        Public Sub SetMachineOperation(ByVal index As Integer, ByVal value As String)
-            CallByName(Me, MachineProperty(index, "Operation"), CallType.Let, If(value, ""))
-        End Sub
-        Public Sub SetMachineTool(ByVal index As Integer, ByVal value As String)
-            CallByName(Me, MachineProperty(index, "Tool"), CallType.Let, If(value, ""))
-        End Sub
-        Public Sub SetMachineDia(ByVal index As Integer, ByVal value As String)
-            CallByName(Me, MachineProperty(index, "Dia"), CallType.Let, If(value, ""))
-        End Sub
-        Public Sub SetMachineDepth(ByVal index As Integer, ByVal value As String)
-            CallByName(Me, MachineProperty(index, "Depth"), CallType.Let, If(value, ""))
-        End Sub
-
-        Public Property ORing1CavityDia As String = ""
-        Public Property ORing1Depth As String = ""
-        Public Property ORing1Width As String = ""
-        Public Property ORing2CavityDia As String = ""
-        Public Property ORing2Depth As String = ""
-        Public Property ORing2Width As String = ""
-        Public Property ORing3CavityDia As String = ""
-        Public Property ORing3Depth As String = ""
-        Public Property ORing3Width As String = ""
-        Public Property ORing4CavityDia As String = ""
-        Public Property ORing4Depth As String = ""
-        Public Property ORing4Width As String = ""
-        Public Property ORing5CavityDia As String = ""
-        Public Property ORing5Depth As String = ""
-        Public Property ORing5Width As String = ""
-        Public Property ORing6CavityDia As String = ""
-        Public Property ORing6Depth As String = ""
-        Public Property ORing6Width As String = ""
-        Public Property ORing7CavityDia As String = ""
-        Public Property ORing7Depth As String = ""
-        Public Property ORing7Width As String = ""
-        Public Property ORing8CavityDia As String = ""
-        Public Property ORing8Depth As String = ""
-        Public Property ORing8Width As String = ""
-        Public Property ORing9CavityDia As String = ""
-        Public Property ORing9Depth As String = ""
-        Public Property ORing9Width As String = ""
-        Public Property ORing10CavityDia As String = ""
-        Public Property ORing10Depth As String = ""
-        Public Property ORing10Width As String = ""
-
-        Private Function ORingProperty(ByVal index As Integer, ByVal part As String) As String
+#Region "O-rings 1 to 10, tool chart 1 to 7"
+        Private Shared Function ORingProperty(ByVal index As Integer, ByVal part As String) As String
             If index < 1 OrElse index > 10 Then Throw New ArgumentOutOfRangeException("index", "O-ring index must be 1 to 10.")
             Return "ORing" & index & part
         End Function
         Public Function GetORingCavityDia(ByVal index As Integer) As String
-            Return CStr(CallByName(Me, ORingProperty(index, "CavityDia"), CallType.Get))
+            Return GetByName(ORingProperty(index, "CavityDia"))
         End Function
         Public Function GetORingDepth(ByVal index As Integer) As String
-            Return CStr(CallByName(Me, ORingProperty(index, "Depth"), CallType.Get))
+            Return GetByName(ORingProperty(index, "Depth"))
         End Function
         Public Function GetORingWidth(ByVal index As Integer) As String
-            Return CStr(CallByName(Me, ORingProperty(index, "Width"), CallType.Get))
+            Return GetByName(ORingProperty(index, "Width"))
         End Function
 
         Public Property ToolChartOperation1 As String = ""
@@ -449,13 +200,6 @@ Namespace VESTCavityStructure975
 #End Region
 
 #Region "Text form"
-        Private Shared Function ToDouble(ByVal value As Object) As Double
-            If value Is Nothing OrElse IsDBNull(value) Then Return 0
-            Dim s As String = CStr(value).Trim()
-            If s = "" OrElse Not IsNumeric(s) Then Return 0
-            Return CDbl(s)
-        End Function
-
         ''' <summary>The stored properties: every public read/write property of a simple type.</summary>
         Private Shared Function StoredProperties() As IEnumerable(Of PropertyInfo)
             Return GetType(CCavityStructure).GetProperties(BindingFlags.Public Or BindingFlags.Instance).
@@ -478,9 +222,9 @@ Namespace VESTCavityStructure975
                     add(p.Name, Convert.ToString(p.GetValue(Me, Nothing), Globalization.CultureInfo.InvariantCulture))
                 Next
                 For i As Integer = 1 To MaxPorts
-                    add("PortFlow" & i, m_PortFlow(i).ToString("R", Globalization.CultureInfo.InvariantCulture))
+                    add("PortFlow" & i, GetPortFlow(i).ToString("R", Globalization.CultureInfo.InvariantCulture))
                     add("PortType" & i, m_PortType(i))
-                    add("PortConnectingCavity" & i, m_PortConnectingCavity(i))
+                    add("PortConnectingCavity" & i, GetPortConnectingCavity(i))
                     add("PortRank" & i, CStr(m_PortRank(i)))
                 Next
                 For i As Integer = 1 To MaxAddedOperations
@@ -515,9 +259,9 @@ Namespace VESTCavityStructure975
             Next
             Dim s As String = Nothing
             For i As Integer = 1 To MaxPorts
-                If values.TryGetValue("PortFlow" & i, s) Then m_PortFlow(i) = Double.Parse(s, Globalization.CultureInfo.InvariantCulture)
+                If values.TryGetValue("PortFlow" & i, s) Then SetPortFlow(i, Double.Parse(s, Globalization.CultureInfo.InvariantCulture))
                 If values.TryGetValue("PortType" & i, s) Then m_PortType(i) = s
-                If values.TryGetValue("PortConnectingCavity" & i, s) Then m_PortConnectingCavity(i) = s
+                If values.TryGetValue("PortConnectingCavity" & i, s) Then SetPortConnectingCavity(i, s)
                 If values.TryGetValue("PortRank" & i, s) Then m_PortRank(i) = CInt(s)
             Next
             For i As Integer = 1 To MaxAddedOperations
