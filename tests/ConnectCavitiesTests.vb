@@ -10,15 +10,7 @@ Public Class ConnectCavitiesTests
     ''' <summary>Puts a library cavity into the part through the insert dialogs: the face pick at the point (metres).</summary>
     Friend Shared Function Insert(ByVal app As SldWorksClass, ByVal doc As ModelDoc2, ByVal unit As swLengthUnit_e, ByVal libName As String, ByVal cavName As String,
                                   ByVal id As String, ByVal face As Face2, ByVal x As Double, ByVal y As Double, ByVal z As Double) As Feature
-        Dim frm As New frmInsertCavity(app, doc, unit)
-        Messages(Sub() frm.ShowForm())
-        frm.lstLibraryName.SelectedItem = libName
-        frm.lstCavityName.SelectedItem = cavName
-        frm.txtComponentID.Text = id
-        Messages(Sub() frm.cmdOK.PerformClick())
-        Dim loc As frmSpecifyLocation = Application.OpenForms.OfType(Of frmSpecifyLocation)().First()
-        Messages(Sub() CObj(doc).HostSelect(face, x, y, z))
-        Messages(Sub() loc.cmdOK.PerformClick())
+        InsertCavity(app, doc, unit, libName, cavName, id, face, x, y, z)
         Return CType(doc.Extension.GetLastFeatureAdded, Feature)
     End Function
 

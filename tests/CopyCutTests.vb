@@ -18,20 +18,6 @@ Public Class CopyCutTests
         Return doc
     End Function
 
-    Private Shared Function Read(app As SldWorksClass, doc As ModelDoc2, name As String) As CavityData
-        Dim feat As Object = CObj(doc).FindFeature(name)
-        If feat Is Nothing Then Return Nothing
-        Dim cd As New CavityData(app, feat, doc, swLengthUnit_e.swMM)
-        Assert.True(cd.PrepareCavityForRead)
-        Return cd
-    End Function
-
-    Private Shared Function Centre(cd As CavityData) As Double()
-        Dim p As MathPoint = Nothing
-        cd.CavityCenterModelCord(p)
-        Return CType(p.ArrayData, Double()).Select(Function(v) Math.Round(v, 6)).ToArray()
-    End Function
-
     ''' <summary>Copy dialog: pick the cavity, type the ID, OK; then pick the face and point in the placement dialog and OK.</summary>
     Private Shared Function Copy(app As SldWorksClass, doc As ModelDoc2, unit As swLengthUnit_e, cavity As String, id As String,
                                  face As Face2, x As Double, y As Double, z As Double) As List(Of String)

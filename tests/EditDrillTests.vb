@@ -9,13 +9,6 @@ Imports Xunit
 Public Class EditDrillTests
     Private Shared ReadOnly Res As New ResManager()
 
-    ''' <summary>A cavity read back from the part.</summary>
-    Private Shared Function Read(app As SldWorksClass, doc As ModelDoc2, name As String, unit As swLengthUnit_e) As CavityData
-        Dim cd As New CavityData(app, CObj(doc).FindFeature(name), doc, unit)
-        Assert.True(cd.PrepareCavityForRead)
-        Return cd
-    End Function
-
     ''' <summary>The Add Drill dialog on the cavity, as the select-cavity command opens it, with the user's input; returns the messages shown.</summary>
     Private Shared Function AddDrill(app As SldWorksClass, doc As ModelDoc2, name As String, unit As swLengthUnit_e, dia As String, depth As String,
                                      Optional tool As String = "DR", Optional ByRef form As frmAddDrill = Nothing) As List(Of String)

@@ -35,27 +35,6 @@ Public Class FootprintJobsTests
         Return Part(doc).AllFeatures().Where(Function(f) f.Name.StartsWith(id & "-") OrElse (f.TypeName = "Attribute" AndAlso f.Name.Contains(id & "-"))).Select(Function(f) f.Name).ToList()
     End Function
 
-    ''' <summary>Runs the code answering Yes to every question; returns the questions.</summary>
-    Private Shared Function AnswerYes(code As Action) As List(Of String)
-        Dim texts As New List(Of String)
-        Dim timer As New Timer With {.Interval = 50}
-        AddHandler timer.Tick, Sub()
-                                   For Each frm As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                                       If frm.GetType().Name <> "MessageBoxForm" Then Continue For
-                                       texts.Add(CStr(frm.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm)))
-                                       frm.DialogResult = DialogResult.Yes
-                                   Next
-                               End Sub
-        timer.Start()
-        Try
-            code()
-        Finally
-            timer.Stop()
-            timer.Dispose()
-        End Try
-        Return texts
-    End Function
-
     <Fact>
     Public Sub WholeFootprintDeleteRemovesEveryMemberWithItsSketchesAndAttributesAndKeepsTheOthers()
         Dim app As SldWorksClass = Nothing
@@ -76,7 +55,7 @@ Public Class FootprintJobsTests
         Dim question = Res.GetString("DoYouWantToDeleteTheWholeFootprint") & " F2?"
         Assert.Equal({question}, Messages(Sub() ed.deleteCavityFromFlyout(New Collection From {Feat(doc, "F2-P")}, False, True)))
         Assert.Equal(9, IDs(app, doc).Count)
-        Assert.Equal({question}, AnswerYes(Sub() ed.deleteCavityFromFlyout(New Collection From {Feat(doc, "F2-P")}, False, True)))
+        Assert.Equal({question}, Messages(Sub() ed.deleteCavityFromFlyout(New Collection From {Feat(doc, "F2-P")}, False, True), DialogResult.Yes))
         Assert.Empty(FootprintFeatures(doc, "F2"))
         Assert.Equal({"D1-DH", "F1-A", "F1-BHGroup1", "F1-P", "F1-T"}, IDs(app, doc))
     End Sub

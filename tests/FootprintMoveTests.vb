@@ -46,22 +46,13 @@ Public Class FootprintMoveTests
         Return c.Select(Function(p) New Double() {Math.Round(p(0) + dx, 4), Math.Round(p(1) + dy, 4), p(2)}).ToArray()
     End Function
 
-    Private Shared Function Open(app As SldWorksClass, doc As ModelDoc2, cavity As Object, unit As swLengthUnit_e) As frmMove
-        Dim frm As frmMove = Nothing
-        Assert.Empty(Messages(Sub()
-                                  frm = If(TypeOf cavity Is Face2, New frmMove(CType(app, SldWorks), doc, CType(cavity, Face2), unit), New frmMove(CType(app, SldWorks), doc, CType(cavity, Feature), unit))
-                                  frm.ShowForm()
-                              End Sub))
-        Return frm
-    End Function
-
     <Fact>
     Public Sub OkOnTheParentMovesTheWholeFootprintInMmAndInch()
         For Each unit In {swLengthUnit_e.swMM, swLengthUnit_e.swINCHES}
             Dim app As SldWorksClass = Nothing
             Dim doc As ModelDoc2 = TwoFootprints(app, unit)
             Dim f1 = Centres(app, doc, "F1", unit), f2 = Centres(app, doc, "F2", unit)
-            Dim frm As frmMove = Open(app, doc, CObj(doc).FindFeature("F1-P"), unit)
+            Dim frm As frmMove = MoveTests.Open(app, doc, CObj(doc).FindFeature("F1-P"), unit)
             Dim d As Double() = If(unit = swLengthUnit_e.swMM, {10.0, -5.0}, {0.25, 0.5})
             frm.txtIncDistX.Text = CStr(d(0)) : frm.txtIncDistY.Text = CStr(d(1))
             Assert.Empty(Messages(Sub() frm.cmdOk.PerformClick()))
@@ -75,7 +66,7 @@ Public Class FootprintMoveTests
         Dim app As SldWorksClass = Nothing
         Dim doc As ModelDoc2 = TwoFootprints(app, swLengthUnit_e.swMM)
         Dim f1 = Centres(app, doc, "F1", swLengthUnit_e.swMM), f2 = Centres(app, doc, "F2", swLengthUnit_e.swMM)
-        Dim frm As frmMove = Open(app, doc, CObj(CObj(doc).FindFeature("F1-A")).Faces(0), swLengthUnit_e.swMM)
+        Dim frm As frmMove = MoveTests.Open(app, doc, CObj(CObj(doc).FindFeature("F1-A")).Faces(0), swLengthUnit_e.swMM)
         Assert.Equal({"43.7", "-28.9"}, {frm.txtDistX.Text, frm.txtDistY.Text})
         frm.txtDistX.Text = "60" : frm.txtDistY.Text = "-20"
         Assert.Empty(Messages(Sub() frm.cmdOk.PerformClick()))
@@ -88,7 +79,7 @@ Public Class FootprintMoveTests
         Dim app As SldWorksClass = Nothing
         Dim doc As ModelDoc2 = TwoFootprints(app, swLengthUnit_e.swMM)
         Dim f1 = Centres(app, doc, "F1", swLengthUnit_e.swMM)
-        Dim frm As frmMove = Open(app, doc, CObj(doc).FindFeature("F1-A"), swLengthUnit_e.swMM)
+        Dim frm As frmMove = MoveTests.Open(app, doc, CObj(doc).FindFeature("F1-A"), swLengthUnit_e.swMM)
         frm.txtDistY.Text = "-75"
         Assert.Empty(Messages(Sub() frm.cmdOk.PerformClick()))
         Assert.True(frm.IsDisposed)
@@ -102,7 +93,7 @@ Public Class FootprintMoveTests
         Dim f1 = Centres(app, doc, "F1", swLengthUnit_e.swMM)
         Dim t As Feature = CObj(doc).FindFeature("F1-T")
         Assert.True(New LayoutVariables(app, doc).SuppressUnSuppressCavityOrFP(app, t, False))
-        Dim frm As frmMove = Open(app, doc, CObj(doc).FindFeature("F1-P"), swLengthUnit_e.swMM)
+        Dim frm As frmMove = MoveTests.Open(app, doc, CObj(doc).FindFeature("F1-P"), swLengthUnit_e.swMM)
         frm.txtIncDistX.Text = "-20"
         Assert.Empty(Messages(Sub() frm.cmdOk.PerformClick()))
         Assert.Equal(Shifted(f1, -20, 0), Centres(app, doc, "F1", swLengthUnit_e.swMM))

@@ -41,7 +41,7 @@ Public Class MoveTests
         Return {Math.Round(p(0) / k, 4), Math.Round(p(1) / k, 4)}
     End Function
 
-    Private Shared Function Open(ByVal app As SldWorksClass, ByVal doc As ModelDoc2, ByVal cavity As Object, ByVal unit As swLengthUnit_e) As frmMove
+    Friend Shared Function Open(ByVal app As SldWorksClass, ByVal doc As ModelDoc2, ByVal cavity As Object, ByVal unit As swLengthUnit_e) As frmMove
         Dim frm As frmMove = Nothing
         Assert.Empty(Messages(Sub()
                                   frm = If(TypeOf cavity Is Face2, New frmMove(CType(app, SldWorks), doc, CType(cavity, Face2), unit), New frmMove(CType(app, SldWorks), doc, CType(cavity, Feature), unit))

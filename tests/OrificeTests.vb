@@ -14,15 +14,7 @@ Public Class OrificeTests
 
     ''' <summary>A library cavity put on face A (+Y) at (x, 0, z) through the insert dialogs.</summary>
     Private Shared Function Insert(app As SldWorksClass, doc As ModelDoc2, unit As swLengthUnit_e, libName As String, cavName As String, id As String, x As Double, z As Double) As Feature
-        Dim frm As New frmInsertCavity(app, doc, unit)
-        Messages(Sub() frm.ShowForm())
-        frm.lstLibraryName.SelectedItem = libName
-        frm.lstCavityName.SelectedItem = cavName
-        frm.txtComponentID.Text = id
-        Messages(Sub() frm.cmdOK.PerformClick())
-        Dim loc As frmSpecifyLocation = Application.OpenForms.OfType(Of frmSpecifyLocation)().Single()
-        Messages(Sub() CType(doc, PartDocClass).HostSelect(FaceWithNormal(doc, 0, 1, 0), x, 0, z))
-        Messages(Sub() loc.cmdOK.PerformClick())
+        InsertCavity(app, doc, unit, libName, cavName, id, FaceWithNormal(doc, 0, 1, 0), x, 0, z)
         Return Holes(doc).Last()
     End Function
 

@@ -9,20 +9,6 @@ Public Class SlotTests
         Return New VestLocalization.ResManager().GetString(key)
     End Function
 
-    Private Shared Function Read(app As SldWorksClass, doc As ModelDoc2, name As String, Optional unit As swLengthUnit_e = swLengthUnit_e.swMM) As CavityData
-        Dim feat As Object = CObj(doc).FindFeature(name)
-        If feat Is Nothing Then Return Nothing
-        Dim cd As New CavityData(app, feat, doc, unit)
-        Assert.True(cd.PrepareCavityForRead)
-        Return cd
-    End Function
-
-    Private Shared Function Centre(cd As CavityData) As Double()
-        Dim p As MathPoint = Nothing
-        cd.CavityCenterModelCord(p)
-        Return CType(p.ArrayData, Double()).Select(Function(v) Math.Round(v, 6)).ToArray()
-    End Function
-
     ''' <summary>The slots of the part: cut features read as cavities of type SLOT.</summary>
     Private Shared Function Slots(app As SldWorksClass, doc As ModelDoc2, unit As swLengthUnit_e) As List(Of CavityData)
         Return CType(CObj(doc).Features, IEnumerable(Of Object)).Where(Function(f) f.GetTypeName2() = "Cut") _

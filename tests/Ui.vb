@@ -2,6 +2,7 @@ Imports System.Reflection
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
 Imports NorveTro
+Imports Xunit
 
 ''' <summary>What a user does around the code under test: picks in the part and answers message boxes.</summary>
 Friend Module Ui
@@ -33,8 +34,8 @@ Friend Module Ui
         timer.Start()
     End Sub
 
-    ''' <summary>Runs the code, closing every message box it shows; returns their texts.</summary>
-    Friend Function Messages(ByVal code As Action) As List(Of String)
+    ''' <summary>Runs the code, closing every message box it shows (or giving it the answer); returns their texts.</summary>
+    Friend Function Messages(ByVal code As Action, Optional ByVal answer As DialogResult = DialogResult.None) As List(Of String)
         Dim texts As New List(Of String)
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick, Sub()
@@ -42,7 +43,7 @@ Friend Module Ui
                                        If frm.GetType().Name = "MessageBoxForm" Then
                                            Dim field As FieldInfo = frm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                                            texts.Add(CStr(field.GetValue(frm)))
-                                           frm.Close()
+                                           If answer = DialogResult.None Then frm.Close() Else frm.DialogResult = answer
                                        End If
                                    Next
                                End Sub
@@ -77,5 +78,21 @@ Friend Module Ui
         shown.AddRange(Messages(Sub() CObj(doc).HostSelect(face, x, y, z)))
         shown.AddRange(Messages(Sub() loc.cmdOK.PerformClick()))
         Return shown
+    End Function
+
+    ''' <summary>A cavity read back from the part (Nothing when no feature has that name).</summary>
+    Friend Function Read(app As SldWorksClass, doc As ModelDoc2, name As String, Optional unit As swLengthUnit_e = swLengthUnit_e.swMM) As VESTReadCavityData975.Extensions.classes.CavityData
+        Dim feat As Object = CObj(doc).FindFeature(name)
+        If feat Is Nothing Then Return Nothing
+        Dim cd As New VESTReadCavityData975.Extensions.classes.CavityData(app, feat, doc, unit)
+        Assert.True(cd.PrepareCavityForRead)
+        Return cd
+    End Function
+
+    ''' <summary>The cavity's centre in model coordinates (metres, 6 places).</summary>
+    Friend Function Centre(cd As VESTReadCavityData975.Extensions.classes.CavityData) As Double()
+        Dim p As MathPoint = Nothing
+        cd.CavityCenterModelCord(p)
+        Return CType(p.ArrayData, Double()).Select(Function(v) Math.Round(v, 6)).ToArray()
     End Function
 End Module
