@@ -90,7 +90,7 @@ Namespace VESTReadCavityData975.Extensions.classes
         End Function
 
         ''' <summary>All Attribute sub-features of a feature, then an attribute feature named
-        ''' "Att" + feature name, as the insert code names them, then any attribute on the feature.</summary>
+        ''' "Att" + feature name, as the insert code names them.</summary>
         Friend Function AttributesOf(ByVal feat As Feature, ByVal doc As ModelDoc2) As List(Of Attribute)
             Dim res As New List(Of Attribute)
             If feat Is Nothing Then Return res
@@ -115,14 +115,6 @@ Namespace VESTReadCavityData975.Extensions.classes
                     End If
                 Catch ex As Exception
                 End Try
-            End If
-            If res.Count = 0 AndAlso doc IsNot Nothing Then
-                ' Otherwise named (a footprint member's or bolt-hole group's): the attribute features whose entity is feat.
-                For Each f As Feature In AllFeatures(doc)
-                    If Not String.Equals(Str(f.GetTypeName2), "Attribute", StringComparison.OrdinalIgnoreCase) Then Continue For
-                    Dim a As Attribute = TryCast(f.GetSpecificFeature2, Attribute)
-                    If a IsNot Nothing AndAlso a.GetEntity2 Is feat Then res.Add(a)
-                Next
             End If
             Return res
         End Function
