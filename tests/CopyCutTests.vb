@@ -109,6 +109,20 @@ Public Class CopyCutTests
     End Sub
 
     <Fact>
+    Public Sub CopyOrCutAgainWhileItsDialogIsOpenLeavesThatDialogAsItIs()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = NewPart(app)
+        Dim ed As New EditCavity(app, doc, "", isDeleteFromBrowser:=True)
+        Assert.Empty(Messages(Sub()
+                                  ed.Copy() : ed.Copy()
+                                  ed.CutAndPaste() : ed.CutAndPaste()
+                              End Sub))
+        Dim open As List(Of Form) = Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso (TypeOf f Is frmCopyCavity OrElse TypeOf f Is frmCutPaste)).ToList()
+        open.ForEach(Sub(f) f.Close())
+        Assert.Equal({"frmCopyCavity", "frmCutPaste"}, open.Select(Function(f) f.GetType().Name))
+    End Sub
+
+    <Fact>
     Public Sub SwapPutsEachCavityAtTheOthersCentre()
         Dim app As SldWorksClass = Nothing
         Dim doc As ModelDoc2 = PartWithTwoCavities(app, swLengthUnit_e.swMM)

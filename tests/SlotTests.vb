@@ -36,19 +36,7 @@ Public Class SlotTests
         Dim s1 As CavityData = Slots(app, doc, swLengthUnit_e.swMM).Single()
         Dim v1 As CavityData = Read(app, doc, "V1-CV")
 
-        Dim frm As frmCopyCavity = frmCopyCavity.GetInstance(app, doc, swLengthUnit_e.swMM)
-        Dim shown As List(Of String) = Messages(Sub() frm.ShowForm())
-        shown.AddRange(Messages(Sub() CObj(doc).HostSelect(CObj(doc).FindFeature("V1-CV"))))
-        Assert.True(frm.chkIncludeSlot.Visible)
-        frm.txtComponentID.Text = "V2"
-        frm.chkIncludeSlot.Checked = True
-        frm.txtSlotID.Text = "S2"
-        shown.AddRange(Messages(Sub() frm.cmdOK.PerformClick()))
-        Dim loc As frmSpecifySlotLocation = Application.OpenForms.OfType(Of frmSpecifySlotLocation)().FirstOrDefault()
-        Assert.NotNull(loc)
-        shown.AddRange(Messages(Sub() CObj(doc).HostSelect(FaceWithNormal(doc, 0, 0, 1), 0.07, -0.05, 0)))
-        shown.AddRange(Messages(Sub() loc.cmdOK.PerformClick()))
-        Assert.Empty(shown)
+        Assert.Empty(CopyWithSlot(app, doc, "V2", "S2", 0.07, -0.05))
 
         Dim v2 As CavityData = Read(app, doc, "V2-CV")
         Dim all As List(Of CavityData) = Slots(app, doc, swLengthUnit_e.swMM)
@@ -59,7 +47,27 @@ Public Class SlotTests
         Assert.Equal({0.07, -0.05, 0}, Centre(s2))
         Assert.Equal({"6", "36", "7"}, {s2.Circle0Dia, s2.Circle0Depth, s2.Circle0Angle})
         Assert.Equal(v1.CavityID, all.Single(Function(s) s.ComponentID = "S1").Free1)
+        ' The closed dialogs no longer take the part's picks: the next copy's pick is its own.
+        Assert.Empty(CopyWithSlot(app, doc, "V3", "S3", 0.02, -0.06))
+        Assert.Equal({0.02, -0.06, 0}, Centre(Read(app, doc, "V3-CV")))
     End Sub
+
+    ''' <summary>Copy dialog on V1 with its slot: pick, IDs, OK; then the face pick at (x, y) on top and the slot placement's OK.</summary>
+    Private Shared Function CopyWithSlot(app As SldWorksClass, doc As ModelDoc2, id As String, slotId As String, x As Double, y As Double) As List(Of String)
+        Dim frm As frmCopyCavity = frmCopyCavity.GetInstance(app, doc, swLengthUnit_e.swMM)
+        Dim shown As List(Of String) = Messages(Sub() frm.ShowForm())
+        shown.AddRange(Messages(Sub() CObj(doc).HostSelect(CObj(doc).FindFeature("V1-CV"))))
+        Assert.True(frm.chkIncludeSlot.Visible)
+        frm.txtComponentID.Text = id
+        frm.chkIncludeSlot.Checked = True
+        frm.txtSlotID.Text = slotId
+        shown.AddRange(Messages(Sub() frm.cmdOK.PerformClick()))
+        Dim loc As frmSpecifySlotLocation = Application.OpenForms.OfType(Of frmSpecifySlotLocation)().FirstOrDefault()
+        Assert.NotNull(loc)
+        shown.AddRange(Messages(Sub() CObj(doc).HostSelect(FaceWithNormal(doc, 0, 0, 1), x, y, 0)))
+        shown.AddRange(Messages(Sub() loc.cmdOK.PerformClick()))
+        Return shown
+    End Function
     <Fact>
     Public Sub CutWithSlotMovesCavityAndSlotKeepingTheirIds()
         Dim app As SldWorksClass = Nothing

@@ -126,6 +126,7 @@ Partial Public Class EditCavity
 		Dim oform As frmCopyCavity
 		If model.GetBlockingState = False Then
 			oform = frmCopyCavity.GetInstance(swApp, model, LengthUnit)
+			If oform Is Nothing Then Exit Sub
 			oform.ShowAtMouseLocation = ShowAtMousePosition
 			oform.XLoc = xLoc
 			oform.YLoc = yLoc
@@ -184,6 +185,7 @@ Partial Public Class EditCavity
 		Dim oform As frmCutPaste
 		If model.GetBlockingState = False Then
 			oform = frmCutPaste.GetInstance(swApp, model, LengthUnit)
+			If oform Is Nothing Then Exit Sub
 			oform.oCav = SelectedCav
 			oform.ShowForm()
 			If Not SelectedCav Is Nothing Then

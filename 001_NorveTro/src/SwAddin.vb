@@ -28,8 +28,7 @@ Public Class SwAddin
                 New String() {"Insert XDrill Plug", "InsertXDrillPlug"}, New String() {"Show/Hide Cavity IDs", "ShowHideCavityID"}, _
                 New String() {"Locate Cavity", "LocateCavity"}, New String() {"Show/Hide Footprint Envelope", "ShowHideFPEnvelope"}, _
                 New String() {"Hide/Unhide Cavity Centres", "HideUnHideCavitiesCenter"}, New String() {"Delete Cavities", "DeleteCavities"}, _
-                New String() {"Suppress/Unsuppress Cavities", "SuppressCavities"}, New String() {"Select Multiple Cavities", "SelectMultipleCavities"}, _
-                New String() {"Rotate Footprint", "RotateFootprint"}}
+                New String() {"Suppress/Unsuppress Cavities", "SuppressCavities"}, New String() {"Rotate Footprint", "RotateFootprint"}}
             swApp.AddMenuItem2(swDocumentTypes_e.swDocPART, Cookie, command(0) & "@MDTools", -1, command(1), "", command(0))
         Next
         Return True
@@ -53,8 +52,13 @@ Public Class SwAddin
         Facade().InsertNewCavity()
     End Sub
 
-    ''' <summary>Opens the edit dialog on the cavity of the selected face or feature.</summary>
+    ''' <summary>Opens the edit dialog on the cavity of the selected face or feature, once the licence check passes.</summary>
     Public Sub EditSelectedCavity()
+        If IsOperationAllowed(swApp, AccessCode) Then EditCavityDialog()
+    End Sub
+
+    ''' <summary>The dialog hosts a WPF control: it is named only here, so a runtime without WPF fails in this method alone.</summary>
+    Private Sub EditCavityDialog()
         Dim doc As ModelDoc2 = swApp.ActiveDoc
         Dim selected As Object = CType(doc.SelectionManager, SelectionMgr).GetSelectedObject6(1, -1)
         If TypeOf selected Is Face2 Then selected = CType(selected, Face2).GetFeature()
@@ -72,7 +76,7 @@ Public Class SwAddin
     End Sub
 
     Public Sub MoveCavity()
-        Facade().MoveCavity()
+        SelectCavity(2)
     End Sub
 
     Public Sub CopyCavity()
@@ -131,16 +135,17 @@ Public Class SwAddin
         Facade().HideUnHideCavitiesCenter()
     End Sub
 
+    ''' <summary>The picker's delete (command 3) skips the licence check, as a delete from the browser does; the menu's delete is checked here.</summary>
     Public Sub DeleteCavities()
-        Facade().deleteCavity()
+        If IsOperationAllowed(swApp, AccessCode) Then SelectCavities(3)
     End Sub
 
     Public Sub SuppressCavities()
-        Facade().SuppressUnsuppressCavity()
+        SelectCavities(5)
     End Sub
 
-    Public Sub SelectMultipleCavities()
-        Dim frm As frmSelectMultipleCavities = frmSelectMultipleCavities.GetInstance(swApp, swApp.ActiveDoc, AccessCode)
+    Private Sub SelectCavities(ByVal command As Short)
+        Dim frm As frmSelectMultipleCavities = frmSelectMultipleCavities.GetInstance(swApp, swApp.ActiveDoc, AccessCode, command)
         If frm IsNot Nothing Then frm.showForm()
     End Sub
 
