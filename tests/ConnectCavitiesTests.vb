@@ -69,6 +69,25 @@ Public Class ConnectCavitiesTests
     End Sub
 
     <Fact>
+    Public Sub OkRedefinesTheHoleInThePartToTheDrillItRecords()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = NewPart(app)
+        Insert(app, doc, swLengthUnit_e.swMM, "Cartridge Valves (Metric)", "CV 3-Way M22x1.5", "V3", FaceWithNormal(doc, 0, 0, 1), 0.05, -0.04, 0)
+        Dim h1 As Feature = Insert(app, doc, swLengthUnit_e.swMM, "Drill Holes", "DH 6", "H1", FaceWithNormal(doc, 0, 1, 0), 0.045, 0, -0.025)
+        Dim shown As New List(Of String)
+        Dim frm As frmConnectCavities = Open(app, doc, swLengthUnit_e.swMM, h1, shown)
+        Pick(doc, CType(doc.FeatureByName("V3-CV"), Feature), shown)
+        shown.AddRange(Messages(Sub() frm.ComboConnectingCavity1Port.SelectedItem = "3"))
+        shown.AddRange(Messages(Sub() frm.cmdOK.PerformClick()))
+
+        Assert.Empty(shown)
+        ' Port 3 (8 mm) on V3's axis, 40 mm from face A: the data and the hole agree.
+        Assert.Equal({"8", "40"}, {Data(app, doc, h1).GetDrillDia, Data(app, doc, h1).GetDrillDepth})
+        Dim el As AdvancedHoleElementDataClass = CType(h1, AdvancedHoleFeatureClass).Elements.Single()
+        Assert.Equal({0.008, 0.04}, {el.Diameter, el.BlindDepth}, New Tolerance)
+    End Sub
+
+    <Fact>
     Public Sub WithTwoCavitiesInInchesTheHoleReachesBothAndCavity2IsDeepenedToMeetIt()
         Dim app As SldWorksClass = Nothing
         Dim doc As ModelDoc2 = NewPart(app)

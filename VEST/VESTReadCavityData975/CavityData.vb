@@ -42,6 +42,7 @@ Namespace VESTReadCavityData975.Extensions.classes
         Private mCavityVersion As String = ""
         Private mAddedOrifice As String = ""
         Private mFace As Entity
+        Private mSteps As String
 
         ''' <summary>The Lite edition flag; this build is the full edition.</summary>
         Public Shared ReadOnly Property IsMDToolsLite As Boolean
@@ -101,7 +102,7 @@ Namespace VESTReadCavityData975.Extensions.classes
                         If s IsNot Nothing AndAlso s.Trim <> "" AndAlso s.Trim <> "0" Then
                             mAttr = att
                             mKind = If(IsSketchFeature(f) AndAlso ParamText(att, "IsVirtual") <> "0", Kind.Virtual, Kind.AdvHole)
-                            mStruct = LoadStruct(s)
+                            mStruct = LoadStruct(s) : mSteps = Steps()
                             If Str(f.GetTypeName2) = "Cut" Then mKind = Kind.Slot : ScaleSlot(mStruct, 1 / Utility.UnitFactor(mUnit))
                             mNormal = ParseVector(ParamText(att, "AdvanceHoleCavityNormal"))
                             mCavityVersion = Str(ParamText(att, "CavityVersion"))
@@ -264,9 +265,75 @@ Namespace VESTReadCavityData975.Extensions.classes
             Return {ToDbl(p(0)), ToDbl(p(1)), ToDbl(p(2))}
         End Function
 
-        ''' <summary>Writes the values back to the cavity's attribute.</summary>
+        ''' <summary>Writes the values back to the cavity's attribute; an advanced hole whose steps
+        ''' changed is redefined from them.</summary>
         Public Sub Update(Optional ByVal rebuild As Boolean = False)
             If Not PrepareCavityForRead Then Exit Sub
+            Save()
+            If mKind = Kind.AdvHole AndAlso Steps() <> mSteps Then RedefineHole()
+            If rebuild AndAlso swModel IsNot Nothing Then swModel.EditRebuild3()
+        End Sub
+
+        ''' <summary>The steps (circles 0..12) the hole is built from.</summary>
+        Private Function Steps() As String
+            Dim s As String = ""
+            For i As Short = 0 To 12
+                s &= mStruct.GetCircleDia(i) & ";" & mStruct.GetCircleDepth(i) & ";" & mStruct.GetCircleAngle(i) & "|"
+            Next
+            Return s
+        End Function
+
+        ''' <summary>The hole's elements from its steps, as CavityByRevolution builds them (without
+        ''' the port openings): each step straight down to its depth (rows 1..11 below row 0), a cone
+        ''' at its angle down to the next step, the last one ending in its drill point.</summary>
+        Private Sub RedefineHole()
+            Dim u As New Utility, rows As New List(Of Double())
+            For i As Short = 0 To 12
+                Dim d As Double = u.ChangeValueInInternalUnit(GetCircleDia(i), mUnit)
+                If d = 0 Then Continue For
+                Dim z As Double = u.ChangeValueInInternalUnit(GetCircleDepth(i), mUnit)
+                If i > 0 AndAlso i < 12 Then z += u.ChangeValueInInternalUnit(GetCircleDepth(0), mUnit)
+                rows.Add({d, z, u.EvaluateCircleDia(GetCircleAngle(i)) * Math.PI / 180})
+            Next
+            Dim els As New List(Of Object), drawn As Double = 0
+            For r As Integer = 0 To rows.Count - 1
+                Dim last As Boolean = r = rows.Count - 1
+                If rows(r)(1) > drawn Then els.Add(HoleElement(True, rows(r)(0), rows(r)(1) - drawn, If(last, 2 * rows(r)(2), Math.PI))) : drawn = rows(r)(1)
+                If last OrElse Math.Abs(rows(r)(2) - Math.PI / 2) < 0.000000001 Then Continue For
+                Dim cone As Double = Math.Min((rows(r)(0) - rows(r + 1)(0)) / (2 * Math.Tan(rows(r)(2))), rows(r + 1)(1) - drawn)
+                If cone > 0 Then els.Add(HoleElement(False, rows(r)(0), cone, 2 * rows(r)(2))) : drawn += cone
+            Next
+            Dim def As AdvancedHoleFeatureData = mFeature.GetDefinition
+            def.AccessSelections(swModel, Nothing)
+            def.SetNearSideElements(els.ToArray)
+            mFeature.ModifyDefinition(def, swModel, Nothing)
+            mSteps = Steps()
+        End Sub
+
+        ''' <summary>A straight element (angle: its drill point) or a cone (angle: its included angle).</summary>
+        Private Function HoleElement(ByVal straight As Boolean, ByVal dia As Double, ByVal depth As Double, ByVal angle As Double) As Object
+            Dim e As AdvancedHoleElementData = swModel.Extension.CreateAdvancedHoleElementData(If(straight, swAdvancedHoleElementTypes_e.swAdvancedHoleElementType_Straight, swAdvancedHoleElementTypes_e.swAdvancedHoleElementType_Countersink))
+            ' Standard, fastener and size only pick a valid table entry for the unit; the diameter overrides them.
+            If mUnit = swLengthUnit_e.swINCHES Then
+                e.Standard = 0 : e.FastenerType = If(straight, 18, 16) : e.Size = "1/4"
+            Else
+                e.Standard = 1 : e.FastenerType = If(straight, 39, 37) : e.Size = If(straight, "Ø5.0", "M5")
+            End If
+            e.Orientation = 0 : e.Diameter = dia : e.BlindDepth = depth : e.EndCondition = swEndConditions_e.swEndCondBlind : e.DiameterOverride = True
+            If straight Then
+                Dim s As StraightElementData = e
+                s.EndShape = 0 : s.DrillPointAngle = angle : s.DrillPointAngleOverride = True
+            Else
+                Dim c As CountersinkElementData = e
+                c.EndConditionOverride = True : c.AngleOverride = True : c.Angle = angle
+            End If
+            Return e
+        End Function
+
+        ''' <summary>Writes the values back to the cavity's attribute (each setter does; the hole
+        ''' waits for Update).</summary>
+        Private Sub Save()
+            If Not mRead Then Exit Sub
             Select Case mKind
                 Case Kind.AdvHole, Kind.Virtual
                     SetParamText(mAttr, "FeatureCavityStructure", mStruct.GetString)
@@ -301,7 +368,6 @@ Namespace VESTReadCavityData975.Extensions.classes
                     Next
             End Select
             SetParamText(mAttr, "AddedOrificeData", mAddedOrifice)
-            If rebuild AndAlso swModel IsNot Nothing Then swModel.EditRebuild3()
         End Sub
 
         Private Function PName(ByVal key As String) As String
@@ -314,10 +380,6 @@ Namespace VESTReadCavityData975.Extensions.classes
             Dim s As String = Str(v)
             Return If(s = "", " ", s)
         End Function
-
-        Private Sub Save()
-            If mRead Then Update(False)
-        End Sub
 
         ''' <summary>Copies this cavity's values into a structure (the structure keeps its own
         ''' CavityID unless keepIDs is False).</summary>

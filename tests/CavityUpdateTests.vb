@@ -1,0 +1,24 @@
+Imports NorveTro
+Imports SolidWorks.Interop.sldworks
+Imports SolidWorks.Interop.swconst
+Imports VESTReadCavityData975.Extensions.classes
+Imports Xunit
+
+''' <summary>A cavity's changes reach the part through the edit dialog's write-back (the dialog cannot open here; its
+''' OK makes these calls).</summary>
+Public Class CavityUpdateTests
+    <Fact>
+    Public Sub TheEditsWriteBackRedefinesTheHoleFromTheNewSteps()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = NewPart(app)
+        Assert.Empty(InsertCavity(app, doc, swLengthUnit_e.swMM, "Cartridge Valves (Metric)", "CV 2-Way M20x1.5", "V1", FaceWithNormal(doc, 0, 0, 1), 0.05, -0.04, 0))
+        ' As frmAddModifyCavity's OK: step 1 wider, the drill 40 deep, then Update(True).
+        Dim cv As CavityData = Read(app, doc, "V1-CV")
+        cv.SetCircleDia(1, "21")
+        cv.SetCircleDepth(12, 40)
+        cv.Update(True)
+        ' Step 0, step 1 (15 below it), step 2 down to 26, the drill down to 40.
+        Dim els As List(Of AdvancedHoleElementDataClass) = CType(CObj(doc).FindFeature("V1-CV"), AdvancedHoleFeatureClass).Elements
+        Assert.Equal({"32x1", "21x15", "17x10", "12x14"}, els.Select(Function(e) Math.Round(e.Diameter * 1000, 6) & "x" & Math.Round(e.BlindDepth * 1000, 6)))
+    End Sub
+End Class
