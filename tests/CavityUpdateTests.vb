@@ -21,4 +21,19 @@ Public Class CavityUpdateTests
         Dim els As List(Of AdvancedHoleElementDataClass) = CType(CObj(doc).FindFeature("V1-CV"), AdvancedHoleFeatureClass).Elements
         Assert.Equal({"32x1", "21x15", "17x10", "12x14"}, els.Select(Function(e) Math.Round(e.Diameter * 1000, 6) & "x" & Math.Round(e.BlindDepth * 1000, 6)))
     End Sub
+
+    <Fact>
+    Public Sub ANewIdRenamesTheCavitySoItIsTakenAndTheOldOneIsFree()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = NewPart(app)
+        Dim top As Face2 = FaceWithNormal(doc, 0, 0, 1)
+        Assert.Empty(InsertCavity(app, doc, swLengthUnit_e.swMM, "Drill Holes", "DH 8", "H1", top, 0.02, -0.02, 0))
+        Dim hole As CavityData = Read(app, doc, "H1-DH")
+        hole.ComponentID = "H9"
+        hole.Update(True)
+
+        Assert.Equal({"Cavity ID already exists. Please enter a different Cavity ID."}, InsertCavity(app, doc, swLengthUnit_e.swMM, "Drill Holes", "DH 8", "H9", top, 0.06, -0.02, 0))
+        Assert.Empty(InsertCavity(app, doc, swLengthUnit_e.swMM, "Drill Holes", "DH 8", "H1", top, 0.06, -0.02, 0))
+        Assert.Equal({"H9", "H1"}, {Read(app, doc, "H9-DH").ComponentID, Read(app, doc, "H1-DH").ComponentID})
+    End Sub
 End Class

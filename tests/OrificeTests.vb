@@ -74,7 +74,8 @@ Public Class OrificeTests
         Dim shown As List(Of String) = Plug(app, doc, swLengthUnit_e.swMM, "Orifice Plug M8x1", True, Nothing)
         Assert.Empty(shown)
         Assert.Single(Holes(doc))
-        Dim v1 As CavityData = Data(app, doc, "V1-CV", swLengthUnit_e.swMM)
+        ' The merge gives the cavity the dialog's ID ("V1-Orifice"); its feature is renamed to the name the merge looks it up by.
+        Dim v1 As CavityData = Data(app, doc, "V1-Orifice-CV", swLengthUnit_e.swMM)
         Assert.Contains("Orifice Plug M8x1", v1.AddedOrificeData)
         Assert.Equal({32.0, 20.0, 17.0}, {0, 1, 2}.Select(Function(i) CDbl(v1.GetCircleDia(i))))
         Assert.Equal(6.8, CDbl(v1.Circle12Dia))

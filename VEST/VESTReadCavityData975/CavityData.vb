@@ -469,7 +469,11 @@ Namespace VESTReadCavityData975.Extensions.classes
                 Return c
             End Get
             Set(ByVal value As String)
-                R() : mStruct.ComponentID = value : Save()
+                R()
+                ' An insert names the feature <ID>-<PortApplicationName>: the name follows the ID.
+                Dim name As String = ComponentID & "-" & PortApplicationName
+                mStruct.ComponentID = value : Save()
+                If mFeature IsNot Nothing AndAlso mFeature.Name = name Then mFeature.Name = value & "-" & PortApplicationName
             End Set
         End Property
 
