@@ -4,8 +4,8 @@ Imports SolidWorks.Interop.swconst
 Imports VESTReadCavityData975.Extensions.classes
 Imports Xunit
 
-''' <summary>A cavity's changes reach the part through the edit dialog's write-back (the dialog cannot open here; its
-''' OK makes these calls).</summary>
+''' <summary>A cavity's changes reach the part: the edit dialog's write-back (the dialog cannot open here; its OK makes
+''' these calls) and the angular connection hole.</summary>
 Public Class CavityUpdateTests
     <Fact>
     Public Sub TheEditsWriteBackRedefinesTheHoleFromTheNewSteps()
@@ -35,5 +35,16 @@ Public Class CavityUpdateTests
         Assert.Equal({"Cavity ID already exists. Please enter a different Cavity ID."}, InsertCavity(app, doc, swLengthUnit_e.swMM, "Drill Holes", "DH 8", "H9", top, 0.06, -0.02, 0))
         Assert.Empty(InsertCavity(app, doc, swLengthUnit_e.swMM, "Drill Holes", "DH 8", "H1", top, 0.06, -0.02, 0))
         Assert.Equal({"H9", "H1"}, {Read(app, doc, "H9-DH").ComponentID, Read(app, doc, "H1-DH").ComponentID})
+    End Sub
+
+    <Fact>
+    Public Sub AnAngularConnectionHoleKeepsItsAlphaAndBeta()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = NewPart(app)
+        Dim at As MathPoint = app.GetMathUtility.CreatePoint(New Double() {0.05, -0.04, 0})
+        Assert.Empty(Messages(Sub() Call New CavityByRevolution(app, doc, swLengthUnit_e.swMM).InsertAngularConnectionHole(FaceWithNormal(doc, 0, 0, 1), at, 8, 30, 59, 180, 30, "A1", "P", "NET")))
+        Dim cd As CavityData = Read(app, doc, "A1-DH")
+        Assert.IsType(Of RevolveCutFeatureClass)(cd.swFeature)
+        Assert.Equal({"180", "30"}, {cd.AngleAlpha, cd.AngleBeta})
     End Sub
 End Class

@@ -349,6 +349,10 @@ Namespace VESTReadCavityData975.Extensions.classes
                         Dim v As String = Str(CallByName(mStruct, n, CallType.Get))
                         SetParamText(mAttr, n, If(v = "", " ", v))
                     Next
+                    ' An angle read from a dimension keeps its name there until it is set.
+                    For Each n As String In {"AngleAlpha", "AngleBeta"}
+                        SetParamText(mAttr, n, If(PName(n) <> "", PName(n), Str(CallByName(mStruct, n, CallType.Get))))
+                    Next
                     For i As Short = 0 To 12
                         SetParamText(mAttr, "CircleDia" & i, PName("CircleDia" & i) & ";" & Str(mStruct.GetCircleDia(i)))
                         SetParamText(mAttr, "CircleDepth" & i, PName("CircleDepth" & i) & ";" & Str(mStruct.GetCircleDepth(i)))
@@ -564,7 +568,7 @@ Namespace VESTReadCavityData975.Extensions.classes
                 R() : Return Str(mStruct.AngleAlpha)
             End Get
             Set(ByVal value As String)
-                R() : mStruct.AngleAlpha = ToDbl(value) : Save()
+                R() : mStruct.AngleAlpha = ToDbl(value) : mParamNames.Remove("AngleAlpha") : Save()
             End Set
         End Property
         Public Property AngleBeta As String
@@ -572,7 +576,7 @@ Namespace VESTReadCavityData975.Extensions.classes
                 R() : Return Str(mStruct.AngleBeta)
             End Get
             Set(ByVal value As String)
-                R() : mStruct.AngleBeta = ToDbl(value) : Save()
+                R() : mStruct.AngleBeta = ToDbl(value) : mParamNames.Remove("AngleBeta") : Save()
             End Set
         End Property
         Public Property CavityIDMachining As String
