@@ -56,16 +56,7 @@ Partial Public Module CommonFunctions
     Public KeyPressKeyCode As Keys 'used to store the key code
     Public swAppFrameHwnd As IntPtr
 
-    Private Declare Function SetForegroundWindowUser32 Lib "user32" Alias "SetForegroundWindow" (ByVal hWnd As Integer) As IntPtr
-
-    ''' <summary>Gives the window the focus; where user32 has no such entry (Mono) the window is left as it is, so the caller's cleanup goes on.</summary>
-    Public Function SetForegroundWindow(ByVal hWnd As Integer) As IntPtr
-        Try
-            Return SetForegroundWindowUser32(hWnd)
-        Catch ex As TypeLoadException
-            Return IntPtr.Zero
-        End Try
-    End Function
+    Public Declare Function SetForegroundWindow Lib "user32" (ByVal hWnd As Integer) As IntPtr
 
     Public Declare Function GetWindowRect Lib "user32" (ByVal HWND As Integer, ByRef lpRect As RECT) As Integer
 

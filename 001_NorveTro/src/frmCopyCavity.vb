@@ -225,7 +225,7 @@ Partial Public Class frmCopyCavity
             isFormClosed = True
             isCancel = True
             If Not swApp Is Nothing Then
-                SetForegroundWindow(swApp.Frame.GetHwnd)
+                Try : SetForegroundWindow(swApp.Frame.GetHwnd) : Catch ex As EntryPointNotFoundException : End Try
                 ResetSelectionFilters(swApp)
             End If
             If Not partDoc Is Nothing Then partDoc.ClearSelection2(True)

@@ -463,7 +463,7 @@ Public Class frmCutPaste
             isFormClosed = True
             isCancel = True
             If swApp IsNot Nothing Then
-                Call CommonFunctions.SetForegroundWindow(swApp.Frame.GetHwnd)
+                Try : Call CommonFunctions.SetForegroundWindow(swApp.Frame.GetHwnd) : Catch ex As EntryPointNotFoundException : End Try
                 Call CommonFunctions.ResetSelectionFilters(swApp)
             End If
             If partDoc IsNot Nothing Then

@@ -76,7 +76,7 @@ Partial Public Class frmSpecifyLocation
             If Not swApp Is Nothing Then
                 ' Brings the SOLIDWORKS window to the front so the user returns straight to the
                 ' model.
-                SetForegroundWindow(swApp.Frame.GetHwnd)
+                Try : SetForegroundWindow(swApp.Frame.GetHwnd) : Catch ex As EntryPointNotFoundException : End Try
                 ' Selection filters are reset only when one of the selection-mode check boxes is
                 ' on.
                 If chkSlectface.Checked = True Or chkSelectReferenceX.Checked = True Or chkSelectReferenceY.Checked = True Or chkConnectingCavity1.Checked Or chkConnectingCavity2.Checked Or chkWallThciknessCavity1.Checked Then

@@ -395,7 +395,7 @@ Partial Public Class frmSpecifySlotLocation
 
             If Not swApp Is Nothing Then
                 ' Brings the main SOLIDWORKS window back to the front once the dialog goes.
-                SetForegroundWindow((swApp.Frame()).GetHwnd)
+                Try : SetForegroundWindow((swApp.Frame()).GetHwnd) : Catch ex As EntryPointNotFoundException : End Try
                 ' OK unchecks chkSlectface before closing, so selection filters are reset here
                 ' only when the form closes another way.
                 If chkSlectface.Checked = True Then
