@@ -293,7 +293,7 @@ Namespace VESTReadCavityData975.Extensions.classes
                 If d = 0 Then Continue For
                 Dim z As Double = u.ChangeValueInInternalUnit(GetCircleDepth(i), mUnit)
                 If i > 0 AndAlso i < 12 Then z += u.ChangeValueInInternalUnit(GetCircleDepth(0), mUnit)
-                rows.Add({d, z, u.EvaluateCircleDia(GetCircleAngle(i)) * Math.PI / 180})
+                rows.Add({d, z, u.ChangeValueInInternalUnitAngle(GetCircleAngle(i), swAngleUnit_e.swDEGREES)})
             Next
             Dim els As New List(Of Object), drawn As Double = 0
             For r As Integer = 0 To rows.Count - 1
