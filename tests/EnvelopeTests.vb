@@ -72,5 +72,9 @@ Public Class EnvelopeTests
             Assert.Empty(Messages(Sub() frm.cmdOK.PerformClick()))
             Assert.Equal({Not show, Not show}, AssyBlanked(app, doc, "P1-DH", "P2-DH"))
         Next
+
+        Assert.Empty(Messages(Sub() ed.deleteCavity(New Collection From {CObj(doc).FindFeature("P1-DH")})))
+        Assert.Null(CObj(doc).FindFeature("ASSYENVELOPE-P1"))
+        Assert.NotNull(CObj(doc).FindFeature("ASSYENVELOPE-P2"))
     End Sub
 End Class

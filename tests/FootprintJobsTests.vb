@@ -39,9 +39,12 @@ Public Class FootprintJobsTests
     Public Sub WholeFootprintDeleteRemovesEveryMemberWithItsSketchesAndAttributesAndKeepsTheOthers()
         Dim app As SldWorksClass = Nothing
         Dim doc As ModelDoc2 = TwoFootprints(app)
+        Dim boltHoleAttributes = Function() Part(doc).AllFeatures().Where(Function(f) f.Name.StartsWith("MDToolsGroupBH")).Count()
+        Dim bothFootprints As Integer = boltHoleAttributes()
         Dim ed As New EditCavity(app, doc, "", isDeleteFromBrowser:=True)
         Assert.Empty(Messages(Sub() ed.deleteCavity(New Collection From {Feat(doc, "F1-A")}, isCommandForWholeFootprint:=True)))
         Assert.Empty(FootprintFeatures(doc, "F1"))
+        Assert.Equal(bothFootprints \ 2, boltHoleAttributes())
         Assert.Equal({"D1-DH", "F2-A", "F2-BHGroup1", "F2-P", "F2-T"}, IDs(app, doc))
         Assert.NotEmpty(FootprintFeatures(doc, "F2"))
         Assert.Contains("DeleteCavity", CType(CObj(doc).UndoRecords, List(Of String)))
@@ -187,5 +190,38 @@ Public Class FootprintJobsTests
         Assert.Equal({True, True}, EnvelopesBlanked(app, doc))
         ed.ManageFPEnvelopeVisibility(doc, True)
         Assert.Equal({False, False}, EnvelopesBlanked(app, doc))
+    End Sub
+
+    <Fact>
+    Public Sub ShowIDLabelsEveryFootprintMemberAtItsOwnCentreAndHideRemovesThem()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = TwoFootprints(app)
+        Dim frm As frmShowID = frmShowID.GetInstance(app, doc, swLengthUnit_e.swMM)
+        frm.ShowForm()
+        Assert.Empty(Messages(Sub() frm.butShow.PerformClick()))
+        Dim notes As List(Of NoteClass) = CObj(doc).Notes
+        ' Each footprint: P, A, T and its two bolt holes; and D1.
+        Assert.Equal(4, notes.Where(Function(n) n.Text.Contains("-BHGroup1")).Count())
+        Assert.Equal(11, notes.Select(Function(n) String.Join(";", n.Annotation.Position.Select(Function(v) Math.Round(v, 6)))).Distinct().Count())
+        Assert.Empty(Messages(Sub() frm.butHide.PerformClick()))
+        Assert.Empty(CObj(doc).Notes)
+        frm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub LocatingABoltHoleGroupHighlightsOnlyItAndOKClearsIt()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = TwoFootprints(app)
+        frmLocateCavity.SetResourceManager(Res)
+        Dim frm As frmLocateCavity = frmLocateCavity.GetInstance(app, doc)
+        frm.showForm()
+        Dim row As Integer = frm.GridCavName.Rows.Cast(Of DataGridViewRow).ToList().FindIndex(Function(r) CStr(r.Cells(0).Value) = "F1-BHGroup1-BH1")
+        frm.GridCavName.CurrentCell = frm.GridCavName.Rows(row).Cells(0)
+        GetType(DataGridView).GetMethod("OnCellMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm.GridCavName,
+            {New DataGridViewCellMouseEventArgs(0, row, 1, 1, New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))})
+        Dim names = {"F1-BHGroup1", "F1-P", "F1-A", "F1-T"}
+        Assert.Equal({True, False, False, False}, names.Select(Function(n) ShowDeleteTests.Highlighted(doc, n)))
+        frm.cmdOK.PerformClick()
+        Assert.DoesNotContain(True, names.Select(Function(n) ShowDeleteTests.Highlighted(doc, n)))
     End Sub
 End Class

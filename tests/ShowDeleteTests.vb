@@ -173,7 +173,7 @@ Public Class ShowDeleteTests
     End Sub
 
     ''' <summary>Every edge of the feature's faces shown in the highlight colour.</summary>
-    Private Shared Function Highlighted(doc As ModelDoc2, name As String) As Boolean
+    Friend Shared Function Highlighted(doc As ModelDoc2, name As String) As Boolean
         Dim edges = CType(CObj(doc).FindFeature(name).Faces, IEnumerable(Of FaceClass)).SelectMany(Function(f) f.Edges).ToList()
         Return edges.Count > 0 AndAlso edges.All(Function(e) e.DisplayState IsNot Nothing AndAlso CBool(e.DisplayState(4)))
     End Function

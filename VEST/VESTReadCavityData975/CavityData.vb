@@ -53,11 +53,13 @@ Namespace VESTReadCavityData975.Extensions.classes
 
         ''' <summary>
         ''' (app, cavity, doc, unit) or (face, app, unit, doc). The cavity may be its Feature,
-        ''' a sub-feature or attribute of it, a face it cut, or its cavity ID / feature name.
+        ''' a sub-feature or attribute of it, or its cavity ID / feature name; a face it cut is read
+        ''' in the second order only (the first throws, and frmShowID falls back on that).
         ''' </summary>
         Public Sub New(ByVal a As Object, ByVal b As Object, Optional ByVal c As Object = Nothing, Optional ByVal d As Object = Nothing)
             Dim cav As Object
             If Not (TypeOf b Is SldWorks AndAlso Not TypeOf a Is SldWorks) Then
+                If TypeOf b Is Face2 Then Throw New ArgumentException("A face is read through New CavityData(face, app, unit, doc).")
                 swApp = a : cav = b : swModel = TryCast(c, ModelDoc2)
                 If d IsNot Nothing Then mUnit = CType(CInt(d), swLengthUnit_e)
             Else
@@ -1351,11 +1353,24 @@ Namespace VESTReadCavityData975.Extensions.classes
                     Dim pts As Object = sk.GetSketchPoints2
                     Dim p As SketchPoint = pts(0)
                     oPoint = ToModel(sk, p.X, p.Y, p.Z)
+                    ' Read from a face of a hole group: the centre of that face's own hole.
+                    If mFace IsNot Nothing Then
+                        For Each q As SketchPoint In pts
+                            Dim m As MathPoint = ToModel(sk, q.X, q.Y, q.Z)
+                            If FaceDistance(m) < FaceDistance(oPoint) Then oPoint = m
+                        Next
+                    End If
                 End If
                 Return oPoint IsNot Nothing
             Catch ex As Exception
                 Return False
             End Try
+        End Function
+
+        ''' <summary>Distance from the point to the face the cavity was read from.</summary>
+        Private Function FaceDistance(ByVal p As MathPoint) As Double
+            Dim v As Double() = Vec(p), q As Object = CType(mFace, Face2).GetClosestPointOn(v(0), v(1), v(2))
+            Return Math.Sqrt((q(0) - v(0)) ^ 2 + (q(1) - v(1)) ^ 2 + (q(2) - v(2)) ^ 2)
         End Function
 
         ''' <summary>Unit axis of the cavity pointing into the block (the drilling direction): the
@@ -1605,7 +1620,7 @@ Namespace VESTReadCavityData975.Extensions.classes
         ''' <summary>The last feature tagged for this cavity: an attribute named prefix... on it holds this
         ''' cavity's ID as REFFEATUREID (CavityByRevolution.AddRefIDToFeature). An attribute on a feature
         ''' is listed among that feature's sub-features, so those are searched too.</summary>
-        Private Function TaggedFeature(ByVal prefix As String) As Feature
+        Private Function TaggedFeature(ByVal prefix As String, Optional ByVal id As String = Nothing) As Feature
             Dim res As Feature = Nothing
             Dim all As New List(Of Feature)
             Dim walk As Action(Of Feature) = Sub(x)
@@ -1620,19 +1635,19 @@ Namespace VESTReadCavityData975.Extensions.classes
             For Each f As Feature In all
                 If Not UCase(f.Name).StartsWith(UCase(prefix)) OrElse Str(f.GetTypeName2) <> "Attribute" Then Continue For
                 Dim a As Attribute = TryCast(f.GetSpecificFeature2, Attribute)
-                If a IsNot Nothing AndAlso TypeOf a.GetEntity2 Is Feature AndAlso ParamText(a, "REFFEATUREID") = Str(mStruct.CavityID) Then res = a.GetEntity2
+                If a IsNot Nothing AndAlso TypeOf a.GetEntity2 Is Feature AndAlso ParamText(a, "REFFEATUREID") = If(id, Str(mStruct.CavityID)) Then res = a.GetEntity2
             Next
             Return res
         End Function
 
-        ''' <summary>Finds a sketch of this cavity tagged or named with prefix; True when found.</summary>
-        Private Function TaggedSketch(ByVal prefix As String, ByRef oSketch As Sketch) As Boolean
+        ''' <summary>Finds a sketch of this cavity (or tagged with id) tagged or named with prefix; True when found.</summary>
+        Private Function TaggedSketch(ByVal prefix As String, ByRef oSketch As Sketch, Optional ByVal id As String = Nothing) As Boolean
             If Not PrepareCavityForRead Then Return False
-            Dim t As Feature = TaggedFeature(prefix)
+            Dim t As Feature = TaggedFeature(prefix, id)
             If t IsNot Nothing AndAlso IsSketchFeature(t) Then oSketch = t.GetSpecificFeature2 : Return True
             For Each f As Feature In AllFeatures(swModel)
                 If Not IsSketchFeature(f) Then Continue For
-                If UCase(f.Name).StartsWith(UCase(prefix)) AndAlso RefId(f) = CavityID Then oSketch = f.GetSpecificFeature2 : Return True
+                If UCase(f.Name).StartsWith(UCase(prefix)) AndAlso RefId(f) = If(id, CavityID) Then oSketch = f.GetSpecificFeature2 : Return True
             Next
             Dim s As Feature = Nothing
             Try
@@ -1652,7 +1667,7 @@ Namespace VESTReadCavityData975.Extensions.classes
             Return oSketch IsNot Nothing
         End Function
         Public Function GetFootPrintSelectionSketch(ByRef oSketch As Sketch) As Boolean
-            Return IsFootPrint AndAlso TaggedSketch("FOOTPRINT", oSketch)
+            Return IsFootPrint AndAlso TaggedSketch("FOOTPRINT", oSketch, FootPrintID)
         End Function
         Public Function GetCavityOffsetSketch(ByRef oSketch As Sketch) As Boolean
             If TaggedSketch("PLANEPLACEMENTSKETCH", oSketch) Then Return True

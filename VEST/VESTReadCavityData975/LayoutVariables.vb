@@ -336,8 +336,8 @@ Namespace VESTReadCavityData975.Extensions.classes
             Return m.FeatureByName(f.Name) Is Nothing
         End Function
 
-        ''' <summary>Deletes a cavity, its undercuts, O-rings and slots, and with wholeFootprint
-        ''' every member of its footprint.</summary>
+        ''' <summary>Deletes a cavity, its undercuts, O-rings, slots and assembly envelope, and with
+        ''' wholeFootprint every member of its footprint with its sketches and bolt-hole attributes.</summary>
         Public Function DeleteCavityOrFootPrint(ByVal app As Object, ByVal d As Object, ByVal cavity As Object,
                                                 Optional ByVal wholeFootprint As Boolean = True, Optional ByVal withChildren As Boolean = True,
                                                 Optional ByVal rebuild As Boolean = True) As Boolean
@@ -346,6 +346,7 @@ Namespace VESTReadCavityData975.Extensions.classes
             If Not c.PrepareCavityForRead Then Return False
             Dim targets As New List(Of Feature)
             Dim sketches As New List(Of Sketch)
+            Dim attributes As New List(Of Feature)
             If wholeFootprint AndAlso c.IsFootPrint Then
                 Dim members As New Collection
                 c.GetAllCavitiesOfFootprint(members)
@@ -360,6 +361,10 @@ Namespace VESTReadCavityData975.Extensions.classes
                     sk = Nothing
                     If pd.GetFootPrintEnvelopeSketch(sk) Then sketches.Add(sk)
                 End If
+                ' The bolt-hole attributes (MDToolsGroupBH1-...) carry the footprint's ID.
+                For Each a As Feature In AllFeatures(m)
+                    If UCase(a.Name).StartsWith("MDTOOLSGROUPBH") AndAlso ParamText(TryCast(a.GetSpecificFeature2, Attribute), "HoleFootprintID") = c.FootPrintID Then attributes.Add(a)
+                Next
             Else
                 targets.Add(c.swFeature)
             End If
@@ -373,10 +378,15 @@ Namespace VESTReadCavityData975.Extensions.classes
                         Next
                     Next
                 End If
+                Dim env As Sketch = Nothing
+                If New CavityData(If(app, swApp), f, m).GetAssyEnvelopeSketch(env) AndAlso Not sketches.Contains(env) Then sketches.Add(env)
                 ok = DeleteFeature(m, f) And ok
             Next
             For Each sk As Sketch In sketches
                 DeleteFeature(m, CObj(sk))
+            Next
+            For Each a As Feature In attributes
+                DeleteFeature(m, a)
             Next
             If rebuild Then m.EditRebuild3()
             Return ok
@@ -452,13 +462,7 @@ Namespace VESTReadCavityData975.Extensions.classes
 
         Public Function HighLightCavityBHGroup(ByVal app As Object, ByVal cavity As CavityData, ByVal turnOn As Boolean) As Boolean
             If cavity Is Nothing Then Return False
-            Dim ok As Boolean = HighLightCavity(app, cavity.swFeature, turnOn)
-            Dim members As New Collection
-            cavity.GetAllCavitiesOfFootprint(members)
-            For Each f As Feature In members
-                HighLightCavity(app, f, turnOn)
-            Next
-            Return ok
+            Return HighLightCavity(app, cavity.swFeature, turnOn)
         End Function
 
         ''' <summary>Moves a cavity feature so its centre is at point.</summary>
