@@ -141,9 +141,9 @@ Public Class EditDrillTests
         Dim stretch As New StretchStepFunctions With {.CavityDataToStretch = data}
         stretch.GetCavityPorts(copy, ports)
         Dim found = ports.Cast(Of StretchStepFunctions.CavityPort)().Select(Function(p) $"{p.Index}:{p.StartStepIndex}-{p.EndStepIndex}:{p.isBottomPort}")
-        ' Port 1 (12 at 47) lies in the drill (step 12), port 2 (10 at 31) in step 3, port 3 (8 at 21)
-        ' starts in step 2 and, as the highest-numbered port, is the bottom one down to the last step.
-        Assert.Equal({"1:12-12:False", "2:3-3:False", "3:2-12:True"}, found)
+        ' Port 1 has no diameter: it is the bottom one (at 45, in the drill, step 12), listed last; port 3
+        ' (8 at 21), the top port, lies in step 2 and port 2 (10 at 31) in step 3.
+        Assert.Equal({"3:2-2:False", "2:3-3:False", "1:12-12:True"}, found)
     End Sub
     <Fact>
     Public Sub ADrillIsAddedToTwoCavitiesInMmAndInch()

@@ -93,6 +93,20 @@ Public Class FootprintTests
         Assert.Equal(Offset(app, doc, "F2-P", {-0.5118 * inch, 0, -0.811 * inch}, {1.063 * inch, 0, -0.811 * inch}), GroupHoles(doc, "F2-BHGroup1"))
     End Sub
 
+    <Fact>
+    Public Sub FootprintEnvelopeSketchHoldsTheLibraryOutline()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = TwoFootprints(app)
+        ' The D03 outline, 55 x 40 mm: four lines from -20, -10 to 35, 30 mm around the footprint's centre.
+        Dim sk As Sketch = Nothing
+        Assert.True(Data(app, doc, "F1-P").GetFootPrintEnvelopeSketch(sk))
+        Dim lines = CType(sk, SketchFeatureClass).Segments
+        Assert.Equal(4, lines.Count)
+        Dim ends = lines.SelectMany(Function(g) {g.StartPoint.ModelCoords, g.EndPoint.ModelCoords}).ToList()
+        Dim corner = Function(pick As Func(Of IEnumerable(Of Double), Double)) Enumerable.Range(0, 3).Select(Function(k) Math.Round(pick(ends.Select(Function(p) p(k))) * 1000, 3)).ToArray()
+        Assert.Equal(Offset(app, doc, "F1-P", {-0.02, -0.01, 0}, {0.035, 0.03, 0}), {corner(Function(v) v.Min()), corner(Function(v) v.Max())})
+    End Sub
+
     ''' <summary>Copies footprint F1 through frmCopyCavity as F3 to the point (x, y) on top.</summary>
     Private Shared Sub CopyF1(app As SldWorksClass, doc As ModelDoc2, x As Double, y As Double)
         Dim frm As frmCopyCavity = frmCopyCavity.GetInstance(app, doc, swLengthUnit_e.swMM)

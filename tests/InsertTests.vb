@@ -15,7 +15,7 @@ Public Class InsertTests
     Public Sub InsertTwoLibraryCavitiesOnTwoFacesMmAndInch()
         Dim app As SldWorksClass = Nothing
         Dim doc As ModelDoc2 = NewPart(app)
-        Assert.Empty(InsertCavity(app, doc, swLengthUnit_e.swMM, "Cartridge Valves (Metric)", "CV 2-Way M20x1.5", "V1", FaceWithNormal(doc, 0, 0, 1), 0.03, -0.02, 0))
+        Assert.Empty(InsertCavity(app, doc, swLengthUnit_e.swMM, "Cartridge Valves (Metric)", "CV 2-Way M20x1.5", "V1", FaceWithNormal(doc, 0, 0, 1), 0.03, -0.02, 0, "PRESSURE", "TANK"))
         Assert.Empty(InsertCavity(app, doc, swLengthUnit_e.swInches, "Drill Holes", "DH 5/16", "D1", FaceWithNormal(doc, 1, 0, 0), 0.1, -0.0254, -0.0508, "SUPPLY"))
 
         ' The valve: steps 0 (32 x 1) and 1 (20 x 15 mm) open the hole; all elements end at the drill depth, 35 mm.
@@ -31,7 +31,9 @@ Public Class InsertTests
         Assert.Equal("V1", cvData.ComponentID)
         Assert.Equal({"32", "1", "20", "15", "17", "25", "12", "35"}, {cvData.GetCircleDia(0), cvData.GetCircleDepth(0), cvData.GetCircleDia(1), cvData.GetCircleDepth(1),
                                                                       cvData.GetCircleDia(2), cvData.GetCircleDepth(2), cvData.GetCircleDia(12), cvData.GetCircleDepth(12)})
-        Assert.Equal({"12", "36", "10", "20"}, {cvData.GetPortDiameter(1), cvData.GetPortDepth(1), cvData.GetPortDiameter(2), cvData.GetPortDepth(2)})
+        Assert.Equal({"0", "34", "10", "20"}, {cvData.GetPortDiameter(1), cvData.GetPortDepth(1), cvData.GetPortDiameter(2), cvData.GetPortDepth(2)})
+        ' The dialog gives its net to the bottom port alone (port 1, no diameter).
+        Assert.Equal({"PRESSURE", ""}, {cvData.GetPortNetName(1), cvData.GetPortNetName(2)})
 
         ' The drill hole, in inch: one straight element 5/16 in wide, as deep as the (rounded) step read back.
         Dim dh As Object = CObj(doc).FindFeature("D1-DH")

@@ -57,7 +57,7 @@ Friend Module Ui
         Return texts
     End Function
 
-    ''' <summary>A user's insert: the dialog's library, cavity, ID and nets, OK, the face pick, then the location dialog's OK.
+    ''' <summary>A user's insert: the dialog's library, cavity, ID and nets (in its shown rows), OK, the face pick, then the location dialog's OK.
     ''' Returns the texts of the message boxes shown.</summary>
     Friend Function InsertCavity(app As SldWorksClass, doc As ModelDoc2, unit As swLengthUnit_e, libName As String, cavName As String, id As String,
                                         face As Face2, x As Double, y As Double, z As Double, ParamArray nets() As String) As List(Of String)
@@ -67,7 +67,9 @@ Friend Module Ui
         frm.lstCavityName.SelectedItem = cavName
         frm.txtComponentID.Text = id
         For i As Integer = 0 To nets.Length - 1
-            frm.Controls.Find("_txtNetName_" & i, True)(0).Text = nets(i)
+            Dim box As Control = frm.Controls.Find("_txtNetName_" & i, True)(0)
+            Assert.True(box.Visible, "Net row " & (i + 1) & " is not shown.")
+            box.Text = nets(i)
         Next
         shown.AddRange(Messages(Sub() frm.cmdOK.PerformClick()))
         Dim loc As frmSpecifyLocation = Application.OpenForms.OfType(Of frmSpecifyLocation)().FirstOrDefault()

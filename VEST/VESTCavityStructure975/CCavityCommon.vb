@@ -7,7 +7,7 @@ Namespace VESTCavityStructure975
     ''' connection type, connecting cavity), machining steps 1 to 7 and O-rings 1 to 10, with the
     ''' indexed Get/Set accessors over them. Each value is a property of its own name, so callers
     ''' reach it by name (CallByName) and copy it by name between the two classes.
-    ''' Unset text values are empty strings.
+    ''' Unset text values are empty strings; PlugPort, a flag that the code reads with CBool, is "False".
     ''' </summary>
     Public MustInherit Class CCavityCommon
 
@@ -42,7 +42,7 @@ Namespace VESTCavityStructure975
         Public Property NumberOfSteps As Short
         Public Property InsertionDepth As String = ""
         Public Property PlugHeadHeight As String = ""
-        Public Property PlugPort As String = ""
+        Public Property PlugPort As String = "False"
         Public Property MaxPressure As String = ""
         Public Property MaxCircle12Dia As String = ""
         Public Property OffsetDistance As String = ""
