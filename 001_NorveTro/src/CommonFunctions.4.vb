@@ -423,7 +423,7 @@ Partial Public Module CommonFunctions
     ''' <summary>
     ''' oldPressueValue supplies the unit of the stored value. Empty or bare-number old values
     ''' return NewPressureValue unchanged. Otherwise the result is written as "value;unit" with the
-    ''' part unit, even when the old value used a space.
+    ''' old value's unit, even when the old value used a space.
     ''' </summary>
     Public Function ConvertCurrentUnitPressureToOtherUnits(ByVal oApp As SldWorks.SldWorks, ByVal oldPressueValue As String, ByVal NewPressureValue As String) As String
         Dim OldPressureValueWithUnit As String = oldPressueValue.Trim
@@ -456,7 +456,7 @@ Partial Public Module CommonFunctions
 
                             oUtility = New VESTReadCavityData975.Extensions.classes.Utility
                             Dim PValue As Double = oUtility.ConvertPressureValue(CDbl(NewPressureValue), CStr(OldUnit), CStr(PressureUnit))
-                            NewPressureValueWithUnit = PValue.ToString & ";" & OldUnit
+                            NewPressureValueWithUnit = PValue.ToString & ";" & PressureUnit
                             oUtility = Nothing
 
                         End If
@@ -482,7 +482,7 @@ Partial Public Module CommonFunctions
                             Else
                                 oUtility = New VESTReadCavityData975.Extensions.classes.Utility
                                 Dim PValue As Double = oUtility.ConvertPressureValue(CDbl(NewPressureValue), CStr(OldUnit), CStr(PressureUnit))
-                                NewPressureValueWithUnit = PValue.ToString & ";" & OldUnit
+                                NewPressureValueWithUnit = PValue.ToString & ";" & PressureUnit
                                 oUtility = Nothing
                             End If
                         Else

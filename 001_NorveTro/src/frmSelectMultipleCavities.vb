@@ -207,12 +207,14 @@ Public Class frmSelectMultipleCavities
                                 Next FaceIndex
                                 ListCavity.Items.RemoveAt(Index)
                                 isFeatureRemoved = True
+                                Exit For
                             End If
                         Else
                             If ListCavity.GetItemText(ListCavity.Items(Index)) = oFeature.Name Then
                                 RemoveHighLightFromCavity(oFeature)
                                 ListCavity.Items.RemoveAt(Index)
                                 isFeatureRemoved = True
+                                Exit For
                             End If
                         End If
                     Next Index
@@ -306,6 +308,7 @@ Public Class frmSelectMultipleCavities
                                 RemoveHighLightFromCavity(oFeature)
                                 ListCavity.Items.RemoveAt(Index)
                                 isFeatureRemoved = True
+                                Exit For
                             End If
                         Next Index
                         'Add feature in the List
@@ -376,6 +379,7 @@ Public Class frmSelectMultipleCavities
                                     RemoveHighLightFromCavity(oFeature)
                                     ListCavity.Items.RemoveAt(Index)
                                     isFeatureRemoved = True
+                                    Exit For
                                 End If
                             Next Index
                             'Add feature in the List

@@ -127,10 +127,10 @@ Friend Class frmSelectMultipleCavities
                             Next
 
                             If CavityFound = False Then
-                                ' A RevCut is accepted whenever it prepares for reading; a Cut is
+                                ' A RevCut, Basebody or AdvHoleWzd is accepted whenever it prepares for reading; a Cut is
                                 ' accepted only if its cavity type, trimmed and upper-cased, is
                                 ' SLOT. Other features are ignored.
-                                If oCavity.GetTypeName = "RevCut" Then
+                                If oCavity.GetTypeName = "RevCut" Or oCavity.GetTypeName.ToLowerInvariant = "Basebody".ToLowerInvariant Or oCavity.GetTypeName.ToUpperInvariant = "AdvHoleWzd".ToUpperInvariant Then
 
                                     oCavdata = New CavityData(oApp, oCavity, Model, LengthUnit)
                                     If oCavdata.PrepareCavityForRead = True Then
@@ -181,7 +181,7 @@ Friend Class frmSelectMultipleCavities
                             Next
 
                             If CavityFound = False Then
-                                If oCavity.GetTypeName = "RevCut" Then
+                                If oCavity.GetTypeName = "RevCut" Or oCavity.GetTypeName.ToLowerInvariant = "Basebody".ToLowerInvariant Or oCavity.GetTypeName.ToUpperInvariant = "AdvHoleWzd".ToUpperInvariant Then
 
                                     oCavdata = New CavityData(oApp, oCavity, Model, LengthUnit)
                                     If oCavdata.PrepareCavityForRead = True Then
