@@ -224,4 +224,20 @@ Public Class FootprintJobsTests
         frm.cmdOK.PerformClick()
         Assert.DoesNotContain(True, names.Select(Function(n) ShowDeleteTests.Highlighted(doc, n)))
     End Sub
+
+    <Fact>
+    Public Sub ThePickerListsEachBoltHoleOfAGroupAndOKDeletesTheGroupWithItsAttributes()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = TwoFootprints(app)
+        Dim boltHoleAttributes As Integer = Part(doc).AllFeatures().Where(Function(f) f.Name.StartsWith("MDToolsGroupBH")).Count()
+        Dim frm As frmSelectMultipleCavities = frmSelectMultipleCavities.GetInstance(app, doc, "", 3)
+        frm.showForm()
+        For Each face In GetUniqueCavitiesFaceFromGroupBHFeature(app, Feat(doc, "F1-BHGroup1"))
+            Assert.Empty(Messages(Sub() Part(doc).HostSelect(face)))
+        Next
+        Assert.Equal({"F1-BHGroup1-BH1", "F1-BHGroup1-BH2"}, frm.ListCavity.Items.Cast(Of String))
+        Assert.Empty(Messages(Sub() frm.cmdOK.PerformClick()))
+        Assert.Null(Feat(doc, "F1-BHGroup1"))
+        Assert.Equal(boltHoleAttributes \ 2, Part(doc).AllFeatures().Where(Function(f) f.Name.StartsWith("MDToolsGroupBH")).Count())
+    End Sub
 End Class

@@ -23,6 +23,8 @@ Public Class PickerTests
             Messages(Sub() doc.HostSelect(doc.FindFeature(name).Faces(0)))
         Next
         Assert.Equal({"V1-CV", "D1-DH"}, frm.ListCavity.Items.Cast(Of String))
+        Assert.Empty(Messages(Sub() doc.HostSelect(doc.FindFeature("S2-DH").Faces(0))))
+        Assert.Equal({"V1-CV", "D1-DH", "S2-DH"}, frm.ListCavity.Items.Cast(Of String))
         frm.Close()
     End Sub
 

@@ -265,12 +265,11 @@ Public Class frmSelectMultipleCavities
                                     selectionLayoutVariable.HighLightCavity(swApp, oFeature, True)
                                     If oFeature.Name.Contains("BHGroup") Then
                                         ListCavity.Items.Add(cavitydata.DisplayName)
-                                        ' Dictionary keys must be unique, so the same display name
-                                        ' cannot be added twice.
-                                        ListBoxCavityCollection.Add(cavitydata.DisplayName, oFeature.Name)
+                                        ' A cavity taken off and picked again keeps its entry.
+                                        ListBoxCavityCollection(cavitydata.DisplayName) = oFeature.Name
                                     Else
                                         ListCavity.Items.Add(oFeature.Name)
-                                        ListBoxCavityCollection.Add(cavitydata.DisplayName, oFeature.Name)
+                                        ListBoxCavityCollection(cavitydata.DisplayName) = oFeature.Name
                                     End If
                                     oFeature = Nothing
                                 End If

@@ -442,8 +442,11 @@ Namespace VESTReadCavityData975.Extensions.classes
             End Get
         End Property
 
+        ''' <summary>The feature's name; read from a face, that face's hole: ComponentID-PortApplicationName
+        ''' (a bolt hole of a group, as Locate lists it).</summary>
         Public ReadOnly Property DisplayName As String
             Get
+                If mFace IsNot Nothing AndAlso PortApplicationName <> "" Then Return ComponentID & "-" & PortApplicationName
                 If mFeature IsNot Nothing Then Return mFeature.Name
                 Return ComponentID
             End Get

@@ -336,8 +336,8 @@ Namespace VESTReadCavityData975.Extensions.classes
             Return m.FeatureByName(f.Name) Is Nothing
         End Function
 
-        ''' <summary>Deletes a cavity, its undercuts, O-rings, slots and assembly envelope, and with
-        ''' wholeFootprint every member of its footprint with its sketches and bolt-hole attributes.</summary>
+        ''' <summary>Deletes a cavity, its undercuts, O-rings, slots and assembly envelope (a bolt-hole
+        ''' group's attributes with it), and with wholeFootprint every member of its footprint with its sketches.</summary>
         Public Function DeleteCavityOrFootPrint(ByVal app As Object, ByVal d As Object, ByVal cavity As Object,
                                                 Optional ByVal wholeFootprint As Boolean = True, Optional ByVal withChildren As Boolean = True,
                                                 Optional ByVal rebuild As Boolean = True) As Boolean
@@ -361,10 +361,6 @@ Namespace VESTReadCavityData975.Extensions.classes
                     sk = Nothing
                     If pd.GetFootPrintEnvelopeSketch(sk) Then sketches.Add(sk)
                 End If
-                ' The bolt-hole attributes (MDToolsGroupBH1-...) carry the footprint's ID.
-                For Each a As Feature In AllFeatures(m)
-                    If UCase(a.Name).StartsWith("MDTOOLSGROUPBH") AndAlso ParamText(TryCast(a.GetSpecificFeature2, Attribute), "HoleFootprintID") = c.FootPrintID Then attributes.Add(a)
-                Next
             Else
                 targets.Add(c.swFeature)
             End If
@@ -380,6 +376,11 @@ Namespace VESTReadCavityData975.Extensions.classes
                 End If
                 Dim env As Sketch = Nothing
                 If New CavityData(If(app, swApp), f, m).GetAssyEnvelopeSketch(env) AndAlso Not sketches.Contains(env) Then sketches.Add(env)
+                ' A bolt-hole group's attributes (MDToolsGroupBH1-...) sit on its faces.
+                For Each a As Feature In AllFeatures(m)
+                    Dim att As Attribute = TryCast(a.GetSpecificFeature2, Attribute)
+                    If UCase(a.Name).StartsWith("MDTOOLSGROUPBH") AndAlso att IsNot Nothing AndAlso TypeOf att.GetEntity2 Is Face2 AndAlso CType(att.GetEntity2, Face2).GetFeature Is f Then attributes.Add(a)
+                Next
                 ok = DeleteFeature(m, f) And ok
             Next
             For Each sk As Sketch In sketches
