@@ -35,16 +35,19 @@ Public Class FootprintJobsTests
         Return Part(doc).AllFeatures().Where(Function(f) f.Name.StartsWith(id & "-") OrElse (f.TypeName = "Attribute" AndAlso f.Name.Contains(id & "-"))).Select(Function(f) f.Name).ToList()
     End Function
 
+    Private Shared Function BoltHoleAttributes(doc As ModelDoc2) As Integer
+        Return Part(doc).AllFeatures().Where(Function(f) f.Name.StartsWith("MDToolsGroupBH")).Count()
+    End Function
+
     <Fact>
     Public Sub WholeFootprintDeleteRemovesEveryMemberWithItsSketchesAndAttributesAndKeepsTheOthers()
         Dim app As SldWorksClass = Nothing
         Dim doc As ModelDoc2 = TwoFootprints(app)
-        Dim boltHoleAttributes = Function() Part(doc).AllFeatures().Where(Function(f) f.Name.StartsWith("MDToolsGroupBH")).Count()
-        Dim bothFootprints As Integer = boltHoleAttributes()
+        Dim bothFootprints As Integer = BoltHoleAttributes(doc)
         Dim ed As New EditCavity(app, doc, "", isDeleteFromBrowser:=True)
         Assert.Empty(Messages(Sub() ed.deleteCavity(New Collection From {Feat(doc, "F1-A")}, isCommandForWholeFootprint:=True)))
         Assert.Empty(FootprintFeatures(doc, "F1"))
-        Assert.Equal(bothFootprints \ 2, boltHoleAttributes())
+        Assert.Equal(bothFootprints \ 2, BoltHoleAttributes(doc))
         Assert.Equal({"D1-DH", "F2-A", "F2-BHGroup1", "F2-P", "F2-T"}, IDs(app, doc))
         Assert.NotEmpty(FootprintFeatures(doc, "F2"))
         Assert.Contains("DeleteCavity", CType(CObj(doc).UndoRecords, List(Of String)))
@@ -229,7 +232,7 @@ Public Class FootprintJobsTests
     Public Sub ThePickerListsEachBoltHoleOfAGroupAndOKDeletesTheGroupWithItsAttributes()
         Dim app As SldWorksClass = Nothing
         Dim doc As ModelDoc2 = TwoFootprints(app)
-        Dim boltHoleAttributes As Integer = Part(doc).AllFeatures().Where(Function(f) f.Name.StartsWith("MDToolsGroupBH")).Count()
+        Dim bothFootprints As Integer = BoltHoleAttributes(doc)
         Dim frm As frmSelectMultipleCavities = frmSelectMultipleCavities.GetInstance(app, doc, "", 3)
         frm.showForm()
         For Each face In GetUniqueCavitiesFaceFromGroupBHFeature(app, Feat(doc, "F1-BHGroup1"))
@@ -238,6 +241,6 @@ Public Class FootprintJobsTests
         Assert.Equal({"F1-BHGroup1-BH1", "F1-BHGroup1-BH2"}, frm.ListCavity.Items.Cast(Of String))
         Assert.Empty(Messages(Sub() frm.cmdOK.PerformClick()))
         Assert.Null(Feat(doc, "F1-BHGroup1"))
-        Assert.Equal(boltHoleAttributes \ 2, Part(doc).AllFeatures().Where(Function(f) f.Name.StartsWith("MDToolsGroupBH")).Count())
+        Assert.Equal(bothFootprints \ 2, BoltHoleAttributes(doc))
     End Sub
 End Class

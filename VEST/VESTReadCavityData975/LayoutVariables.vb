@@ -364,10 +364,15 @@ Namespace VESTReadCavityData975.Extensions.classes
             Else
                 targets.Add(c.swFeature)
             End If
+            ' A bolt-hole group's attributes (MDToolsGroupBH1-...) sit on its faces.
+            For Each a As Feature In AllFeatures(m)
+                Dim att As Attribute = TryCast(a.GetSpecificFeature2, Attribute)
+                If UCase(a.Name).StartsWith("MDTOOLSGROUPBH") AndAlso att IsNot Nothing AndAlso TypeOf att.GetEntity2 Is Face2 AndAlso targets.Contains(CType(att.GetEntity2, Face2).GetFeature) Then attributes.Add(a)
+            Next
             Dim ok As Boolean = True
             For Each f As Feature In targets.ToArray()
+                Dim cd As New CavityData(If(app, swApp), f, m)
                 If withChildren Then
-                    Dim cd As New CavityData(If(app, swApp), f, m)
                     For Each coll As Collection In {cd.GetAllUnderCutsAttachedToCavity, cd.GetAllORingGroovesAttachedToCavity, cd.GetAllSlotsAttachedToThisCavityVM}
                         For Each child As CavityData In coll
                             DeleteFeature(m, child.swFeature)
@@ -375,12 +380,7 @@ Namespace VESTReadCavityData975.Extensions.classes
                     Next
                 End If
                 Dim env As Sketch = Nothing
-                If New CavityData(If(app, swApp), f, m).GetAssyEnvelopeSketch(env) AndAlso Not sketches.Contains(env) Then sketches.Add(env)
-                ' A bolt-hole group's attributes (MDToolsGroupBH1-...) sit on its faces.
-                For Each a As Feature In AllFeatures(m)
-                    Dim att As Attribute = TryCast(a.GetSpecificFeature2, Attribute)
-                    If UCase(a.Name).StartsWith("MDTOOLSGROUPBH") AndAlso att IsNot Nothing AndAlso TypeOf att.GetEntity2 Is Face2 AndAlso CType(att.GetEntity2, Face2).GetFeature Is f Then attributes.Add(a)
-                Next
+                If cd.GetAssyEnvelopeSketch(env) AndAlso Not sketches.Contains(env) Then sketches.Add(env)
                 ok = DeleteFeature(m, f) And ok
             Next
             For Each sk As Sketch In sketches
