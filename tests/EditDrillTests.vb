@@ -199,6 +199,18 @@ Public Class EditDrillTests
     End Sub
 
     <Fact>
+    Public Sub ADrillIsAddedToACavityWithAnUndercut()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = NewPart(app)
+        Assert.Empty(InsertCavity(app, doc, swLengthUnit_e.swMM, "Cartridge Valves (Metric)", "CV 3-Way M22x1.5", "V3", FaceWithNormal(doc, 0, 0, 1), 0.04, -0.04, 0))
+        Assert.NotNull(CObj(doc).FindFeature("V3_UC_1-UC"))
+        Dim frm As frmAddDrill = Nothing
+        Assert.Empty(AddDrill(app, doc, "V3-CV", swLengthUnit_e.swMM, "13", "42", form:=frm))
+        Assert.False(frm.Visible)
+        Assert.Equal("13", Read(app, doc, "V3-CV", swLengthUnit_e.swMM).GetCircleDia(4))
+    End Sub
+
+    <Fact>
     Public Sub ANonNumericDepthOrADrillWiderThanAllowedIsRefused()
         Dim app As SldWorksClass = Nothing
         Dim doc As ModelDoc2 = NewPart(app)

@@ -70,14 +70,14 @@ Public Class OrificeTests
     Public Sub AnOrificePlugMergedIntoACavityAddsItsStepsBelowTheCavityAndItsRecord()
         Dim app As SldWorksClass = Nothing
         Dim doc As ModelDoc2 = NewPart(app)
-        Pick(app, doc, Insert(app, doc, swLengthUnit_e.swMM, "Cartridge Valves (Metric)", "CV 2-Way M20x1.5", "V1", 0.05, -0.03), swLengthUnit_e.swMM)
+        Pick(app, doc, Insert(app, doc, swLengthUnit_e.swMM, "Cartridge Valves (Metric)", "CV 3-Way M22x1.5", "V1", 0.05, -0.03), swLengthUnit_e.swMM)
         Dim shown As List(Of String) = Plug(app, doc, swLengthUnit_e.swMM, "Orifice Plug M8x1", True, Nothing)
         Assert.Empty(shown)
         Assert.Single(Holes(doc))
         ' The merge gives the cavity the dialog's ID ("V1-Orifice"); its feature is renamed to the name the merge looks it up by.
         Dim v1 As CavityData = Data(app, doc, "V1-Orifice-CV", swLengthUnit_e.swMM)
         Assert.Contains("Orifice Plug M8x1", v1.AddedOrificeData)
-        Assert.Equal({32.0, 20.0, 17.0}, {0, 1, 2}.Select(Function(i) CDbl(v1.GetCircleDia(i))))
+        Assert.Equal({34.0, 22.0, 19.0}, {0, 1, 2}.Select(Function(i) CDbl(v1.GetCircleDia(i))))
         Assert.Equal(6.8, CDbl(v1.Circle12Dia))
         Assert.True(CDbl(v1.Circle12Depth) > 35)
     End Sub
@@ -191,6 +191,17 @@ Public Class OrificeTests
         Assert.Equal({"P1-Port", "CV 2-Way M20x1.5", "32", "11"}, {hole.Name, p1.CavityName, p1.Circle0Dia, p1.Circle12Dia})
         Assert.Equal({0.05, 0, -0.03}, hole.Position.Select(Function(v) Math.Round(v, 6)))
         Assert.Equal(0.011, hole.Elements.Last().Diameter, 4)
+    End Sub
+
+    <Fact>
+    Public Sub AReplacedCavityTakesItsOldUndercutAway()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = NewPart(app)
+        Pick(app, doc, Insert(app, doc, swLengthUnit_e.swMM, "Cartridge Valves (Metric)", "CV 3-Way M22x1.5", "V4", 0.05, -0.03), swLengthUnit_e.swMM)
+        Assert.NotNull(doc.FeatureByName("V4_UC_1-UC"))
+        Assert.Empty(Replace(app, doc, False, "Cartridge Valves (Metric)", "CV 2-Way M20x1.5"))
+        Assert.Equal("CV 2-Way M20x1.5", Data(app, doc, "V4-CV", swLengthUnit_e.swMM).CavityName)
+        Assert.Null(doc.FeatureByName("V4_UC_1-UC"))
     End Sub
 
     <Fact>

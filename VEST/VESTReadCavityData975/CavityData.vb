@@ -1569,9 +1569,14 @@ Namespace VESTReadCavityData975.Extensions.classes
             mAttachedUCs = Children("UC")
         End Sub
 
+        ''' <summary>The undercuts attached to this cavity, as their features.</summary>
         Public ReadOnly Property GetAllUnderCutsAttachedToCavity As Collection
             Get
-                Return AttachedUCs()
+                Dim res As New Collection
+                For Each d As CavityData In AttachedUCs()
+                    res.Add(d.swFeature)
+                Next
+                Return res
             End Get
         End Property
         ''' <summary>The undercuts of this cavity as mUndercutData (circle 0 gives diameter and

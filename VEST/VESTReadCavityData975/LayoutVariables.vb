@@ -373,7 +373,10 @@ Namespace VESTReadCavityData975.Extensions.classes
             For Each f As Feature In targets.ToArray()
                 Dim cd As New CavityData(If(app, swApp), f, m)
                 If withChildren Then
-                    For Each coll As Collection In {cd.GetAllUnderCutsAttachedToCavity, cd.GetAllORingGroovesAttachedToCavity, cd.GetAllSlotsAttachedToThisCavityVM}
+                    For Each uc As Feature In cd.GetAllUnderCutsAttachedToCavity
+                        DeleteFeature(m, uc)
+                    Next
+                    For Each coll As Collection In {cd.GetAllORingGroovesAttachedToCavity, cd.GetAllSlotsAttachedToThisCavityVM}
                         For Each child As CavityData In coll
                             DeleteFeature(m, child.swFeature)
                         Next
