@@ -64,6 +64,7 @@ Partial Public Class CavityByRevolution
         If Not EmptyXML Then
             OrificeDataNode = XMLDoc.DocumentElement
         Else
+            XMLDoc = New XmlDocument
             OrificeDataNode = XMLDoc.CreateElement("OrificeData")
             XMLDoc.AppendChild(OrificeDataNode)
         End If
