@@ -34,6 +34,9 @@ Partial Public Class CavityByRevolution
         ' This array is filled only for a virtual footprint in the merge path, and stays Nothing
         ' otherwise.
         Dim oCavityStructureDraw() As CCavityStructure
+        Dim bUndoStarted As Boolean = False
+        Dim bAutoRecoverSaved As Boolean = False
+        Dim bAutoRecoverValue As Boolean
         Try
 
 
@@ -106,6 +109,7 @@ Partial Public Class CavityByRevolution
                 End If
 
                 partDoc.Extension.StartRecordingUndoObject()
+                bUndoStarted = True
 
                 ' A virtual cavity is inserted through VirtualFootprint and linked to its parent
                 ' without building solid geometry here.
@@ -318,6 +322,8 @@ Partial Public Class CavityByRevolution
 
                     Dim bValue As Boolean
                     bValue = swApp.GetUserPreferenceToggle(swUserPreferenceToggle_e.swAutoRecover)
+                    bAutoRecoverValue = bValue
+                    bAutoRecoverSaved = True
                     ' Auto-recover stays off until it is set back to the saved value, after the
                     ' coincident constraint is in place.
                     swApp.SetUserPreferenceToggle(swUserPreferenceToggle_e.swAutoRecover, False)
@@ -362,6 +368,7 @@ Partial Public Class CavityByRevolution
                             oPoint = oPoint.MultiplyTransform(ostransform)
 
                             ostemp = oFPSk2.GetSketchPoints()
+                            Dim bPointFound As Boolean = False
                             For nIndex = 0 To UBound(ostemp)
                                 osk0Point = ostemp(nIndex)
 
@@ -371,8 +378,8 @@ Partial Public Class CavityByRevolution
                                 'The above principle is  no longer applied with v9.4.0 due to Alternation in Centreline Datum changes NEE26862
                                 If IsTendsToZero(oPoint.ArrayData(0) - osk0Point.X) And IsTendsToZero(oPoint.ArrayData(1) - osk0Point.Y) And IsTendsToZero(oPoint.ArrayData(2) - osk0Point.Z) Then
                                     ' Setting the index past UBound ends the loop with osk0Point
-                                    ' on the matching point. If no point matches, osk0Point is
-                                    ' left on the last sketch point.
+                                    ' on the matching point. If no point matches, no constraint is added.
+                                    bPointFound = True
                                     nIndex = UBound(ostemp) + 1
                                 End If
                             Next nIndex
@@ -399,7 +406,7 @@ Partial Public Class CavityByRevolution
                             ' points selected: the plug point first, then the parent point.
                             osk1Point.Select4(False, swSelData)
                             osk0Point.Select4(True, swSelData)
-                            partDoc.SketchAddConstraints("sgCOINCIDENT")
+                            If bPointFound Then partDoc.SketchAddConstraints("sgCOINCIDENT")
                             partDoc.InsertSketch2(True)
 
                         Else
@@ -639,6 +646,7 @@ Partial Public Class CavityByRevolution
                 ' Undo recording starts only after the structure is fully prepared, so earlier
                 ' failures leave no open undo object.
                 partDoc.Extension.StartRecordingUndoObject()
+                bUndoStarted = True
 
                 oModelView.SuppressWaitCursorDuringRedraw = False
                 partDoc.SetAddToDB(True)
@@ -891,6 +899,16 @@ Partial Public Class CavityByRevolution
             ostransform = Nothing
 
         Catch ex As Exception
+            If bUndoStarted Then
+                partDoc.FeatureManager.EnableFeatureTree = True
+                partDoc.FeatureManager.EnableFeatureTreeWindow = True
+                oModelView.EnableGraphicsUpdate = True
+                partDoc.SetDisplayWhenAdded(True)
+                partDoc.SetAddToDB(False)
+                oModelView.SuppressWaitCursorDuringRedraw = True
+                partDoc.Extension.FinishRecordingUndoObject(resManager.GetString("InsertOrificePlug"))
+            End If
+            If bAutoRecoverSaved Then swApp.SetUserPreferenceToggle(swUserPreferenceToggle_e.swAutoRecover, bAutoRecoverValue)
             ' Any unhandled error ends the routine with its description in a critical message box.
             MsgBox(Err.Description, MsgBoxStyle.Critical, "MDTools")
         End Try
