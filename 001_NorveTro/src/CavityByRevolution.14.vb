@@ -246,6 +246,7 @@ Optional ByRef oInsertionPoint As MathPoint = Nothing) As Boolean
             Else
                 MsgBox(resManager.GetString("APartDocumentShouldBeOpenedForThisCommandToRunProperly"), vbCritical,
                        "MDTools")
+                Exit Function
             End If
         End If
 
