@@ -307,9 +307,9 @@ Partial Public Class CavityByRevolution
                 oAnnotation = oDispDim.GetAnnotation
 
                 'Change the text height of the dimension
-                textFormat = oAnnotation.GetTextFormat(oAnnotation.GetTextFormatCount)
+                textFormat = oAnnotation.GetTextFormat(oAnnotation.GetTextFormatCount - 1)
                 textFormat.CharHeightInPts = 10
-                boolstatus = oAnnotation.SetTextFormat(oAnnotation.GetTextFormatCount, False, textFormat)
+                boolstatus = oAnnotation.SetTextFormat(oAnnotation.GetTextFormatCount - 1, False, textFormat)
                 ' The function returns Nothing when the dimension is not created or an exception
                 ' is raised, because exceptions are swallowed here.
                 CreateRadialDimension = oDispDim

@@ -80,9 +80,9 @@ Partial Public Class CavityByRevolution
             swAnn = swDisplayDimension.GetAnnotation
 
             ' Only the last text format gets the 10 pt height.
-            swDimTextFormat = swAnn.GetTextFormat(swAnn.GetTextFormatCount)
+            swDimTextFormat = swAnn.GetTextFormat(swAnn.GetTextFormatCount - 1)
             swDimTextFormat.CharHeightInPts = 10
-            bRet = swAnn.SetTextFormat(swAnn.GetTextFormatCount, False, swDimTextFormat)
+            bRet = swAnn.SetTextFormat(swAnn.GetTextFormatCount - 1, False, swDimTextFormat)
 
 
             CreateAngularDimension = swDisplayDimension.GetDimension
