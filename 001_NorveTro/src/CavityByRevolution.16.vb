@@ -45,14 +45,13 @@ Partial Public Class CavityByRevolution
             Application.DoEvents()
             If Not swDispDim Is Nothing Then
                 swAnn = swDispDim.GetAnnotation
-                swTextFormat = swAnn.GetTextFormat(swAnn.GetTextFormatCount)
+                swTextFormat = swAnn.GetTextFormat(swAnn.GetTextFormatCount - 1)
                 swTextFormat.CharHeightInPts = 10
                 ' The same index is used to read and write, so the edited format goes back to the
                 ' slot it came from. False applies this format rather than the document default.
-                boolstatus = swAnn.SetTextFormat(swAnn.GetTextFormatCount, False, swTextFormat)
+                boolstatus = swAnn.SetTextFormat(swAnn.GetTextFormatCount - 1, False, swTextFormat)
                 CreateDimensionNew = swDispDim
             End If
-            ' These are skipped when an exception occurs above, leaving both entities selected.
             oObj1.DeSelect()
             oObj2.DeSelect()
             swDispDim = Nothing
@@ -60,6 +59,7 @@ Partial Public Class CavityByRevolution
             swTextFormat = Nothing
             swMathPoint = Nothing
         Catch ex As Exception
+            swApp.ActiveDoc.ClearSelection2(True)
         End Try
     End Function
     ''' <summary>
@@ -91,9 +91,9 @@ Partial Public Class CavityByRevolution
             Application.DoEvents()
             If Not swDispDim Is Nothing Then
                 swAnn = swDispDim.GetAnnotation
-                swTextFormat = swAnn.GetTextFormat(swAnn.GetTextFormatCount)
+                swTextFormat = swAnn.GetTextFormat(swAnn.GetTextFormatCount - 1)
                 swTextFormat.CharHeightInPts = 10
-                boolstatus = swAnn.SetTextFormat(swAnn.GetTextFormatCount, False, swTextFormat)
+                boolstatus = swAnn.SetTextFormat(swAnn.GetTextFormatCount - 1, False, swTextFormat)
                 CreateDimensionNew = swDispDim
             End If
             oObj1.DeSelect()
@@ -103,6 +103,7 @@ Partial Public Class CavityByRevolution
             swTextFormat = Nothing
             swMathPoint = Nothing
         Catch ex As Exception
+            swApp.ActiveDoc.ClearSelection2(True)
         End Try
     End Function
     ''' <summary>
@@ -132,9 +133,9 @@ Partial Public Class CavityByRevolution
             Application.DoEvents()
             If Not swDispDim Is Nothing Then
                 swAnn = swDispDim.GetAnnotation
-                swTextFormat = swAnn.GetTextFormat(swAnn.GetTextFormatCount)
+                swTextFormat = swAnn.GetTextFormat(swAnn.GetTextFormatCount - 1)
                 swTextFormat.CharHeightInPts = 10
-                boolstatus = swAnn.SetTextFormat(swAnn.GetTextFormatCount, False, swTextFormat)
+                boolstatus = swAnn.SetTextFormat(swAnn.GetTextFormatCount - 1, False, swTextFormat)
                 CreateDimensionNew = swDispDim
             End If
             oObj1.DeSelect()
@@ -144,6 +145,7 @@ Partial Public Class CavityByRevolution
             swTextFormat = Nothing
             swMathPoint = Nothing
         Catch ex As Exception
+            swApp.ActiveDoc.ClearSelection2(True)
         End Try
     End Function
 #End Region
