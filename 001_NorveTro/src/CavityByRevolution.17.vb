@@ -66,9 +66,9 @@ Partial Public Class CavityByRevolution
                 swAnnot = swDispDim.GetAnnotation
                 ' The same index is read here and written back below, so only that one text format
                 ' is changed.
-                textFormat = swAnnot.GetTextFormat(swAnnot.GetTextFormatCount)
+                textFormat = swAnnot.GetTextFormat(swAnnot.GetTextFormatCount - 1)
                 textFormat.CharHeightInPts = 10
-                status = swAnnot.SetTextFormat(swAnnot.GetTextFormatCount, False, textFormat)
+                status = swAnnot.SetTextFormat(swAnnot.GetTextFormatCount - 1, False, textFormat)
 
                 CreateDimensionNew = swDispDim
 
@@ -132,9 +132,9 @@ Partial Public Class CavityByRevolution
             If Not swDispDim Is Nothing Then
 
                 swAnnot = swDispDim.GetAnnotation
-                textFormat = swAnnot.GetTextFormat(swAnnot.GetTextFormatCount)
+                textFormat = swAnnot.GetTextFormat(swAnnot.GetTextFormatCount - 1)
                 textFormat.CharHeightInPts = 10
-                status = swAnnot.SetTextFormat(swAnnot.GetTextFormatCount, False, textFormat)
+                status = swAnnot.SetTextFormat(swAnnot.GetTextFormatCount - 1, False, textFormat)
 
                 CreateDimensionNew = swDispDim
 
@@ -188,13 +188,15 @@ Partial Public Class CavityByRevolution
             Application.DoEvents()
 
 
-            swAnnot = swDispDim.GetAnnotation
-            textFormat = swAnnot.GetTextFormat(swAnnot.GetTextFormatCount)
-            textFormat.CharHeightInPts = 14
-            textFormat.Bold = True
-            status = swAnnot.SetTextFormat(swAnnot.GetTextFormatCount, False, textFormat)
+            If Not swDispDim Is Nothing Then
+                swAnnot = swDispDim.GetAnnotation
+                textFormat = swAnnot.GetTextFormat(swAnnot.GetTextFormatCount - 1)
+                textFormat.CharHeightInPts = 14
+                textFormat.Bold = True
+                status = swAnnot.SetTextFormat(swAnnot.GetTextFormatCount - 1, False, textFormat)
 
-            CreateDimensionBold = swDispDim
+                CreateDimensionBold = swDispDim
+            End If
 
             oObj1.DeSelect()
             oObj2.DeSelect()
