@@ -252,9 +252,9 @@ Partial Public Class CavityByRevolution
                             ' across X instead of sharing one position. The first lands at 0.6 *
                             ' 0.0254 = 0.01524 and the next at 0.01778.
                             nIndex = nIndex + 0.1
-                            oDisp = CreateDimensionNew(swSkeSegAbove1Up, swptrecent, nIndex * 0.0254, (oSkPtrecent1.Y + swptrecent.Y) / 2, 0, InvTransform)
+                            oDisp = CreateDimensionNew(If(swSkeSegAbove1Up, swSkeSegVert), swptrecent, nIndex * 0.0254, (oSkPtrecent1.Y + swptrecent.Y) / 2, 0, InvTransform)
                             If oDisp Is Nothing Then
-                                oDisp = CreateDimensionNew(swSkeSegAbove1Up, swptrecent, nIndex * 0.0254, (oSkPtrecent1.Y + swptrecent.Y) / 2, 0, InvTransform)
+                                oDisp = CreateDimensionNew(If(swSkeSegAbove1Up, swSkeSegVert), swptrecent, nIndex * 0.0254, (oSkPtrecent1.Y + swptrecent.Y) / 2, 0, InvTransform)
                             End If
                             If oDisp Is Nothing Then Return False
                             oDimDep1 = oDisp.GetDimension
@@ -291,9 +291,9 @@ Partial Public Class CavityByRevolution
                             FirstPointY = Math.Abs(swptrecent.Y)
                             nIndex = nIndex + 0.1
 
-                            oDisp = CreateDimensionNew(swSkeSegAbove1Up, swptrecent, nIndex * 0.0254, (oSkPtrecent1.Y + swptrecent.Y) / 2, 0, InvTransform)
+                            oDisp = CreateDimensionNew(If(swSkeSegAbove1Up, swSkeSegVert), swptrecent, nIndex * 0.0254, (oSkPtrecent1.Y + swptrecent.Y) / 2, 0, InvTransform)
                             If oDisp Is Nothing Then
-                                oDisp = CreateDimensionNew(swSkeSegAbove1Up, swptrecent, nIndex * 0.0254, (oSkPtrecent1.Y + swptrecent.Y) / 2, 0, InvTransform)
+                                oDisp = CreateDimensionNew(If(swSkeSegAbove1Up, swSkeSegVert), swptrecent, nIndex * 0.0254, (oSkPtrecent1.Y + swptrecent.Y) / 2, 0, InvTransform)
                             End If
                             If oDisp Is Nothing Then Return False
 
@@ -655,10 +655,10 @@ Partial Public Class CavityByRevolution
 
                     If cibeHorHt <> 0 Then
                         swDisplayDimension = CreateDimensionNew(swptrecent, swSkeSeg, 0.0127, oSkPtrecent.Y, 0.0, InvTransform, True)
-                        If oDisp Is Nothing Then
-                            oDisp = CreateDimensionNew(swptrecent, swSkeSeg, 0.0127, oSkPtrecent.Y, 0.0, InvTransform, True)
+                        If swDisplayDimension Is Nothing Then
+                            swDisplayDimension = CreateDimensionNew(swptrecent, swSkeSeg, 0.0127, oSkPtrecent.Y, 0.0, InvTransform, True)
                         End If
-                        If oDisp Is Nothing Then Return False
+                        If swDisplayDimension Is Nothing Then Return False
 
                         SecondcircleDim = swDisplayDimension.GetDimension
                         ' The diameter of the following port is dimensioned while this row's
@@ -698,10 +698,10 @@ Partial Public Class CavityByRevolution
                             oPortDimParametersName(CInt(PortRangeData(nPos, 2)), 1) = oDimDep1.Name
 
                             swDisplayDimension = CreateDimensionNew(swptrecent, swSkeSeg, 0.0127, oSkPtrecent.Y, 0.0, InvTransform, True)
-                            If oDisp Is Nothing Then
-                                oDisp = CreateDimensionNew(swptrecent, swSkeSeg, 0.0127, oSkPtrecent.Y, 0.0, InvTransform, True)
+                            If swDisplayDimension Is Nothing Then
+                                swDisplayDimension = CreateDimensionNew(swptrecent, swSkeSeg, 0.0127, oSkPtrecent.Y, 0.0, InvTransform, True)
                             End If
-                            If oDisp Is Nothing Then Return False
+                            If swDisplayDimension Is Nothing Then Return False
 
                             cibeHorArcHt1 = cibeHorHt + 2 * (nModifiedFte - dEndHt) * Math.Tan(PortData(i, 2))
                             swSkeSegAbove = partDoc.CreateLine2(swptrecent.X, swptrecent.Y, 0.0, FteDim + cibeHorArcHt1 / 2 + 0.0, -dEndHt, 0.0)
@@ -720,10 +720,10 @@ Partial Public Class CavityByRevolution
                             oPortDimParametersName(CInt(PortRangeData(nPos, 2)), 2) = oDimDep2.Name
 
                             swDisplayDimension = CreateDimensionNew(swptrecent, swSkeSeg, 0.0127, oSkPtrecent.Y, 0.0, InvTransform, True)
-                            If oDisp Is Nothing Then
-                                oDisp = CreateDimensionNew(swptrecent, swSkeSeg, 0.0127, oSkPtrecent.Y, 0.0, InvTransform, True)
+                            If swDisplayDimension Is Nothing Then
+                                swDisplayDimension = CreateDimensionNew(swptrecent, swSkeSeg, 0.0127, oSkPtrecent.Y, 0.0, InvTransform, True)
                             End If
-                            If oDisp Is Nothing Then Return False
+                            If swDisplayDimension Is Nothing Then Return False
 
                             otherEdgeHeight = swDisplayDimension.GetDimension
 
@@ -750,10 +750,10 @@ Partial Public Class CavityByRevolution
                                 FirstPointY = Math.Abs(swptrecent.Y)
 
                                 swDisplayDimension = CreateDimensionNew(swptrecent, swSkeSeg, 0.0127, oSkPtrecent.Y, 0.0, InvTransform, True)
-                                If oDisp Is Nothing Then
-                                    oDisp = CreateDimensionNew(swptrecent, swSkeSeg, 0.0127, oSkPtrecent.Y, 0.0, InvTransform, True)
+                                If swDisplayDimension Is Nothing Then
+                                    swDisplayDimension = CreateDimensionNew(swptrecent, swSkeSeg, 0.0127, oSkPtrecent.Y, 0.0, InvTransform, True)
                                 End If
-                                If oDisp Is Nothing Then Return False
+                                If swDisplayDimension Is Nothing Then Return False
 
                                 otherEdgeHeight = swDisplayDimension.GetDimension
                             Else
@@ -777,10 +777,10 @@ Partial Public Class CavityByRevolution
                                     oPortDimParametersName(CInt(PortRangeData(nPos, 2)), 2) = oDimDep2.Name
 
                                     swDisplayDimension = CreateDimensionNew(swptrecent, swSkeSeg, 0.0127, oSkPtrecent.Y, 0.0, InvTransform, True)
-                                    If oDisp Is Nothing Then
-                                        oDisp = CreateDimensionNew(swptrecent, swSkeSeg, 0.0127, oSkPtrecent.Y, 0.0, InvTransform, True)
+                                    If swDisplayDimension Is Nothing Then
+                                        swDisplayDimension = CreateDimensionNew(swptrecent, swSkeSeg, 0.0127, oSkPtrecent.Y, 0.0, InvTransform, True)
                                     End If
-                                    If oDisp Is Nothing Then Return False
+                                    If swDisplayDimension Is Nothing Then Return False
 
                                     otherEdgeHeight = swDisplayDimension.GetDimension
                                 End If
@@ -806,10 +806,10 @@ Partial Public Class CavityByRevolution
 
                         If cibeHorHt <> 0 Then
                             swDisplayDimension = CreateDimensionNew(swptrecent, swSkeSeg, 0.0127, oSkPtrecent.Y, 0.0, InvTransform, True)
-                            If oDisp Is Nothing Then
-                                oDisp = CreateDimensionNew(swptrecent, swSkeSeg, 0.0127, oSkPtrecent.Y, 0.0, InvTransform, True)
+                            If swDisplayDimension Is Nothing Then
+                                swDisplayDimension = CreateDimensionNew(swptrecent, swSkeSeg, 0.0127, oSkPtrecent.Y, 0.0, InvTransform, True)
                             End If
-                            If oDisp Is Nothing Then Return False
+                            If swDisplayDimension Is Nothing Then Return False
 
                             SecondcircleDim = swDisplayDimension.GetDimension
                             oParametersName.Add(SecondcircleDim.Name & ";CircleDia_" & CInt(nPm))
