@@ -885,9 +885,9 @@ Partial Public Class CavityByRevolution
                                         Else
                                             ReDim Preserve advHoleArr(0 To advHoleArr.Length)
                                             If counter = 12 Then
-                                                advHoleArr(advHoleArr.Length - 1) = CreateCylinderUsingAdvancedHole(partDoc, oData(counter, 0), dblPortEndInCone - DrawnDistance, oData(counter, 2), False, LengthUnit)
+                                                advHoleArr(advHoleArr.Length - 1) = CreateCylinderUsingAdvancedHole(partDoc, DiaAtPortStart, dblPortEndInCone - DrawnDistance, oData(counter, 2), False, LengthUnit)
                                             Else
-                                                advHoleArr(advHoleArr.Length - 1) = CreateCylinderUsingAdvancedHole(partDoc, oData(counter, 0), dblPortEndInCone - DrawnDistance, oData(counter, 2), True, LengthUnit)
+                                                advHoleArr(advHoleArr.Length - 1) = CreateCylinderUsingAdvancedHole(partDoc, DiaAtPortStart, dblPortEndInCone - DrawnDistance, oData(counter, 2), True, LengthUnit)
                                             End If
                                         End If
                                     End If
