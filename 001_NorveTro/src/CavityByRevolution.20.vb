@@ -58,6 +58,7 @@ Partial Public Class CavityByRevolution
 
 
         Dim bHoleToBePlaced As Boolean
+        Dim bUndoStarted As Boolean = False
         Dim oCavData As VESTCavityStructure975.CCavityStructure
 
 
@@ -80,6 +81,7 @@ Partial Public Class CavityByRevolution
 
             ' Insert the cavity.
             partDoc.Extension.StartRecordingUndoObject()
+            bUndoStarted = True
             oModelView.SuppressWaitCursorDuringRedraw = False
 
 
@@ -183,6 +185,15 @@ Partial Public Class CavityByRevolution
             oCavData = Nothing
 
         Catch ex As Exception
+            If bUndoStarted Then
+                partDoc.SetDisplayWhenAdded(True)
+                partDoc.SetAddToDB(False)
+                partDoc.FeatureManager.EnableFeatureTree = True
+                partDoc.FeatureManager.EnableFeatureTreeWindow = True
+                oModelView.EnableGraphicsUpdate = True
+                oModelView.SuppressWaitCursorDuringRedraw = True
+                partDoc.Extension.FinishRecordingUndoObject(resManager.GetString("InsertOffsetHole"))
+            End If
             MsgBox(Err.Description, vbCritical, "MDTools")
             Exit Sub
 
@@ -213,6 +224,7 @@ Partial Public Class CavityByRevolution
         'Note: swSelData, Attname are global
         Dim oPoint1 As Object
         Dim oSkMathTrans As MathTransform
+        Dim bFound As Boolean = False
 
 
         ' If no feature has this name, the whole method is skipped and only the cleanup below
@@ -255,10 +267,12 @@ Partial Public Class CavityByRevolution
                     If IsTendsToZero(oMDCavVextexMathPoint.ArrayData(0) - oDest.X) And _
                        IsTendsToZero(oMDCavVextexMathPoint.ArrayData(1) - oDest.Y) And _
                        IsTendsToZero(oMDCavVextexMathPoint.ArrayData(2) - oDest.Z) Then
+                        bFound = True
                         I = UBound(oPoint1) + 1 'terminate the for loop
                     End If
                 Next I
                 oSkMathTrans = Nothing
+                If bFound Then
 
 
                 'GET THE CAVITY Vextex SKETCH  
@@ -315,6 +329,7 @@ Partial Public Class CavityByRevolution
                     oSktPoint.Select4(False, swSelData)
                     oDest.Select4(True, swSelData)
                     partDoc.SketchAddConstraints("sgHORIZPOINTS")
+                End If
                 End If
 
             Else
