@@ -57,7 +57,7 @@ Partial Public Class CavityByRevolution
         ' Reassigning the ByVal parameter leaves the caller's feature reference unchanged. From
         ' here on, oFeat is the cut's first sub-feature.
         oFeat = oFeat.GetFirstSubFeature
-        oSketch = oFeat.GetSpecificFeature2
+        oSketch = TryCast(oFeat.GetSpecificFeature2, Sketch)
         
         ' If the cut's first sub-feature is not a profile sketch, the function falls through and
         ' returns Nothing.
