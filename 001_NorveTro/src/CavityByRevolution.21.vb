@@ -1594,6 +1594,7 @@ Partial Public Class CavityByRevolution
                             ' the user as a cavity lying outside the block.
                             oRevfeature = swfeatmngr.FeatureRevolveCut(6.28318530717958, False, 0, 0, 0, True, True)
                             If oRevfeature Is Nothing Then
+                                swApp.AllowFailedFeatureCreation(False)
                                 If Not SuppressCavityFailureMsg Then MsgBox(resManager.GetString("UnableToCreateCavity") & vbCrLf & resManager.GetString("CavityMayBeLyingOutsideManifoldBlock"), MsgBoxStyle.Critical, "MDTools")
                                 CreateCavityFromStructureDataHole = False
                                 Exit Function

@@ -99,6 +99,7 @@ Partial Public Class CavityByRevolution
         Dim oColorCavity As VESTColorCavity975.Coloring
         Dim clsLayoutVariable As LayoutVariables
         Dim objFPCavityData As VESTReadCavityData975.Extensions.classes.CavityData
+        Dim oProfileSketch As Sketch
 
         Try
 
@@ -573,6 +574,7 @@ Partial Public Class CavityByRevolution
                 ' block.
                 oRevfeature = swfeatmngr.FeatureRevolveCut(6.28318530717958, False, 0.0#, 0, 0, True, True)
                 If oRevfeature Is Nothing Then
+                    swApp.AllowFailedFeatureCreation(False)
                     If Not SuppressCavityFailureMsg Then MsgBox(resManager.GetString("UnableToCreateCavity") & vbNewLine & resManager.GetString("CavityMayBeLyingOutsideManifoldBlock"), MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "MDTools")
                     Return False
                 End If
@@ -1254,6 +1256,7 @@ Partial Public Class CavityByRevolution
                 otempFeat = partDoc.Extension.GetLastFeatureAdded()
                 strSketchFeatName = otempFeat.Name
                 swSketch = otempFeat.GetSpecificFeature2()
+                oProfileSketch = swSketch
 
                 If swSketch.CheckFeatureUse(13, lOpenSegs, lClosedLoops) = 0 Then
                     swfeatmngr = partDoc.FeatureManager
@@ -1266,6 +1269,7 @@ Partial Public Class CavityByRevolution
 
                     oRevfeature = swfeatmngr.FeatureRevolveCut(6.28318530717958, False, 0.0#, 0, 0, True, True)
                     If oRevfeature Is Nothing Then
+                        swApp.AllowFailedFeatureCreation(False)
                         If Not SuppressCavityFailureMsg Then MsgBox(resManager.GetString("UnableToCreateCavity") & vbNewLine & resManager.GetString("CavityMayBeLyingOutsideManifoldBlock"), MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "MDTools")
                         Return False
                     End If
@@ -1378,7 +1382,7 @@ Partial Public Class CavityByRevolution
                 swAtt = Nothing
                 swAttDef = Nothing
 
-                Transform = swSketch.ModelToSketchTransform
+                Transform = oProfileSketch.ModelToSketchTransform
                 Transform = Transform.Inverse
                 FaceParam(0) = fp.X
                 FaceParam(1) = fp.Y
