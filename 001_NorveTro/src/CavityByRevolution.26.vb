@@ -208,6 +208,7 @@ Partial Public Class CavityByRevolution
                     partDoc.Extension.DeleteSelection2(swDeleteSelectionOptions_e.swDelete_Absorbed + swDeleteSelectionOptions_e.swDelete_Children)
                 End If
                 SkipColoringOnInsert = False
+                IsCallFromConvert = False
                 UpgradePrvCavityForConvert = False
 
                 Exit Function
@@ -223,7 +224,7 @@ Partial Public Class CavityByRevolution
             ' GetErrorCode2 sets its argument to True for warnings, so each shift step runs only
             ' for a real error. The steps try the convert shift, then multiplier 10, then 100,
             ' then a return to the original position (111), recolouring after each.
-            If oCavityFeature.GetErrorCode2(bErrorStatus) <> 0 Then
+            If oCavityFeature IsNot Nothing AndAlso oCavityFeature.GetErrorCode2(bErrorStatus) <> 0 Then
                 If (Not bErrorStatus) Then
                     Dim oLayoutVars As New LayoutVariables(swApp, partDoc)
                     oLayoutVars.ShiftCavityCenterPointToResolveFeatureErrorOnConvert(oCavityFeature, LengthUnit)
@@ -243,7 +244,7 @@ Partial Public Class CavityByRevolution
                 oFeature = partDoc.FeatureByName(strComponentFootprintID & "-" & oCavityStruct.PortApplicationName)
             Catch ex As System.Exception
             End Try
-            If oCavityFeature.GetErrorCode2(bErrorStatus) <> 0 Then
+            If oCavityFeature IsNot Nothing AndAlso oCavityFeature.GetErrorCode2(bErrorStatus) <> 0 Then
                 If (Not bErrorStatus) Then
                     Dim oLayoutVars As New LayoutVariables(swApp, partDoc)
                     oLayoutVars.ShiftCavityCenterPointToResolveFeatureErrorByMultipler(oCavityFeature, LengthUnit, 10)
@@ -259,7 +260,7 @@ Partial Public Class CavityByRevolution
                 oFeature = partDoc.FeatureByName(strComponentFootprintID & "-" & oCavityStruct.PortApplicationName)
             Catch ex As System.Exception
             End Try
-            If oCavityFeature.GetErrorCode2(bErrorStatus) <> 0 Then
+            If oCavityFeature IsNot Nothing AndAlso oCavityFeature.GetErrorCode2(bErrorStatus) <> 0 Then
                 If (Not bErrorStatus) Then
                     Dim oLayoutVars As New LayoutVariables(swApp, partDoc)
                     oLayoutVars.ShiftCavityCenterPointToResolveFeatureErrorByMultipler(oCavityFeature, LengthUnit, 100)
@@ -272,7 +273,7 @@ Partial Public Class CavityByRevolution
             End If
 
             ' This last step reads the feature from the previous lookup without fetching it again.
-            If oCavityFeature.GetErrorCode2(bErrorStatus) <> 0 Then
+            If oCavityFeature IsNot Nothing AndAlso oCavityFeature.GetErrorCode2(bErrorStatus) <> 0 Then
                 If (Not bErrorStatus) Then
                     Dim oLayoutVars As New LayoutVariables(swApp, partDoc)
                     oLayoutVars.ShiftCavityCenterPointToResolveFeatureErrorToOriginalPosition(oCavityFeature, LengthUnit, 111)
@@ -314,6 +315,7 @@ Partial Public Class CavityByRevolution
             Else
                 UpgradePrvCavityForConvert = True
                 SkipColoringOnInsert = False
+                IsCallFromConvert = False
                 Exit Function
             End If
             ' oCavityStruct.ComponentID was set to the plug's own ID earlier, so the constraint
