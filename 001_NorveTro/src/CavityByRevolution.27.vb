@@ -399,8 +399,8 @@ Partial Public Class CavityByRevolution
             Else
                 FeatureExcisting = CType(partDoc, Object).FeatureByName(oCavityStruct.ComponentID & "-" & oCavityStruct.PortApplicationName)
             End If
-            oModelView.EnableGraphicsUpdate = False
             If Not FeatureExcisting Is Nothing Then
+                oModelView.EnableGraphicsUpdate = False
 
                 Dim oStapTextCreate As New Stamping(swApp, partDoc, partDoc, LengthUnit)
 
