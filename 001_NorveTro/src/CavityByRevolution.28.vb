@@ -27,8 +27,8 @@ Partial Public Class CavityByRevolution
                               partDoc.FeatureByName(oCavityStruct.ComponentID), partDoc.FeatureByName(oCavityStruct.ComponentID & "-" & _
                              oCavityStruct.PortApplicationName))
 
-            oModelView.EnableGraphicsUpdate = False
             If oFeature IsNot Nothing Then
+                oModelView.EnableGraphicsUpdate = False
                 Dim oStamping As New VESTEmbossText975.Stamping(swApp, partDoc, partDoc, LengthUnit)
                 oStamping.StampingTextSize = EmbossText.TextHeight
                 ' An empty Font falls back to Arial.
