@@ -297,9 +297,9 @@ Partial Public Class CavityByRevolution
         Catch ex As Exception
             MsgBox(ex.Message)
         Finally
-            oCavityLibrary.CloseConn()
+            If Not oCavityLibrary Is Nothing Then oCavityLibrary.CloseConn()
             oCavityLibrary = Nothing
-            oCavityAddons.CloseConn()
+            If Not oCavityAddons Is Nothing Then oCavityAddons.CloseConn()
             oCavityAddons = Nothing
         End Try
     End Sub
@@ -485,10 +485,11 @@ Partial Public Class CavityByRevolution
                 End If
             End If
         Catch ex As Exception
+            MsgBox(resManager.GetString("TheFollowingErrorOccuredWhileInsertingTheCavityOringGroove") & vbCrLf & ex.Message, MsgBoxStyle.OkOnly, "MDTools")
         Finally
-            oCavityLibrary.CloseConn()
+            If Not oCavityLibrary Is Nothing Then oCavityLibrary.CloseConn()
             oCavityLibrary = Nothing
-            oCavityAddons.CloseConn()
+            If Not oCavityAddons Is Nothing Then oCavityAddons.CloseConn()
             oCavityAddons = Nothing
         End Try
     End Sub
