@@ -160,6 +160,8 @@ Partial Public Class CavityByRevolution
                                                 ' spaces in the stored ID.
                                                 If CavityData.CavityID.ToUpperInvariant = TextInfo.Trim.ToUpperInvariant Then
                                                     swEntity = swSketch.GetReferenceEntity(2)
+                                                    EmbossInfo.DiffInXCor = 0
+                                                    EmbossInfo.DiffInYcor = 0
                                                     If swEntity.GetType = 2 Or swEntity.GetType = 4 Then '(swReferencePointEntity=2 or swReferencePlaneEntity = 4)
 
                                                         Dim TextCord As Object
@@ -253,7 +255,7 @@ Partial Public Class CavityByRevolution
                                                     Parameter = Attrib.GetParameter("VESTPARAM_3")
                                                     ' Val turns a missing number or text that is not
                                                     ' numeric into 0, so rotation then reads as 0.
-                                                    EmbossInfo.TextRotation = Val(Parameter.GetStringValue())
+                                                    EmbossInfo.TextRotation = If(Parameter Is Nothing, 0.0, Val(Parameter.GetStringValue()))
                                                     EmbossTextColl.Add(EmbossInfo)
 
                                                     ' At most one record per emboss sketch. The first
