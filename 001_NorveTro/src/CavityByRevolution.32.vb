@@ -22,9 +22,10 @@ Partial Public Class CavityByRevolution
         Try
             IsVirtual = VESTReadCavityData975.Extensions.classes.LayoutVariables.IsVirtualMode(swApp, oPartdoc, True)
 
-            ' Keys are emboss text sketch names and values are cavity GUIDs. Any exception below
-            ' is swallowed by the outer Try and ends the remaining entries.
+            ' Keys are emboss text sketch names and values are cavity GUIDs. An exception in one
+            ' entry skips only that entry.
             For index = 0 To AttachedStampings.Count - 1
+                Try
                 oModelView.EnableGraphicsUpdate = False
 
                 oCavityFeature = LayoutVariables.GetCavityWithGUID(swApp, AttachedStampings.Values(index))
@@ -95,6 +96,9 @@ Partial Public Class CavityByRevolution
 
                     End If
                 End If
+                Catch exEntry As Exception
+
+                End Try
             Next
         Catch ex As Exception
 
@@ -226,7 +230,7 @@ Partial Public Class CavityByRevolution
         vSkPts = oSketch.GetSketchPoints2
         If vSkPts IsNot Nothing Then
             oSketchPt = vSkPts(0)
-            If oSketchPt.GetSketch().Name = oSketchPt.GetSketch().Name Then
+            If oSketchPt.GetRelationsCount = 0 Then
                 AttchdPt = oSketchPt
             Else
                 If oSketchPt.GetRelationsCount > 0 Then
