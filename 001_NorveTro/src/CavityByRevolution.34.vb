@@ -102,7 +102,7 @@ Partial Public Class CavityByRevolution
         BHs(IndexofBH).MSDepth1 = BHCavityStructure.MachineDepth2
         BHs(IndexofBH).MSRemarks1 = BHCavityStructure.MachineTool2
 
-        BHs(IndexofBH).Comments = BHCavityStructure.Free8
+        BHs(IndexofBH).Comments = BHCavityStructure.Free7
 
         BHs(IndexofBH).MaxPilotDia = BHCavityStructure.MaxCircle12Dia
         BHs(IndexofBH).CavityID = BHCavityStructure.CavityID
@@ -282,13 +282,14 @@ Partial Public Class CavityByRevolution
             If Not Left(otempFace2.GetFeature().Name, Len(otempFace2.GetFeature().Name) - (Len("BHGroup") + 2)).Trim().ToUpper = Left(otempFeat.Name, Len(otempFeat.Name) - (Len("BHGroup") + 2)).Trim().ToUpper Then
                 Continue For
             End If
-            ' Any failure on this face, such as a non-circular edge, a bad persistent reference or
-            ' a short key, abandons the face and moves on to the next one.
+            ' Any failure on this face, such as a bad persistent reference or a short key,
+            ' abandons the face and moves on to the next one.
             Try
                 MyEdges = otempFace2.GetEdges
                 FoundObject = False
                 For Each MyEdge In MyEdges
                     myCurv = MyEdge.GetCurve()
+                    If Not myCurv.IsCircle Then Continue For
                     CirDetails = myCurv.CircleParams
                     ' The first three CircleParams values are the circle centre.
                     ArrCirDetails(0) = CirDetails(0)
@@ -368,9 +369,11 @@ Partial Public Class CavityByRevolution
                                         End If
                                     End If
                                 End If
-                                ' The instance is created again here, after registration, and this
-                                ' is the one that receives the values below.
-                                oSkAtt = oSkAttSets.CreateInstance5(partDoc, skentity, eStr, 1, 1)
+                                ' The instance is created again here after registration, unless the
+                                ' first one is usable; that instance receives the values below.
+                                If oSkAtt Is Nothing OrElse oSkParam Is Nothing Then
+                                    oSkAtt = oSkAttSets.CreateInstance5(partDoc, skentity, eStr, 1, 1)
+                                End If
                                 oSkParam = oSkAtt.GetParameter("HoleCavityID")
                                 bRet = oSkParam.SetStringValue2(arStr(0), 2, "")
 

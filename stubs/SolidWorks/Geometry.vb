@@ -304,6 +304,10 @@ Namespace SolidWorks.Interop.sldworks
             Return Not e.IsCircle
         End Function
 
+        Public Function IsCircle() As Boolean Implements Curve.IsCircle
+            Return e.IsCircle
+        End Function
+
         ' Centre (0-2), axis (3-5), radius (6).
         Public ReadOnly Property CircleParams As Object Implements Curve.CircleParams
             Get

@@ -233,6 +233,7 @@ Namespace SolidWorks.Interop.sldworks
 
     Public Interface Curve
         ReadOnly Property CircleParams As Object
+        Function IsCircle() As Boolean
         Function IsLine() As Boolean
     End Interface
 
