@@ -326,13 +326,13 @@ Partial Public Class CavityByRevolution
       watchOpn = watchOpn.Normalise
       ' The direction from the construction line's end to the footprint line's end is matched
       ' against bAngle. Example: bAngle 30° with direction (-0.86603, 0.5) fails the cosine test,
-      ' becomes 150°, and sin(150°) = 0.5 then keeps it. Cosine is rounded to 5 places and the
-      ' component to 7, so the test is exact after rounding.
-      If CType(Math.Round(utility.CosAngle(bAngle), 5), Double) = CType(Math.Round(watchOpn.ArrayData(0), 7), Double) Then
+      ' becomes 150°, and sin(150°) = 0.5 then keeps it. Both sides are rounded to 5 places
+      ' before they are compared.
+      If CType(Math.Round(utility.CosAngle(bAngle), 5), Double) = CType(Math.Round(watchOpn.ArrayData(0), 5), Double) Then
       Else
         bAngle = Math.PI - bAngle
       End If
-      If CType(Math.Round(utility.SinAngle(bAngle), 5), Double) = CType(Math.Round(watchOpn.ArrayData(1), 7), Double) Then
+      If CType(Math.Round(utility.SinAngle(bAngle), 5), Double) = CType(Math.Round(watchOpn.ArrayData(1), 5), Double) Then
       Else
         bAngle = Math.PI * 2 - bAngle
       End If
@@ -380,7 +380,7 @@ Partial Public Class CavityByRevolution
     If swSketch.CheckFeatureUse(13, ah, i) = 0 Then
       swfeatmngr = partDoc.FeatureManager
       partDoc.ClearSelection2(True)
-      ' Failed-feature creation is allowed only for the revolve and reset after it succeeds.
+      ' Failed-feature creation is allowed only for the revolve and reset after it.
       swApp.AllowFailedFeatureCreation(True)
       swSelMgr.EnableContourSelection = True
       pAttyState = partDoc.Extension.SelectByID2(sName, "SKETCH", 0, 0, 0, False, 0, Nothing, 0)
@@ -391,6 +391,7 @@ Partial Public Class CavityByRevolution
       ' This value is 2π, a full 360° revolve cut.
       oRevfeature = swfeatmngr.FeatureRevolveCut(6.28318530717958, False, 0, 0, 0, True, True)
       If oRevfeature Is Nothing Then
+        swApp.AllowFailedFeatureCreation(False)
         If Not SuppressCavityFailureMsg Then
           MsgBox(resManager.GetString("UnableToCreateCavity") & vbCrLf & resManager.GetString("CavityMayBeLyingOutsideManifoldBlock"), MsgBoxStyle.Critical, "MDTools")
         End If
