@@ -27,13 +27,13 @@ Partial Public Class CavityByRevolution
                             ' IDs are looked up by the key "k-" plus the port application name. A
                             ' missing key raises an error that stops all cavities still left in
                             ' the footprint.
-                            If tmpCavdata.PrepareCavityForRead Then CopyUCOringIfExistsForCavity(CStr(CavIDColl("k-" & tmpCavdata.PortApplicationName)), tmpCavdata, UCcoll, OringColl, False, CutAndPaste)
+                            If tmpCavdata.PrepareCavityForRead Then CopyUCOringIfExistsForCavity(CStr(CavIDColl("k-" & tmpCavdata.PortApplicationName)), tmpCavdata, UCcoll, OringColl, copyAllUC, CutAndPaste)
                         Next
                     End If
                 Else
                     ' A single cavity uses the first ID. VB collections start at 1, and an empty
                     ' one raises an error.
-                    CopyUCOringIfExistsForCavity(CStr(CavIDColl.Item(1)), cavData, UCcoll, OringColl, False, CutAndPaste)
+                    CopyUCOringIfExistsForCavity(CStr(CavIDColl.Item(1)), cavData, UCcoll, OringColl, copyAllUC, CutAndPaste)
                 End If
             End If
         Catch ex As Exception
