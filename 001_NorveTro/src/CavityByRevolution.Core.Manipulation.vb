@@ -26,7 +26,7 @@ Partial Public Class CavityByRevolution
 #Region "Public Functions"
     'Orifice Plug
     Friend Function InsertOrificePlugOnCavity(ByRef oOrificePlugFormObj As FInsertOrificePlugOnCavity, ByRef orificePlugCavity As VESTManifold975.Cavity, Optional ByRef dAngleBeta As Double = 0, Optional ByRef dAngleAlpha As Double = 0) As Boolean
-        If Not CBool(partDoc.GetType = swDocumentTypes_e.swDocPART) Then
+        If partDoc Is Nothing OrElse Not CBool(partDoc.GetType = swDocumentTypes_e.swDocPART) Then
             ' Clearing partDoc makes InsertOffsetHole stop at its Nothing check until partDoc is
             ' set again.
             partDoc = Nothing
