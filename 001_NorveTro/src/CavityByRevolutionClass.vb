@@ -123,7 +123,7 @@ Partial Public Class CavityByRevolution
 
 
                 'Arc
-                ArcSkt = partDoc.CreateArc2(endpt(0), endpt(1), endpt(2), strtpt(0), strtpt(1), strtpt(2), cntr(0), cntr(1), cntr(2), -1)
+                ArcSkt = partDoc.CreateArc2(cntr(0), cntr(1), cntr(2), endpt(0), endpt(1), endpt(2), strtpt(0), strtpt(1), strtpt(2), -1)
                 ' The arc above runs from endpt to strtpt with direction -1, which is clockwise.
                 ' That traces the same arc as counterclockwise from the stored start to the stored
                 ' end. Mirroring both axes preserves orientation, so the cover arc needs no change
@@ -306,7 +306,7 @@ Partial Public Class CavityByRevolution
 
 
                 'Arc
-                ArcSkt = partDoc.CreateArc2(endpt(0), endpt(1), endpt(2), strtpt(0), strtpt(1), strtpt(2), cntr(0), cntr(1), cntr(2), -1)
+                ArcSkt = partDoc.CreateArc2(cntr(0), cntr(1), cntr(2), endpt(0), endpt(1), endpt(2), strtpt(0), strtpt(1), strtpt(2), -1)
                 ' The arc above runs clockwise from endpt to strtpt, which is the same arc as
                 ' counterclockwise from the stored start to the stored end.
                 skpt = ArcSkt.GetCenterPoint2()
