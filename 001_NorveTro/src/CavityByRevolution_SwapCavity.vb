@@ -148,6 +148,9 @@ Partial Public Class CavityByRevolution
                     libFPFeatureData = l1
                 ElseIf l1.GetFootPrintParentCavity(FootPrintCavityID1) Then
                     libFPFeatureData = New CavityData(swApp, FootPrintCavityID1, partDoc, LengthUnit)
+                Else
+                    MsgBox(resManager.GetString("TheSelectedCavityIsNotAValidCavity"), MsgBoxStyle.Critical, "MDTools")
+                    Exit Function
                 End If
 
                 Call CopyDataInStructureFromCavity(libFPFeatureData, sourceCavityStructure, True, False)
@@ -197,6 +200,9 @@ Partial Public Class CavityByRevolution
                 Else
                     If l2.GetFootPrintParentCavity(FootPrintCavityID1) Then
                         libFPFeatureData = New CavityData(swApp, FootPrintCavityID1, partDoc, LengthUnit)
+                    Else
+                        MsgBox(resManager.GetString("TheSelectedCavityIsNotAValidCavity"), MsgBoxStyle.Critical, "MDTools")
+                        Exit Function
                     End If
                 End If
 
@@ -612,7 +618,7 @@ Partial Public Class CavityByRevolution
         End If
 
         ' libFeatureData1 is filled with cavity 2's rebuilt feature below. libFeatureData stays
-        ' Nothing until it is looked up by ComponentID and CavityType after the rebuild.
+        ' Nothing until it is looked up by ComponentID and its name suffix after the rebuild.
         libFeatureData = Nothing
         libFeatureData1 = Nothing
 
@@ -695,7 +701,7 @@ Partial Public Class CavityByRevolution
             Next
         End If
 
-        If libFeatureData Is Nothing Then libFeatureData = partDoc.FeatureByName(sourceCavityStructure.ComponentID & "-" & sourceCavityStructure.CavityType)
+        If libFeatureData Is Nothing Then libFeatureData = partDoc.FeatureByName(sourceCavityStructure.ComponentID & "-" & If(sourceCavityStructure.IsFootPrint, sourceCavityStructure.PortApplicationName, sourceCavityStructure.CavityType))
         If libFeatureData1 Is Nothing Then libFeatureData1 = partDoc.FeatureByName(sourceCavityStructure1.ComponentID & "-" & sourceCavityStructure1.CavityType)
 
         If Not libFeatureData Is Nothing Then
@@ -731,9 +737,9 @@ Partial Public Class CavityByRevolution
         End If
 
 
-        ' This is a reference comparison of the two face objects. The same face records a cavity
+        ' This compares the two faces through the application. The same face records a cavity
         ' swap, and different faces record a face-and-cavity swap.
-        If FaceObj1 Is FaceObj2 Then
+        If swApp.IsSame(FaceObj1, FaceObj2) = swObjectEquality.swObjectSame Then
             Call DrawingAnnotations.StoreChangeIdentifier(swApp, partDoc, DrawingAnnotations.eChangeInPart.eSwapCavity, bIsFootprint, bFLiped, ChangeInAnglBetaExists, False, ChnageInEmbossTxtExists, UnderCutIDExists, changeInStampExists, False)
         Else
             Call DrawingAnnotations.StoreChangeIdentifier(swApp, partDoc, DrawingAnnotations.eChangeInPart.eSwapFaceAndCavity, bIsFootprint, bFLiped, ChangeInAnglBetaExists, False, ChnageInEmbossTxtExists, UnderCutIDExists, changeInStampExists, False)

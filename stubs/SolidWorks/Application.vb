@@ -158,6 +158,11 @@ Namespace SolidWorks.Interop.sldworks
             Return o
         End Function
 
+        ' Faces and other entities of the stand-in are kept objects, so the same entity is the same object.
+        Public Function IsSame(Object1 As Object, Object2 As Object) As Integer Implements SldWorks.IsSame
+            Return If(Object1 Is Object2, swconst.swObjectEquality.swObjectSame, swconst.swObjectEquality.swObjectNotSame)
+        End Function
+
         Public Function GetApplySelectionFilter() As Boolean Implements SldWorks.GetApplySelectionFilter
             Return ApplySelectionFilter
         End Function

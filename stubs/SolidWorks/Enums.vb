@@ -93,6 +93,11 @@ Namespace SolidWorks.Interop.swconst
         swFeatureName = 1
     End Enum
 
+    Public Enum swObjectEquality
+        swObjectNotSame = 0
+        swObjectSame = 1
+    End Enum
+
     Public Enum swParamType_e
         swParamTypeDouble = 0
         swParamTypeString = 1

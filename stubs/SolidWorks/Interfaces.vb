@@ -22,6 +22,7 @@ Namespace SolidWorks.Interop.sldworks
         Function GetUserPreferenceIntegerValue(UserPreferenceValue As Integer) As Integer
         Function GetUserPreferenceToggle(UserPreferenceToggle As Integer) As Boolean
         Function IFrameObject() As Object
+        Function IsSame(Object1 As Object, Object2 As Object) As Integer
         Function RevisionNumber() As String
         Function RunCommand(CommandID As Integer, NewTitle As String) As Boolean
         Sub SetApplySelectionFilter(State As Boolean)
