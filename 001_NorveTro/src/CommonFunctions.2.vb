@@ -111,9 +111,9 @@ Partial Public Module CommonFunctions
             Else
                 ' The key is tested as if appended to the end of the text, whatever the caret
                 ' position. A trailing "1" is added so a partial entry such as "." or "2." still
-                ' counts as numeric. Lowercase "e" and a minus are refused separately because "1e"
+                ' counts as numeric. An "e" of either case and a minus are refused separately because "1e"
                 ' plus "1" reads as a number.
-                If Not IsNumeric(oTxtBox.Text + Chr(keyAsciiVal) + "1") Or keyAsciiVal = 101 Or keyAsciiVal = 45 Then
+                If Not IsNumeric(oTxtBox.Text + Chr(keyAsciiVal) + "1") Or keyAsciiVal = 101 Or keyAsciiVal = 69 Or keyAsciiVal = 45 Then
                     keyAsciiVal = 0
                 End If
             End If
@@ -136,7 +136,7 @@ Partial Public Module CommonFunctions
             Else
                 ' The rules are the same as ProcessTextBoxForNumericValue, except a period skips
                 ' the numeric test and is always accepted.
-                If (Not IsNumeric(oTxtBox.Text + Chr(keyAsciiVal) + "1") Or keyAsciiVal = 101 Or keyAsciiVal = 45) And keyAsciiVal <> 46 Then
+                If (Not IsNumeric(oTxtBox.Text + Chr(keyAsciiVal) + "1") Or keyAsciiVal = 101 Or keyAsciiVal = 69 Or keyAsciiVal = 45) And keyAsciiVal <> 46 Then
                     keyAsciiVal = 0
                 Else
 
@@ -157,7 +157,7 @@ Partial Public Module CommonFunctions
                     keyAsciiVal = 0
                 End If
             Else
-                If Not IsNumeric(ComboBox.Text + Chr(keyAsciiVal) + "1") Or keyAsciiVal = 101 Or keyAsciiVal = 45 Then
+                If Not IsNumeric(ComboBox.Text + Chr(keyAsciiVal) + "1") Or keyAsciiVal = 101 Or keyAsciiVal = 69 Or keyAsciiVal = 45 Then
                     keyAsciiVal = 0
                 End If
             End If
