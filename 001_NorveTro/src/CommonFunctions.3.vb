@@ -543,8 +543,8 @@ Partial Public Module CommonFunctions
         If ParentCavityData.CavityType.ToUpperInvariant = "CV".ToUpperInvariant Then
             For i = 1 To ParentCavityData.NumberOfPorts
                 If Not EvaluateToDoubleT(ParentCavityData.GetPortDiameter(i)) = 0 Then
-                    LowerHeight = CDbl(ParentCavityData.GetPortDepth(i)) - EvaluateToDoubleT(CStr(CDbl(ParentCavityData.GetPortDiameter(i)) / 2))
-                    UpperHeight = CDbl(ParentCavityData.GetPortDepth(i)) + EvaluateToDoubleT(CStr(CDbl(ParentCavityData.GetPortDiameter(i)) / 2))
+                    LowerHeight = CDbl(ParentCavityData.GetPortDepth(i)) - EvaluateToDoubleT(CStr(CDouble(ParentCavityData.GetPortDiameter(i)) / 2))
+                    UpperHeight = CDbl(ParentCavityData.GetPortDepth(i)) + EvaluateToDoubleT(CStr(CDouble(ParentCavityData.GetPortDiameter(i)) / 2))
                     ' A port with a diameter spans its depth ± half the diameter. The undercut,
                     ' from UCDepth to UCDepth + UCHeight, matches if either end lies in that band
                     ' or it covers the whole band. For example, depth 1.0 and diameter 0.5 give
