@@ -295,7 +295,7 @@ Partial Public Module CommonFunctions
                         End If
 
                     Else
-                        myReturn = strParameter
+                        myReturn = myReturn & strParameter
 
                     End If
                 Next
