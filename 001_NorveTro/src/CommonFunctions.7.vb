@@ -134,7 +134,7 @@ Partial Public Module CommonFunctions
                     End If
 
                 Else
-                    sStr = ArrStr(iLoop)
+                    sStr = sStr & ArrStr(iLoop)
                 End If
             Next
 
@@ -200,6 +200,7 @@ Partial Public Module CommonFunctions
             UnderOffset = UCData.Free5
             Return UnderOffset
         End If
+        If swAtt Is Nothing Then Exit Function
         cParam = swAtt.GetParameter("Centeroffset") : sStr = Trim(cParam.GetStringValue)
 
 
