@@ -57,7 +57,7 @@ Partial Public Module CommonFunctions
                 While (Not oFeature Is Nothing)
                     If (LCase(oFeature.GetTypeName) = LCase("Attribute")) Then
                         oAttr = oFeature.GetSpecificFeature2
-                        If (Not oFeature Is Nothing) Then
+                        If (Not oFeature Is Nothing) AndAlso (Not oAttr.GetParameter(ATTBName) Is Nothing) Then
                             oParam = oAttr.GetParameter(ATTBName)
                         End If
                     End If
@@ -90,7 +90,7 @@ Partial Public Module CommonFunctions
                 While (Not oFeature Is Nothing)
                     If (LCase(oFeature.GetTypeName) = LCase("Attribute")) Then
                         oAttr = oFeature.GetSpecificFeature2
-                        If (Not oFeature Is Nothing) Then
+                        If (Not oFeature Is Nothing) AndAlso (Not oAttr.GetParameter(ATTBName) Is Nothing) Then
                             oParam = oAttr.GetParameter(ATTBName)
                         End If
                     End If
@@ -216,9 +216,10 @@ Partial Public Module CommonFunctions
                 oAttribute = bfaceEntity.FindAttribute(oAttrDef, 0)
 
                 ' Faces not found under the ATTSET_GROUPBH definition are looked up again under
-                ' ATTSET_GROUPBHNew, which has two more parameters. oAttrDef is not set back, so
-                ' the faces after this one are looked up under the newer set only.
+                ' ATTSET_GROUPBHNew, which has two more parameters. oAttrDef is set back afterwards,
+                ' so the faces after this one are looked up under the older set first.
                 If oAttribute Is Nothing Then
+                    Dim oAttrDefOld As SolidWorks.Interop.sldworks.AttributeDef = oAttrDef
                     oAttrDef = oApplication.DefineAttribute(ATTSET_GROUPBHNew)
                     bAns = oAttrDef.AddParameter("HoleCavityID", swParamType_e.swParamTypeDouble, 0, 0)
                     bAns = oAttrDef.AddParameter("PortApplicationName", swParamType_e.swParamTypeDouble, 0, 0)
@@ -231,6 +232,7 @@ Partial Public Module CommonFunctions
                     bAns = oAttrDef.AddParameter("IsDimensionFromThisCavity", swParamType_e.swParamTypeDouble, 0, 0)
                     bAns = oAttrDef.AddParameter("Free", swParamType_e.swParamTypeDouble, 0, 0)
                     oAttribute = bfaceEntity.FindAttribute(oAttrDef, 0)
+                    oAttrDef = oAttrDefOld
                 End If
                 If Not oAttribute Is Nothing Then
                     oParameter = oAttribute.GetParameter("HoleFootprintID")
@@ -294,9 +296,10 @@ Partial Public Module CommonFunctions
                 oAttribute = bfaceEntity.FindAttribute(oAttrDef, 0)
 
                 ' Same fallback to ATTSET_GROUPBHNew as in
-                ' GetUniqueCavitiesFaceFromGroupBHFeature. oAttrDef keeps the newer set for later
-                ' faces.
+                ' GetUniqueCavitiesFaceFromGroupBHFeature. oAttrDef goes back to the older set for
+                ' later faces.
                 If oAttribute Is Nothing Then
+                    Dim oAttrDefOld As SolidWorks.Interop.sldworks.AttributeDef = oAttrDef
                     oAttrDef = oApplication.DefineAttribute(ATTSET_GROUPBHNew)
                     bAns = oAttrDef.AddParameter("HoleCavityID", swParamType_e.swParamTypeDouble, 0, 0)
                     bAns = oAttrDef.AddParameter("PortApplicationName", swParamType_e.swParamTypeDouble, 0, 0)
@@ -309,6 +312,7 @@ Partial Public Module CommonFunctions
                     bAns = oAttrDef.AddParameter("IsDimensionFromThisCavity", swParamType_e.swParamTypeDouble, 0, 0)
                     bAns = oAttrDef.AddParameter("Free", swParamType_e.swParamTypeDouble, 0, 0)
                     oAttribute = bfaceEntity.FindAttribute(oAttrDef, 0)
+                    oAttrDef = oAttrDefOld
                 End If
                 If Not oAttribute Is Nothing Then
                     oParameter = oAttribute.GetParameter("HoleCavityID")
@@ -371,9 +375,10 @@ Partial Public Module CommonFunctions
                 Dim bfaceEntity As SolidWorks.Interop.sldworks.Entity = CType(iCavityFace, SolidWorks.Interop.sldworks.Entity)
                 oAttribute = bfaceEntity.FindAttribute(oAttrDef, 0)
 
-                ' Same fallback to ATTSET_GROUPBHNew. oAttrDef stays on the newer set for the
+                ' Same fallback to ATTSET_GROUPBHNew. oAttrDef goes back to the older set for the
                 ' remaining faces.
                 If oAttribute Is Nothing Then
+                    Dim oAttrDefOld As SolidWorks.Interop.sldworks.AttributeDef = oAttrDef
                     oAttrDef = oApplication.DefineAttribute(ATTSET_GROUPBHNew)
                     bAns = oAttrDef.AddParameter("HoleCavityID", swParamType_e.swParamTypeDouble, 0, 0)
                     bAns = oAttrDef.AddParameter("PortApplicationName", swParamType_e.swParamTypeDouble, 0, 0)
@@ -386,6 +391,7 @@ Partial Public Module CommonFunctions
                     bAns = oAttrDef.AddParameter("IsDimensionFromThisCavity", swParamType_e.swParamTypeDouble, 0, 0)
                     bAns = oAttrDef.AddParameter("Free", swParamType_e.swParamTypeDouble, 0, 0)
                     oAttribute = bfaceEntity.FindAttribute(oAttrDef, 0)
+                    oAttrDef = oAttrDefOld
                 End If
                 If Not oAttribute Is Nothing Then
                     oParameter = oAttribute.GetParameter("HoleFootprintID")
