@@ -84,6 +84,7 @@ Partial Public Module CommonFunctions
             RetBoolean = oAttDef.AddParameter("HoleMachiningID", 1, 0, 0)
             RetBoolean = oAttDef.AddParameter("CavityXDim", 1, 0, 0) ' These two need to be stored so as to colour the faces
             RetBoolean = oAttDef.AddParameter("CavityYDim", 1, 0, 0)
+            Dim oAttDefOld As SolidWorks.Interop.sldworks.AttributeDef = oAttDef
             For Each vface In vfaceprop
 
                 oFace = vface
@@ -93,7 +94,7 @@ Partial Public Module CommonFunctions
                 ' Strings.Left throws.
                 If (Strings.Left(oFace.GetFeature.Name, Len(oFace.GetFeature.Name) - (Len(GROUPBHNAME) + 2)).Trim.ToUpper = Strings.Left(oCavityFeature.Name, Len(oCavityFeature.Name) - (Len(GROUPBHNAME) + 2)).Trim.ToUpper) Then
                     oentity = oFace
-                    Obhat = oentity.FindAttribute(oAttDef, 0)
+                    Obhat = oentity.FindAttribute(oAttDefOld, 0)
                     ' Faces tagged with the newer set carry two extra parameters, so they are
                     ' looked up again with the extended definition.
                     If Obhat Is Nothing Then
