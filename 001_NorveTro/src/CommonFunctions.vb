@@ -261,7 +261,7 @@ Partial Public Module CommonFunctions
         swAppObj.SetSelectionFilters(vCurrentSelectionFilter, False)
 
         Dim aSelectFilter(0) As Integer
-        aSelectFilter(0) = 49
+        aSelectFilter(0) = CInt(swSelectType_e.swSelVERTICES)
         swAppObj.SetUserPreferenceToggle(204, True)
         swAppObj.SetSelectionFilters(aSelectFilter, True)
         swAppObj.SetApplySelectionFilter(True)

@@ -111,6 +111,7 @@ Namespace SolidWorks.Interop.swconst
         swSelNOTHING = 0
         swSelEDGES = 1
         swSelFACES = 2
+        swSelVERTICES = 3
         swSelDATUMPLANES = 4
         swSelDATUMAXIS = 5
         swSelSKETCHES = 9
