@@ -161,10 +161,10 @@ Partial Public Module CommonFunctions
                 SelectAttribute = SelectFeature.GetSpecificFeature2
                 ATTBParamter = SelectAttribute.GetParameter(ATTBName)
                 ATTBParamterstring = ATTBParamter.GetStringValue
-                ' Contains is a case-sensitive substring test, while the loop compares whole
+                ' Contains is a substring test on upper-cased copies, while the loop compares whole
                 ' entries ignoring case. Removing "C1" from "C1;C12;c1" gives "C12". Removing "C1"
-                ' from "c1;C2" fails this pre-check and leaves the list as it was.
-                If ATTBParamterstring.Contains(IDtoRemove) Then
+                ' from "c1;C2" gives "C2".
+                If ATTBParamterstring.ToUpperInvariant.Contains(IDtoRemove.ToUpperInvariant) Then
                     ATTBParamterAry = ATTBParamterstring.Split(";"c)
                     ATTBParamterstring = ""
                     For ATTBParamterIndex = LBound(ATTBParamterAry) To UBound(ATTBParamterAry)
@@ -281,6 +281,7 @@ Partial Public Module CommonFunctions
             ' An attribute that already exists keeps its stored lists; no value is reset on this
             ' path.
             SelectAttribute = SelectFeature.GetSpecificFeature2
+            AttribiuteDefinition = SwApp.DefineAttribute(ATTB_SET_VESTMDTOOLSVIRTUALPART)
             ATTBParamter = SelectAttribute.GetParameter(ATTB_VESTVIRTUALCAVITIES)
             If ATTBParamter Is Nothing Then oYNAttribute = AttribiuteDefinition.AddParameter(ATTB_VESTVIRTUALCAVITIES, swParamType_e.swParamTypeString, 0.0#, swAttributeBarType_e.swAttributeBarNone)
 
@@ -459,7 +460,7 @@ Partial Public Module CommonFunctions
                 ATTBParamter = SelectAttribute.GetParameter(ATTBName)
                 If ATTBParamter Is Nothing Then
                     oYNAttribute = SelectAttribute.Delete(True)
-                    oYNAttribute = AttribiuteDefinition.AddParameter(ATTB_VESTVIRTUALCAVITIES, swParamType_e.swParamTypeString, 0.0#, swAttributeBarType_e.swAttributeBarNone)
+                    oYNAttribute = AttribiuteDefinition.AddParameter(ATTBName, swParamType_e.swParamTypeString, 0.0#, swAttributeBarType_e.swAttributeBarNone)
                     oYNAttribute = AttribiuteDefinition.Register
                     SelectAttribute = AttribiuteDefinition.CreateInstance5(oModel, oModel, ATTB_SET_VESTMDTOOLSVIRTUALPART, 1, swAttributeCreateOption_e.swAttributeCreate_AllowUndo + swAttributeCreateOption_e.swAttributeCreate_SkipInstanceValidation)
 
