@@ -380,6 +380,7 @@ Module DisplayCircleForSuppressedFPCavities
             swUnitVar = SolidWorks.Interop.swconst.swLengthUnit_e.swINCHES
         End If
 
+        If Not CavityFaceAndCenterExist(CavityData) Then Exit Function
         CreateSuppressCavityCircle(oSwApp, CavityData, swUnitVar)
 
         'Set attribute info
@@ -456,7 +457,8 @@ Module DisplayCircleForSuppressedFPCavities
                                             ByVal ParentCavity As VESTReadCavityData975.Extensions.classes.CavityData, _
                         ByVal LengthUnit As SolidWorks.Interop.swconst.swLengthUnit_e)
 
-        ' Any failing step is skipped and the next one still runs. This means the
+        ' Apart from a missing cavity face or center, which ends the sub, any failing step is
+        ' skipped and the next one still runs. This means the
         ' automatic-relations toggle is still restored and the undo record still closed after a
         ' failure partway through.
         On Error Resume Next
@@ -496,6 +498,10 @@ Module DisplayCircleForSuppressedFPCavities
         Call ParentCavity.CavityCenterModelCord(cavityCenter)
 
         Call ParentCavity.GetCavityFace(swCavFace)
+        If cavityCenter Is Nothing Or swCavFace Is Nothing Then
+            swPart.Extension.FinishRecordingUndoObject2("ShowSuppressedCircle", True)
+            Exit Sub
+        End If
         Circle0Dia = CommonFunctions.EvaluateToDoubleT(ParentCavity.Circle0Dia)
 
         findest = New VESTReadCavityData975.Extensions.classes.Utility()
@@ -611,6 +617,16 @@ Module DisplayCircleForSuppressedFPCavities
     End Sub
 
 
+    Private Function CavityFaceAndCenterExist(ByVal Cavity As VESTReadCavityData975.Extensions.classes.CavityData) As Boolean
+        On Error Resume Next
+        Dim cavityCenter As SolidWorks.Interop.sldworks.MathPoint
+        Dim swCavFace As SolidWorks.Interop.sldworks.Face2
+        Call Cavity.CavityCenterModelCord(cavityCenter)
+        Call Cavity.GetCavityFace(swCavFace)
+        CavityFaceAndCenterExist = Not (cavityCenter Is Nothing Or swCavFace Is Nothing)
+        Err.Clear()
+    End Function
+
     Private Function AddRelationByType(ByRef swrelationtype As SolidWorks.Interop.swconst.swConstraintType_e, _
                             ByRef oObject1 As SolidWorks.Interop.sldworks.SketchPoint, _
                             ByRef oObject2 As SolidWorks.Interop.sldworks.SketchPoint) As SolidWorks.Interop.sldworks.SketchRelation
@@ -658,9 +674,9 @@ Module DisplayCircleForSuppressedFPCavities
         ' Returns Nothing when no dimension was created.
         If Not swDispDim Is Nothing Then
             swAnn = swDispDim.GetAnnotation()
-            swTextFormat = swAnn.GetTextFormat(swAnn.GetTextFormatCount)
+            swTextFormat = swAnn.GetTextFormat(swAnn.GetTextFormatCount - 1)
             swTextFormat.CharHeightInPts = 10
-            ret = swAnn.SetTextFormat(swAnn.GetTextFormatCount, False, swTextFormat)
+            ret = swAnn.SetTextFormat(swAnn.GetTextFormatCount - 1, False, swTextFormat)
             CreateDiameterDimension = swDispDim
         End If
         swDispDim = Nothing
@@ -703,8 +719,9 @@ Module DisplayCircleForSuppressedFPCavities
                     ' Active cavities, and every cavity when hiding, have their circle deleted and
                     ' their flag set to 0.
                     If isShowCircle And Not TempCavData.IsActiveCavity Then
-                        ' Blank nets and stored flags are not checked when showing all.
-                        DrawCircleOnCavity(TempCavData, oSwApp, oPartDoc, False, False)
+                        ' Blank nets are not checked when showing all, and cavities whose circle is
+                        ' already shown are skipped.
+                        If CavPair.Value <> 1 Then DrawCircleOnCavity(TempCavData, oSwApp, oPartDoc, False, False)
                     Else
                         DeleteSuppressedCavityCircle(oSwApp, oPartDoc, TempCavData.swFeature, True)
                     End If
@@ -784,6 +801,7 @@ Module DisplayCircleForSuppressedFPCavities
             swUnitVar = SolidWorks.Interop.swconst.swLengthUnit_e.swINCHES
         End If
 
+        If Not CavityFaceAndCenterExist(SelectedCavityData) Then Return False
         CreateSuppressCavityCircle(oSwApp, SelectedCavityData, swUnitVar)
 
         'Set attribute info
