@@ -186,7 +186,7 @@ UseConCavRefCav:
                     ' The axial part of the centre offset becomes the depth, and the perpendicular
                     ' remainder becomes the offset.
                     GetRecommendedDepth = Abs(vtCavAxis.Dot(vCC2))
-                    CenterToCenDistance = CDbl(vCC2.Subtract(vtCavAxis.Normalise.Scale(GetRecommendedDepth)).GetLength)
+                    CenterToCenDistance = CDbl(vCC2.Subtract(vtCavAxis.Normalise.Scale(vtCavAxis.Dot(vCC2))).GetLength)
                 End If
                 Dim largeRad, smallRad, tmpLargeRad, tmpSmallRad, tmpBetaAngle, tmpNu As Double
                 tmpBetaAngle = 0
