@@ -73,13 +73,11 @@ Partial Public Class EditCavity
             oCavity = oCavityData
 
         Else
-            If oParentFeat Is Nothing Then
-                If oCavityData.GetFootPrintParentCavity(oParentFeat) Then
-                    Dim myVESTCavity As New VESTReadCavityData975.Extensions.classes.CavityData(swApp, oParentFeat, , swLengthUnit_e.swMETER)
-                    If myVESTCavity.PrepareCavityForRead Then
-                        If myVESTCavity.FootPrintID = myVESTCavity.CavityID Then
-                            oCavity = myVESTCavity
-                        End If
+            If oParentFeat IsNot Nothing OrElse oCavityData.GetFootPrintParentCavity(oParentFeat) Then
+                Dim myVESTCavity As New VESTReadCavityData975.Extensions.classes.CavityData(swApp, oParentFeat, , swLengthUnit_e.swMETER)
+                If myVESTCavity.PrepareCavityForRead Then
+                    If myVESTCavity.FootPrintID = myVESTCavity.CavityID Then
+                        oCavity = myVESTCavity
                     End If
                 End If
             End If
@@ -264,9 +262,9 @@ Partial Public Class EditCavity
 
             Finally
 
-                MyCavityLibrary.CloseConn()
+                If MyCavityLibrary IsNot Nothing Then MyCavityLibrary.CloseConn()
                 MyCavityLibrary = Nothing
-                MyAddOns.CloseConn()
+                If MyAddOns IsNot Nothing Then MyAddOns.CloseConn()
                 MyAddOns = Nothing
             End Try
 
@@ -290,7 +288,9 @@ Partial Public Class EditCavity
 
                 CavityFeature = oPartDoc.FeatureByName(ChildCavity)
 
-            Else
+            End If
+
+            If CavityFeature IsNot Nothing Then
 
                 oNewChildCavity = New VESTReadCavityData975.Extensions.classes.CavityData(swApp, CavityFeature, , swLengthUnit_e.swMETER)
 
@@ -355,12 +355,12 @@ Partial Public Class EditCavity
 
 
             Catch ex As Exception
-
+                MsgBox(ex.Message, MsgBoxStyle.Critical, "MDTools")
             Finally
 
-                MyCavityLibrary.CloseConn()
+                If MyCavityLibrary IsNot Nothing Then MyCavityLibrary.CloseConn()
                 MyCavityLibrary = Nothing
-                MyAddOns.CloseConn()
+                If MyAddOns IsNot Nothing Then MyAddOns.CloseConn()
                 MyAddOns = Nothing
             End Try
 
@@ -383,7 +383,9 @@ Partial Public Class EditCavity
 
                 CavityFeature = oPartDoc.FeatureByName(ChildCavity)
 
-            Else
+            End If
+
+            If CavityFeature IsNot Nothing Then
 
                 oNewChildCavity = New VESTReadCavityData975.Extensions.classes.CavityData(swApp, CavityFeature, , swLengthUnit_e.swMETER)
 
