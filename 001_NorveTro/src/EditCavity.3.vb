@@ -655,6 +655,7 @@ Partial Public Class EditCavity
                         If Not bMuteMsg Then
                             MsgBox(resManager.GetString("UnableToCreateCavity") & vbCrLf & resManager.GetString("CavityMayBeLyingOutsideManifoldBlock"), MsgBoxStyle.Critical, "MDTools")
                         End If
+                        swApp.AllowFailedFeatureCreation(False)
                         CreateChildInclinedCavityFromStructureDataHole = False
                         Exit Function
                     End If
@@ -764,8 +765,10 @@ Partial Public Class EditCavity
                 ' The cavity is coloured last, after its attributes exist.
                 CloringCavity = New VESTColorCavity975.Coloring(swApp, oPartDoc, LengthUnit)
                 If CloringCavity.ColorCavityWithCavityObject(feCirCut, "", Nothing, Nothing, True) Then
+                    CreateChildInclinedCavityFromStructureDataHole = True
                 End If
             Catch ex As Exception
+                swApp.AllowFailedFeatureCreation(False)
                 fePln1 = Nothing
                 skSegPerLine = Nothing
                 skSegLine = Nothing
