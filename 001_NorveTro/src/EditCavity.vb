@@ -129,9 +129,9 @@ Partial Public Class EditCavity
                         oMoveForm.ShowForm()
                         oMoveForm = Nothing
                     End If
-                Else
-                    MsgBox(resManager.GetString("PreviousCommandIsStillActivePleaseWait"), MsgBoxStyle.Information, "MDTools")
                 End If
+            Else
+                MsgBox(resManager.GetString("PreviousCommandIsStillActivePleaseWait"), MsgBoxStyle.Information, "MDTools")
             End If
         End If
     End Sub
