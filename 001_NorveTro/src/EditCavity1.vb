@@ -767,6 +767,7 @@ Partial Public Class EditCavity
                 oFeat = iFeatureMgr.FeatureRevolveCut(6.28318530717958, False, 0, 0, 0, True, True)
 
                 If (oFeat Is Nothing) Then
+                    swApp.AllowFailedFeatureCreation(False)
                     If Not bSuppressMessages Then
                         MsgBox(resManager.GetString("UnableToCreateCavity") & vbCrLf & _
                                resManager.GetString("CavityMayBeLyingOutsideManifoldBlock"), vbCritical, "MDTools")
@@ -1056,6 +1057,8 @@ Partial Public Class EditCavity
                     End If
 
                 End If
+
+                bCreateCavitySuccess = True
 
             End If
 
