@@ -273,7 +273,9 @@ Partial Public Class FInsertOffsetHole
 
                     ' A hole with a circle 12 depth uses that depth. Otherwise the circle 0 depth
                     ' is the overall depth.
-                    If offsetHoleCavity.GetCircleDepth(12).Trim() = "" Then
+                    If offsetHoleCavity Is Nothing Then
+                        cavityOverallDepth = 0.0
+                    ElseIf offsetHoleCavity.GetCircleDepth(12).Trim() = "" Then
                         cavityOverallDepth = tempUtility.ChangeValueInInternalUnit(offsetHoleCavity.Circle0Depth, LengthUnit)
                     Else
                         cavityOverallDepth = tempUtility.ChangeValueInInternalUnit(offsetHoleCavity.Circle12Depth, LengthUnit)
@@ -356,6 +358,8 @@ Partial Public Class FInsertOffsetHole
     Private Sub lstCavityName_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles lstCavityName.SelectedIndexChanged
         Dim CavityArray() As Cavity
 
+        If lstCavityName.SelectedIndex < 0 Then Exit Sub
+
         ' Footprints are rejected and the selection is cleared, so OK cannot insert one.
         offsetHoleCavity = cavityLibrary.GetSelectedCavity(lstLibraryName.SelectedItem.ToString, CStr(lstCavityName.SelectedItem), CavityArray)
 
@@ -365,6 +369,7 @@ Partial Public Class FInsertOffsetHole
             Else
                 MsgBox(resManager.GetString("CannotInsertAFootprintAsOffsetHole"), MsgBoxStyle.Information, "MDTools")
                 offsetHoleCavity = Nothing
+                lstCavityName.ClearSelected()
                 Exit Sub
             End If
         Else
