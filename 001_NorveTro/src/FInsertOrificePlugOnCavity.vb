@@ -233,8 +233,10 @@ Public Class FInsertOrificePlugOnCavity
             Exit Sub
         End If
 
+        If cavityLibrary IsNot Nothing Then cavityLibrary.CloseConn()
         cavityLibrary = New VESTDatabaseutility975.CavityLibrary(txtLibraryPath.Text, swUnits)
         cavityLibrary.PopulateLibraryName(sLibNames) 'Libraries
+        lstLibraryName.Items.Clear()
 
         If Not (sLibNames Is Nothing) Then
             For nIndex = 0 To UBound(sLibNames)
@@ -322,7 +324,7 @@ LoadError:
                     MsgBox(resManager.GetString("CannotInsertAFootprintAsOrificePlug"), MsgBoxStyle.Information, "MDTools")
                     orificePlugCavity = Nothing
                     ' Clearing the selection raises SelectedIndexChanged again with no selected
-                    ' item. That call throws on SelectedItem and the empty Catch swallows it.
+                    ' item. That call throws on SelectedItem and the Catch swallows it.
                     lstCavityName.ClearSelected()
                     Return
                 ElseIf CommonFunctions.UCaseN(orificePlugCavity.CavityType) <> CommonFunctions.UCaseN("CV") And _
@@ -367,12 +369,12 @@ LoadError:
                         Return
                     Else
                         ' Boxes are shown by port count, e.g. 3 ports shows Ports 1 to 3. Port 6
-                        ' appears only for exactly 6, so a count of 7 shows Ports 1 to 5. Port 1
+                        ' appears for 6 or more. Port 1
                         ' is always shown, even for a count of 0.
                         Dim nPorts As Integer = orificePlugCavity.NumberOfPorts
 
-                        lblNet6.Visible = IIf(nPorts = 6, True, False)
-                        txtNet6.Visible = IIf(nPorts = 6, True, False)
+                        lblNet6.Visible = IIf(nPorts >= 6, True, False)
+                        txtNet6.Visible = IIf(nPorts >= 6, True, False)
                         lblNet5.Visible = IIf(nPorts >= 5, True, False)
                         txtNet5.Visible = IIf(nPorts >= 5, True, False)
                         lblNet4.Visible = IIf(nPorts >= 4, True, False)
@@ -394,6 +396,7 @@ LoadError:
             End If
 
         Catch Excep As Exception
+            orificePlugCavity = Nothing
         End Try
     End Sub
 #End Region
