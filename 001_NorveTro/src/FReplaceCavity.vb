@@ -8,6 +8,7 @@ Imports VestLocalization
 Partial Public Class FReplaceCavity
     Private isKeyPressed As Boolean = False
     Private forAllCavities As Boolean = False
+    Private isReplacing As Boolean = False
 
     Private lengthUnit As swLengthUnit_e
     Private swApp As SldWorks
@@ -223,6 +224,7 @@ Partial Public Class FReplaceCavity
     End Sub
 
     Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click
+        If isReplacing Then Exit Sub
         'make sure the data entered is appropriate
         If Trim(Me.txtComponentID.Text) = "" Then
             MsgBox(resManager.GetString("EnterComponentId"), MsgBoxStyle.Information, "MDTools")
@@ -287,6 +289,8 @@ Partial Public Class FReplaceCavity
                     layoutVars = Nothing
 
                     ' now replace each cavities of the same shape and size
+                    isReplacing = True
+                    Try
                     For Each cavityData1 In selectedCavities
                         If cavityData1.PrepareCavityForRead Then
                             ' Only non-footprint cavities and the master cavity of each footprint
@@ -313,6 +317,9 @@ Partial Public Class FReplaceCavity
                         ' event handlers can run mid-loop.
                         Application.DoEvents()
                     Next cavityData1
+                    Finally
+                        isReplacing = False
+                    End Try
                 End If
 
                 Try
