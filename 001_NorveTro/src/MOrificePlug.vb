@@ -910,6 +910,7 @@ Module MOrificePlug
                         If portlist >= 1 And portlist <= 6 Then
                             If selectedCavityData.GetPortDepth(portlist) <> "" Then
                                 If selectedCavityData.GetPortDiameter(portlist).Trim = "" Then
+                                    stepdia = selectedCavityData.GetPortDepth(portlist)
                                     orificePlugCavity.SetPortDia(ynum, Round(Depth - stepdia, 5))
                                     orificePlugCavity.SetPortDepth(ynum, Round((stepdia + Depth) / 2, 5))
                                     If selectedCavityData.GetPortConnectingCavity(portlist) <> "" Then
@@ -1350,6 +1351,7 @@ Module MOrificePlug
                         If portlist >= 1 And portlist <= 6 Then
                             If selectedCavityData.GetPortDepth(portlist) <> "" Then
                                 If selectedCavityData.GetPortDiameter(portlist).Trim = "" Then
+                                    stepdia = selectedCavityData.GetPortDepth(portlist)
                                     orificePlugCavity.SetPortDia(ynum, Round(Depth - stepdia, 5))
                                     orificePlugCavity.SetPortDepth(ynum, Round((stepdia + Depth) / 2, 5))
                                     If selectedCavityData.GetPortConnectingCavity(portlist) <> "" Then
