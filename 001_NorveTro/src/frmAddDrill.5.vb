@@ -27,8 +27,8 @@ Partial Public Class frmAddDrill
 
         If iNewCircle > 0 Then
             For iCnt = 0 To 6
-                ' The entry at loop index iRow is left as it is.
-                If Not iRow = iCnt Then
+                ' The entry at loop index iRow - 1 is left as it is.
+                If Not iRow - 1 = iCnt Then
                     Select Case iCnt
                         Case 0
                             If txtMachineDepth1.Text = "$STEP" & lastCircle Then
