@@ -203,9 +203,9 @@ Partial Public Class frmAddDrill
                     MoveData(7)
                 End If
             End If
-            ' Both bounds are shown when both are positive. These checks use the values before the
-            ' sun cavity offset is taken off.
-            If MinDrillDepth > 0 And MaxDrillDepth > 0 Then
+            ' Both bounds are shown when the minimum is zero or more and the maximum is positive.
+            ' These checks use the values before the sun cavity offset is taken off.
+            If MinDrillDepth >= 0 And MaxDrillDepth > 0 Then
                 If IsSunCav = True Then
                     ' For a sun cavity, both displayed bounds are shifted by offsetDepth after the
                     ' range is worked out.
