@@ -59,12 +59,10 @@ Partial Public Class frmAddModifyCavity
 
                   Dim NetWithConflict As Boolean = False
                   Dim ExistingNetTypeMatch As String = String.Empty
-                  ' True means another row already carries this net without an error. The method
-                  ' then leaves both the collection and this row's error text unchanged.
+                  ' True means another row already carries this net without an error. The collection
+                  ' is then left unchanged, and this row is still validated below.
                   If Me.OtherNetTypeExist(curRowIndex, NetName, NetWithConflict, ExistingNetTypeMatch, dataGridNetInfo) Then
-                     Exit Sub
-                  End If
-                  If NetWithConflict Then
+                  ElseIf NetWithConflict Then
                      CavityNetInfoColl.Remove(NetName)
                      CavityNetInfoColl.Add(ExistingNetTypeMatch, NetName)
                   Else
@@ -309,7 +307,7 @@ Partial Public Class frmAddModifyCavity
 
    ''' <summary>
    ''' The combo column only commits its value when the cell is left, so validation runs here as
-   ''' soon as the selection changes. FormattedValue holds the pending choice because Value is not
+   ''' soon as the selection changes. EditedFormattedValue holds the pending choice because Value is not
    ''' yet committed at this point.
    ''' </summary>
    Private Sub dataGridNetInfo_CurrentCellDirtyStateChanged(sender As System.Object, e As System.EventArgs) Handles dataGridNetInfo.CurrentCellDirtyStateChanged
@@ -317,7 +315,7 @@ Partial Public Class frmAddModifyCavity
 
          If dataGridNetInfo.CurrentCell.ColumnIndex = clmConnType.Index Then
             Dim NetType As String
-            NetType = dataGridNetInfo.CurrentCell.FormattedValue
+            NetType = dataGridNetInfo.CurrentCell.EditedFormattedValue
             Dim NetName As String = dataGridNetInfo.Rows(dataGridNetInfo.CurrentCell.RowIndex).Cells(Column2.Index).Value
 
 
@@ -342,9 +340,7 @@ Partial Public Class frmAddModifyCavity
                   Dim NetWithConflict As Boolean = False
                   Dim ExistingNetTypeMatch As String = String.Empty
                   If Me.OtherNetTypeExist(dataGridNetInfo.CurrentCell.RowIndex, NetName, NetWithConflict, ExistingNetTypeMatch, dataGridNetInfo) Then
-                     Exit Sub
-                  End If
-                  If NetWithConflict Then
+                  ElseIf NetWithConflict Then
                      CavityNetInfoColl.Remove(NetName)
                      CavityNetInfoColl.Add(ExistingNetTypeMatch, NetName)
                   Else
