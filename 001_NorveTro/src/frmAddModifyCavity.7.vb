@@ -388,7 +388,7 @@ Partial Public Class frmAddModifyCavity
             ' that LSCircleNumber selects. For example, Circle0Depth "10" and that circle's depth
             ' "5" give a limit of 15. Both values come from the cavity as last copied by
             ' SetVisualCavityData, not from the text boxes.
-            parentCavityDepth = CDbl(cavity.Circle0Depth) + CDbl(cavity.GetCircleDepth(cavity.LSCircleNumber))
+            parentCavityDepth = evaluateCircleDia(cavity.Circle0Depth) + evaluateCircleDia(cavity.GetCircleDepth(cavity.LSCircleNumber))
             If txtLSDepth.Text.Trim <> "" Then
 
                 ' LS depth must lie between the LSDepth of CavityDataToEdit and parentCavityDepth,
