@@ -115,6 +115,7 @@ Partial Friend Class frmConnectCavities
             ' so the cross product of both axes gives one perpendicular to each.
             If oConnectAxis.ArrayData(0) = 0 And oConnectAxis.ArrayData(1) = 0 And oConnectAxis.ArrayData(2) = 0 Then
                 oConnectAxis = oAxis.Cross(oCavityAxis)
+                oConnectAxis = oConnectAxis.Normalise
             End If
 
             'Get New Center for connecting cavity

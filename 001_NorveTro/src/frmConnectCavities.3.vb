@@ -35,7 +35,7 @@ Partial Friend Class frmConnectCavities
                 If Not ConnectingCavity1 Is Nothing Then
                     ' The cross product of the new cavity axis and the cavity 1 axis is
                     ' perpendicular to both, so it points across the connecting port.
-                    oDummyVect = oCavityAxis.Cross(oCav1Axis)
+                    oDummyVect = oCavityAxis.Cross(oCav1Axis).Normalise
 
                     ' Both axes are passed as segments running from the center point to depth
                     ' along the axis. The second returned point is used below as the location on
