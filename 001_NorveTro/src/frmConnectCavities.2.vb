@@ -92,6 +92,7 @@ Partial Friend Class frmConnectCavities
                                     Try
                                         PopulatePortNumberList(ConnectingCavityFace)
                                     Catch ex As Exception
+                                        MsgBox(ex.Message, MsgBoxStyle.Critical, "MDTools")
                                     End Try
                                     IsCavitySelected = False
                                     scrX.Enabled = True
