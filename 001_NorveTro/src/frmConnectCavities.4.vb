@@ -68,15 +68,15 @@ Partial Friend Class frmConnectCavities
             End If
         End If
 
-        ' From here to the end of the handler, a failing statement does not raise. Execution moves
-        ' on to the next statement.
-        On Error Resume Next
+        ' From here to the end of the handler, a failing statement stops the handler. Its error is
+        ' reported and the buttons are enabled again.
+        On Error GoTo ErrorHandler
         Dim oEEOptions As VESTReadCavityData975.EEOptions
         Dim oCavMaxPressure As Double
         oEEOptions = oLayoutVariables.GetEnergyEfficiencyOptionsFromPart(swApp, swApp.ActiveDoc)
         ' The rating warning applies only when the part option is on, Free6 is 1, and the cavity
         ' type is "Port" in any letter case.
-        If oEEOptions.CheckXPortRatingAtInsertion = True And oCavDataConnCavity.Free6 = 1 And oCavDataConnCavity.CavityType.ToUpperInvariant = "Port".ToUpperInvariant Then
+        If oEEOptions.CheckXPortRatingAtInsertion = True And oCavDataConnCavity.Free6 = "1" And oCavDataConnCavity.CavityType.ToUpperInvariant = "Port".ToUpperInvariant Then
             Dim OStoredManifoldData As String
             Dim validManifol As Boolean
             Dim manifoldLengthUnit As String
@@ -207,7 +207,12 @@ Partial Friend Class frmConnectCavities
         End If
         cmdOK.Enabled = True
         cmdCancel.Enabled = True
+        Exit Sub
 
+ErrorHandler:
+        MsgBox(Err.Description, MsgBoxStyle.Critical, "MDTools")
+        cmdOK.Enabled = True
+        cmdCancel.Enabled = True
 
     End Sub
 End Class
