@@ -38,7 +38,7 @@ Partial Friend Class frmConnectCavities
             tempDrillDead = oCavDataConnCavity.GetDrillDia
 
             ' The drill depth and diameter are swapped in only to build the preview. The earlier
-            ' values saved above are put back once the graphics are shown.
+            ' values saved above are put back once the preview is built, whether or not it succeeds.
             oCavDataConnCavity.SetDrillDepth(oUtil.GetValueFromInternalUnit(dFinalDepth, LengthUnit))
 
             oCavDataConnCavity.SetDrillDia(tempDrillDia)
@@ -56,9 +56,10 @@ Partial Friend Class frmConnectCavities
                 ' centre at (0,0,0) moved to (0.01,0,0) shifts the preview 0.01 along X only.
                 oGraphics.TransformGraphics(swMathUtil.ComposeTransform(CreateVector(swMathUtil, 1, 0, 0), CreateVector(swMathUtil, 0, 1, 0), CreateVector(swMathUtil, 0, 0, 1), CreateVector(swMathUtil, -oCenterpoint.ArrayData(0) + oNewCavityCenterPt.ArrayData(0), -oCenterpoint.ArrayData(1) + oNewCavityCenterPt.ArrayData(1), -oCenterpoint.ArrayData(2) + oNewCavityCenterPt.ArrayData(2)), 1))
                 Me.oGraphics.showGraphics()
+            Catch ex As Exception
+            Finally
                 oCavDataConnCavity.SetDrillDepth(tempDrillDepth)
                 oCavDataConnCavity.SetDrillDia(tempDrillDead)
-            Catch ex As Exception
             End Try
         End If
     End Sub
