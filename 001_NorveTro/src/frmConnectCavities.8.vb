@@ -353,7 +353,7 @@ Partial Friend Class frmConnectCavities
                         oConnCPtOnPort = CreatePoint(swMathUtil, oConnCPt.ArrayData(0) + dMaxCircleDepth * oConnAxis.ArrayData(0), oConnCPt.ArrayData(1) + dMaxCircleDepth * oConnAxis.ArrayData(1), oConnCPt.ArrayData(2) + dMaxCircleDepth * oConnAxis.ArrayData(2))
                     End If
                     If IsCC = False Then
-                        GetIntersectionPoints(swMathUtil, oCenterpoint, CreatePoint(swMathUtil, oCenterpoint.ArrayData(0) + dCavity1Depth * oCavityAxis.ArrayData(0), oCenterpoint.ArrayData(1) + dCavity1Depth * oCavityAxis.ArrayData(1), oCenterpoint.ArrayData(2) + dCavity1Depth * oCavityAxis.ArrayData(2)), oCav2CPt, CreatePoint(swMathUtil, oCav2CPt.ArrayData(0) + dCavity2Depth * oCav2Axis.ArrayData(0), oCav2CPt.ArrayData(1) + dCavity2Depth * oCav2Axis.ArrayData(1), oCav2CPt.ArrayData(2) + dCavity2Depth * oCav2Axis.ArrayData(2)), oPointOnCavLine, oPointOnConnLine, CylDist1, CylDist2)
+                        GetIntersectionPoints(swMathUtil, oCenterpoint, CreatePoint(swMathUtil, oCenterpoint.ArrayData(0) + dCavity2Depth * oCavityAxis.ArrayData(0), oCenterpoint.ArrayData(1) + dCavity2Depth * oCavityAxis.ArrayData(1), oCenterpoint.ArrayData(2) + dCavity2Depth * oCavityAxis.ArrayData(2)), oCav2CPt, CreatePoint(swMathUtil, oCav2CPt.ArrayData(0) + dCavity2Depth * oCav2Axis.ArrayData(0), oCav2CPt.ArrayData(1) + dCavity2Depth * oCav2Axis.ArrayData(1), oCav2CPt.ArrayData(2) + dCavity2Depth * oCav2Axis.ArrayData(2)), oPointOnCavLine, oPointOnConnLine, CylDist1, CylDist2)
                         dDistanceCav2CavPt = GetDistanceBetweenPoints(oCav2CPt, oPointOnConnLine)
                         If GetDistanceBetweenPoints(oPointOnCavLine, oPointOnConnLine) <= dMaxOffset2 And dDistanceCav2CavPt > GetDistanceBetweenPoints(oCav2CPt, oPortPt3) Then
                             oCavPtWRTCav2 = GetNearestPointOnFace(swMathUtil, oFaceForCavity, oCenterpoint.ArrayData(0), oCenterpoint.ArrayData(1), oCenterpoint.ArrayData(2))
@@ -551,6 +551,8 @@ Partial Friend Class frmConnectCavities
 
                                 dCavity2Depth = GetDistanceBetweenPoints(oCav2CPt, oPointOnLine2) - GetDistanceBetweenPoints(oCav2CPt, oPortPt3)
                                 dBottomPrtCav2BtmDia = GetDistanceBetweenPoints(oCav2CPt, oPointOnLine2)
+                                If Not oBottomPrtCav1 Is Nothing Then oBottomPrtCav1.Hide(partDoc)
+                                If Not oBottomPrtCav2 Is Nothing Then oBottomPrtCav2.Hide(partDoc)
                                 oBottomPrtCav1 = CreateBodyForBottomPort(swApp.GetModeler(), oPortPt1, dCav1BottomCircleDia, dCavity1Depth, Cav1TipDepth, oCav1Axis)
                                 oBottomPrtCav2 = CreateBodyForBottomPort(swApp.GetModeler(), oPortPt3, dCav2BottomCircleDia, dCavity2Depth, Cav2TipDepth, oCav2Axis)
 

@@ -726,6 +726,8 @@ Partial Friend Class frmConnectCavities
 
                                 ' Preview bodies extend each bottom port to meet the new hole.
                                 ' They are shown in the net colour.
+                                If Not oBottomPrtCav1 Is Nothing Then oBottomPrtCav1.Hide(partDoc)
+                                If Not oBottomPrtCav2 Is Nothing Then oBottomPrtCav2.Hide(partDoc)
                                 oBottomPrtCav1 = CreateBodyForBottomPort(swApp.GetModeler, Cav1PortCx, dCav1BottomCircleDia, dCavity1Depth, Cav1TipDepth, oCav1Axis)
                                 oBottomPrtCav2 = CreateBodyForBottomPort(swApp.GetModeler, Cav2PortCx, dCav2BottomCircleDia, dCavity2Depth, Cav2TipDepth, oCav2Axis)
 
