@@ -435,9 +435,9 @@ Partial Friend Class frmConnectCavities
                     End If
                     If IsCC = False Then
                         GetIntersectionPoints(swMathUtil, oCenterpoint, _
-                                              CreatePoint(swMathUtil, oCenterpoint.ArrayData(0) + dCavity1Depth * oCavityAxis.ArrayData(0), _
-                                                                      oCenterpoint.ArrayData(1) + dCavity1Depth * oCavityAxis.ArrayData(1), _
-                                                                      oCenterpoint.ArrayData(2) + dCavity1Depth * oCavityAxis.ArrayData(2)), _
+                                              CreatePoint(swMathUtil, oCenterpoint.ArrayData(0) + dCavity2Depth * oCavityAxis.ArrayData(0), _
+                                                                      oCenterpoint.ArrayData(1) + dCavity2Depth * oCavityAxis.ArrayData(1), _
+                                                                      oCenterpoint.ArrayData(2) + dCavity2Depth * oCavityAxis.ArrayData(2)), _
                                               oCav2CPt, _
                                               CreatePoint(swMathUtil, oCav2CPt.ArrayData(0) + dCavity2Depth * oCav2Axis.ArrayData(0), _
                                                                       oCav2CPt.ArrayData(1) + dCavity2Depth * oCav2Axis.ArrayData(1), _
@@ -1035,7 +1035,7 @@ Partial Friend Class frmConnectCavities
         TempDepth = oUtil.EvaluateCircleDia(oCavDataConnCavity.GetDrillDepth)
 
         ' The new drill must reach at least port 1 depth plus circle 0 depth.
-        MinDepth = oUtil.ChangeValueInInternalUnit(oUtil.EvaluateCircleDia(oCavDataConnCavity.GetPortDepth(1)) + oUtil.EvaluateCircleDia(oCavDataConnCavity.GetCircleDepth(0)), LengthUnit)
+        MinDepth = oUtil.EvaluateCircleDia(oCavDataConnCavity.GetPortDepth(1)) + oUtil.EvaluateCircleDia(oCavDataConnCavity.GetCircleDepth(0))
 
         ' When either check fails, a message is shown and nothing below runs: no repositioning, no
         ' optimisation and no preview.
