@@ -193,7 +193,7 @@ Public Class frmCutPaste
                     Case Is <> String.Empty
                         Dim oCavityVariable As New LayoutVariables(Nothing, Nothing)
                         Dim oCavityDataNew As CavityData = oCavityVariable.GetCavityDataWithGUID(swApp, partDoc, oCavity.Free1)
-                        If oCavityDataNew.PrepareCavityForRead Then
+                        If oCavityDataNew IsNot Nothing AndAlso oCavityDataNew.PrepareCavityForRead Then
                             If oCavityDataNew.IsFootPrint Then
                                 ' Non-virtual cavities above 5.0 use the V3 reader, which also
                                 ' gathers suppressed features into oSupprresedFeatColl for the
@@ -239,7 +239,15 @@ Public Class frmCutPaste
 
                             Exit Select
                         End If
+                        MsgBox(resManager.GetString("TheSelectedCavityIsNotAValidCavity"), MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "MDTools")
+                        oCav = Nothing
+                        Me.Close()
+                        Return False
                     Case Else
+                        MsgBox(resManager.GetString("ThisCommandDoesNotSupportSlotsORingsAndUndercuts"), MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "MDTools")
+                        oCav = Nothing
+                        Me.Close()
+                        Return False
                 End Select
             Else
 
@@ -297,6 +305,11 @@ Public Class frmCutPaste
                     oCavityStruct.CavityID = oCavity.CavityID
                 End If
             End If
+        Else
+            MsgBox(resManager.GetString("TheSelectedCavityIsNotAValidCavity"), MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "MDTools")
+            oCav = Nothing
+            Me.Close()
+            Return False
         End If
         ' Free6 is carried across on every path, so it must be read before oCavity is released.
         oCavityStruct.Free6 = oCavity.Free6
@@ -412,7 +425,12 @@ Public Class frmCutPaste
                     ' Unchecking before processing stops later selection notifications, such as
                     ' picks in the placement dialog, from re-entering this handler.
                     cmdSelectCavity.Checked = False
+                    Err.Clear()
                     cmdOK_Click(Nothing, Nothing)
+                    If Err.Number <> 0 Then
+                        Err.Clear()
+                        Me.Close()
+                    End If
 
                 End If
             End If
