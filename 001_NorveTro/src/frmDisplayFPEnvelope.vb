@@ -57,6 +57,7 @@ Partial Friend Class frmDisplayFPEnvelope
 	
     Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click
 
+        Dim bUndoRecording As Boolean = False
         Try
             Label1.Text = resManager.GetString("PleaseWait")
             ' The form is disabled while the document changes, so OK cannot be clicked again
@@ -65,6 +66,7 @@ Partial Friend Class frmDisplayFPEnvelope
             ' Everything changed between Start and Finish is recorded as a single undo step named
             ' by the ShowHideEnvelope resource.
             partDoc.Extension.StartRecordingUndoObject()
+            bUndoRecording = True
             ' In virtual mode both checkboxes are handled in one pass. Otherwise each routine runs
             ' only when its checkbox is checked.
             If VESTReadCavityData975.Extensions.classes.LayoutVariables.IsVirtualMode(swApp, partDoc, False) Then
@@ -78,8 +80,12 @@ Partial Friend Class frmDisplayFPEnvelope
                 End If
             End If
             partDoc.Extension.FinishRecordingUndoObject(resManager.GetString("ShowHideEnvelope"))
+            bUndoRecording = False
             Me.Enabled = True
         Catch ex As Exception
+            If bUndoRecording Then
+                partDoc.Extension.FinishRecordingUndoObject(resManager.GetString("ShowHideEnvelope"))
+            End If
             MsgBox(ex.Message, MsgBoxStyle.Critical, "MDTools")
             Me.Enabled = True
         End Try
