@@ -577,11 +577,11 @@ Partial Class frmInsertCavity
         '
         'frmInsertCavity
         '
-        Me.AcceptButton = Me.cmdCancel
+        Me.AcceptButton = Me.cmdOK
         Me.AutoScaleDimensions = New System.Drawing.SizeF(96.0!, 96.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Dpi
         Me.BackColor = System.Drawing.SystemColors.Control
-        Me.CancelButton = Me.cmdOK
+        Me.CancelButton = Me.cmdCancel
         Me.ClientSize = New System.Drawing.Size(497, 360)
         Me.Controls.Add(Me.grpNet)
         Me.Controls.Add(Me.chkISConstruction)
