@@ -378,7 +378,7 @@ Public Class frmInsetMHnew
                 End If
             End If
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "MDTools")
         End Try
     End Function
     Private Sub cmbCavity_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbCavity.SelectedIndexChanged
@@ -454,7 +454,7 @@ Public Class frmInsetMHnew
     ''' unchanged.
     ''' </summary>
     Private Function CalculateHolePositions(ByVal IsFlipped As Boolean, Optional ByVal ShowMsg As Boolean = True) As Boolean
-        If SelectedFace IsNot Nothing Then
+        If SelectedFace IsNot Nothing AndAlso oMHoleCavity IsNot Nothing Then
             Dim strFaceSide As String = DecideFaceSide(SelectedFace)
             Dim yDim As Double
             Dim zDim As Double
