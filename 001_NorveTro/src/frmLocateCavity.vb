@@ -269,6 +269,9 @@ Partial Public Class frmLocateCavity
         Dim oMDToolsCavity As MDToolsCavity
 
         Try
+            If e.RowIndex < 0 Then
+                Exit Sub
+            End If
             oMDToolsCavity = CType(GridCavName.CurrentRow.Tag, MDToolsCavity)
             If oMDToolsCavity IsNot Nothing Then
                 ' Features whose name contains "BHGroup" are highlighted through the group call,
