@@ -132,7 +132,7 @@ ext1:
             dimAnnot = SketchDim.GetAnnotation
             ' Dimension names are compared without regard to case.
             If SketchDim.GetDimension().Name.ToString().ToUpperInvariant = sDimExt.ToUpperInvariant Or SketchDim.GetDimension().Name.ToString().ToUpperInvariant = sDimLocation.ToUpperInvariant Then
-                bStatus = partDoc.Extension.SelectByID2(dimAnnot.GetName & "@" & SlotSketch.Name & "@Part2.SLDPRT", "DIMENSION", 0, 0, 0, False, 0, Nothing, 0)
+                bStatus = dimAnnot.Select3(False, Nothing)
                 partDoc.EditDelete()
 
             End If
@@ -148,7 +148,7 @@ ext1:
             Dim dimAnnot As Annotation
             dimAnnot = SketchDim.GetAnnotation
             If SketchDim.GetDimension().Name.ToString().ToUpperInvariant = sDimExt.ToUpperInvariant Or SketchDim.GetDimension().Name.ToString().ToUpperInvariant = sDimLocation.ToUpperInvariant Then
-                bStatus = partDoc.Extension.SelectByID2(dimAnnot.GetName & "@" & SlotSketch.Name & "@Part2.SLDPRT", "DIMENSION", 0, 0, 0, False, 0, Nothing, 0)
+                bStatus = dimAnnot.Select3(False, Nothing)
                 partDoc.EditDelete()
             End If
 
