@@ -120,10 +120,14 @@ Partial Public Class frmMove
             If (strParentCavityID <> String.Empty) Then
                 LayoutVar = New LayoutVariables(swApp, partDoc)
                 pCavityData = LayoutVar.GetCavityDataWithGUID(swApp, swApp.ActiveDoc, strParentCavityID)
-                If Not pCavityData Is Nothing Then
-
-                End If
                 LayoutVar = Nothing
+                If pCavityData Is Nothing Then
+                    bResult = False
+                    MsgBox(resManager.GetString("ErrorInAccessingParentCavity"), MsgBoxStyle.Critical, "MDTools")
+                    EnumAndConst.bMoveformUnloaded = True
+                    Me.Close()
+                    GoTo cleanup
+                End If
                 If pCavityData.IsSunCavity = False Then
                     If (pCavityData.CavityCenterModelCord(oSlotParentCenterPoint)) Then
 
