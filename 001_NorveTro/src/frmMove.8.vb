@@ -203,7 +203,7 @@ Partial Public Class frmMove
                     oPoint = txtIncDistX.Text
                 End If
                 If Trim(txtDistX.Text) = "" Then
-                    oScrollPos = oPoint
+                    oScrollPos = oPoint * 100!
                 Else
                     ' With 1.25 in typed and an increment of 0.5, the scroll position is (1.25 +
                     ' 0.5) * 100 = 175.
@@ -217,7 +217,7 @@ Partial Public Class frmMove
                     oPoint = txtIncDistY.Text
                 End If
                 If Trim(txtDistY.Text) = "" Then
-                    oScrollPos = oPoint
+                    oScrollPos = oPoint * 100!
                 Else
                     oScrollPos = (txtDistY.Text + oPoint) * 100!
                 End If
@@ -229,7 +229,7 @@ Partial Public Class frmMove
                     oPoint = txtIncDistX.Text
                 End If
                 If Trim(txtDistX.Text) = "" Then
-                    oScrollPos = oPoint
+                    oScrollPos = oPoint * 10!
                 Else
                     oScrollPos = (txtDistX.Text + oPoint) * 10!
                 End If
@@ -240,7 +240,7 @@ Partial Public Class frmMove
                     oPoint = txtIncDistY.Text
                 End If
                 If Trim(txtDistY.Text) = "" Then
-                    oScrollPos = oPoint
+                    oScrollPos = oPoint * 10!
                 Else
                     oScrollPos = (txtDistY.Text + oPoint) * 10!
                 End If
@@ -277,6 +277,7 @@ Partial Public Class frmMove
             Else
                 If ShowErrorMsg And (Not Me.SuupressErrorMsg) Then
                     MsgBox(resManager.GetString("TheCavityCouldNotBeMovedBeyondTheBlockFace"), MsgBoxStyle.Information, "MDTools")
+                    bFlag = True
 
                     If x_pos_1 >= ScrX.Minimum And x_pos_1 <= ScrX.Maximum - ScrX.LargeChange + 1 Then
                     Else
