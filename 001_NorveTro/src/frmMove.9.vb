@@ -91,7 +91,7 @@ Partial Public Class frmMove
             Exit Sub
         End If
 
-        If IsNumeric(txtIncDistX.Text) Or Trim(txtDistX.Text) = "" Then
+        If IsNumeric(txtIncDistX.Text) Or Trim(txtIncDistX.Text) = "" Then
             If Not changeCavityLocation(True, False, True, True) Then
 
             End If
@@ -116,7 +116,7 @@ Partial Public Class frmMove
             Exit Sub
         End If
         If bFlag Then
-            If IsNumeric(txtIncDistX.Text) Or Trim(txtDistX.Text) = "" Then
+            If IsNumeric(txtIncDistX.Text) Or Trim(txtIncDistX.Text) = "" Then
                 If Not changeCavityLocation(True, False, True, True) Then
                     txtIncDistX.Focus()
                 End If
@@ -135,7 +135,7 @@ Partial Public Class frmMove
             Exit Sub
         End If
 
-        If IsNumeric(txtIncDistY.Text) Or Trim(txtDistY.Text) = "" Then
+        If IsNumeric(txtIncDistY.Text) Or Trim(txtIncDistY.Text) = "" Then
             If Not changeCavityLocation(True, True, False, True) Then
 
 
