@@ -388,7 +388,7 @@ ExitFunction:
         Text = oResManager.GetString("SelectCavity") + oResManager.GetString("AS1") + " " + oResManager.GetString(strSelectedCommand)
     End Sub
     Private Sub lblCavity_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblCavity.Click
-        chkCavity.Checked = Not chkCavity.CheckState
+        chkCavity.Checked = Not chkCavity.Checked
     End Sub
 
     ''' <summary>
@@ -721,6 +721,7 @@ ExitFunction:
                 End If
                 ' Input of dimension values on create is off while the dialog runs. It is restored
                 ' from ToggleInputDimnValueOnCreate after showForm returns.
+                ToggleInputDimnValueOnCreate = swApp.GetUserPreferenceToggle(swUserPreferenceToggle_e.swInputDimValOnCreate)
                 swApp.SetUserPreferenceToggle(swUserPreferenceToggle_e.swInputDimValOnCreate, False)
 
                 swApp.AllowFailedFeatureCreation(True)
