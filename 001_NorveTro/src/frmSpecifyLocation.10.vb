@@ -152,16 +152,16 @@ Partial Public Class frmSpecifyLocation
                 End If
                 If CBool(oCavity.PrepareCavityForRead) Then
 
-                    ' Exiting here leaves reference 1's changes on oCoordinateSystem, but the
-                    ' triad, text fields and manipulator are not updated.
+                    ' Leaving here keeps reference 1's changes on oCoordinateSystem and goes on to
+                    ' refresh the triad, text fields and manipulator.
                     If oCavity.CavityVersion < 2 And Not oCavity.IsVirtual Then
                         MsgBox(resManager.GetString("ThisCavityHasBeenCreatedUsingAnOlderVersionOfMdtools") & vbCrLf & resManager.GetString("UpdateTheCavitiesBeforeRunningThisCommand"), MsgBoxStyle.Information, "MDTools")
-                        Exit Sub
+                        GoTo RefreshFrame
                     End If
 
                     If CommonFunctions.UCaseN(Trim(oCavity.CavityType)) = "SLOT" Or CommonFunctions.UCaseN(Trim(oCavity.CavityType)) = "ORING" Or CommonFunctions.UCaseN(Trim(oCavity.CavityType)) = "UNDERCUT" Then
                         MsgBox(resManager.GetString("ThisCommandDoesNotSupportSlotsORingsAndUndercuts"), MsgBoxStyle.Information, "MDTools")
-                        Exit Sub
+                        GoTo RefreshFrame
                     End If
 
                     oCavity.CavityCenterModelCord(oCavityCenterPt)
@@ -197,11 +197,11 @@ Partial Public Class frmSpecifyLocation
 
                     'set XEndpoint
                     oTemp = oNewCavityCenterPt.MultiplyTransform(oCoordinateSystem.GetTransformation.Inverse)
-                    oXEndPoint = CreatePoint(swMathUtil, oTemp.ArrayData(0) + 0.0001, oSelectedFaceOrigin2d.ArrayData(1), oTemp.ArrayData(2))
+                    oXEndPoint = CreatePoint(swMathUtil, oTemp.ArrayData(0) + 0.0001, oSelectedFaceOrigin2d.ArrayData(1), oSelectedFaceOrigin2d.ArrayData(2))
                     oXEndPoint = oXEndPoint.MultiplyTransform(oCoordinateSystem.GetTransformation)
 
                     'set YEndpoint
-                    oYEndPoint = CreatePoint(swMathUtil, oSelectedFaceOrigin2d.ArrayData(0), oTemp.ArrayData(1) + 0.0001, oTemp.ArrayData(2))
+                    oYEndPoint = CreatePoint(swMathUtil, oSelectedFaceOrigin2d.ArrayData(0), oTemp.ArrayData(1) + 0.0001, oSelectedFaceOrigin2d.ArrayData(2))
                     oYEndPoint = oYEndPoint.MultiplyTransform(oCoordinateSystem.GetTransformation)
 
                     oCoordinateSystem.Origin = oSelectedFaceOrigin
@@ -254,6 +254,7 @@ Partial Public Class frmSpecifyLocation
             End If
 
 
+RefreshFrame:
             oCoordinateSystem.showTriad()
             ' The new centre is read in the final local frame, then converted back so it stays in
             ' model coordinates between calls.
