@@ -303,7 +303,7 @@ Partial Public Class frmSpecifyLocation
                         oPointDir2 = mdlUCS.CreatePoint(swMathUtil, oCavCPt.ArrayData(0) + dDistanceBetween23 * oCentLine2.ArrayData(0), oCavCPt.ArrayData(1) + dDistanceBetween23 * oCentLine2.ArrayData(1), oCavCPt.ArrayData(2) + dDistanceBetween23 * oCentLine2.ArrayData(2))
                     End If
                     If IsCC = False Then
-                        GetIntersectionPoints(swMathUtil, oNewCavityCenterPt, mdlUCS.CreatePoint(swMathUtil, oNewCavityCenterPt.ArrayData(0) + dCavity1Depth * oCavityAxis.ArrayData(0), oNewCavityCenterPt.ArrayData(1) + dCavity1Depth * oCavityAxis.ArrayData(1), oNewCavityCenterPt.ArrayData(2) + dCavity1Depth * oCavityAxis.ArrayData(2)), oCav2CPt, mdlUCS.CreatePoint(swMathUtil, oCav2CPt.ArrayData(0) + dCavity2Depth * oCav2Axis.ArrayData(0), oCav2CPt.ArrayData(1) + dCavity2Depth * oCav2Axis.ArrayData(1), oCav2CPt.ArrayData(2) + dCavity2Depth * oCav2Axis.ArrayData(2)), oLine1MidPoint, oLine2MidPoint, SecondParam, FirstParam)
+                        GetIntersectionPoints(swMathUtil, oNewCavityCenterPt, mdlUCS.CreatePoint(swMathUtil, oNewCavityCenterPt.ArrayData(0) + dCavity2Depth * oCavityAxis.ArrayData(0), oNewCavityCenterPt.ArrayData(1) + dCavity2Depth * oCavityAxis.ArrayData(1), oNewCavityCenterPt.ArrayData(2) + dCavity2Depth * oCavityAxis.ArrayData(2)), oCav2CPt, mdlUCS.CreatePoint(swMathUtil, oCav2CPt.ArrayData(0) + dCavity2Depth * oCav2Axis.ArrayData(0), oCav2CPt.ArrayData(1) + dCavity2Depth * oCav2Axis.ArrayData(1), oCav2CPt.ArrayData(2) + dCavity2Depth * oCav2Axis.ArrayData(2)), oLine1MidPoint, oLine2MidPoint, SecondParam, FirstParam)
                         dDistanceBetween31 = GetDistanceBetweenPoints(oCav2CPt, oLine2MidPoint)
                         If GetDistanceBetweenPoints(oLine1MidPoint, oLine2MidPoint) <= dMaxOffset2 And dDistanceBetween31 > GetDistanceBetweenPoints(oCav2CPt, oCav2P1Pt) Then
                             oCavPtWRTCav2 = GetNearestPointOnFace(swMathUtil, oFaceToInsert, oNewCavityCenterPt.ArrayData(0), oNewCavityCenterPt.ArrayData(1), oNewCavityCenterPt.ArrayData(2))
@@ -525,6 +525,14 @@ Partial Public Class frmSpecifyLocation
                                 dPoint2ToBottomPort2 = GetDistanceBetweenPoints(oCav2CPt, oEndPt1)
                                 ' Temporary bodies preview the bottom-port drilling of both
                                 ' cavities in the net color.
+                                If Not oBottomPrtCav1 Is Nothing Then
+                                    oBottomPrtCav1.Hide(partDoc)
+                                    oBottomPrtCav1 = Nothing
+                                End If
+                                If Not oBottomPrtCav2 Is Nothing Then
+                                    oBottomPrtCav2.Hide(partDoc)
+                                    oBottomPrtCav2 = Nothing
+                                End If
                                 oBottomPrtCav1 = CreateBodyForBottomPort(swApp.GetModeler, oCav1P1Pt, dCav1BottomCircleDia, dCavity1Depth, Cav1TipDepth, oCav1Axis)
                                 oBottomPrtCav2 = CreateBodyForBottomPort(swApp.GetModeler, oCav2P1Pt, dCav2BottomCircleDia, dCavity2Depth, Cav2TipDepth, oCav2Axis)
 
@@ -729,7 +737,7 @@ Partial Public Class frmSpecifyLocation
                 dFinalDia = MOrificePlug.evaluateCircleDia(Me.txtDrillDiameter.Text)
             Else
                 dFinalDia = dNewDia
-                Me.txtDrillDiameter.Text = Math.Round(dFinalDia, 4)
+                If AllowChangeInConnCavity Then Me.txtDrillDiameter.Text = Math.Round(dFinalDia, 4)
             End If
         End If
 
@@ -755,7 +763,7 @@ Partial Public Class frmSpecifyLocation
         ' The template's original diameter is kept so it can be restored after the preview is
         ' built.
         Dim dTempOrgDia As Double = oUtil.EvaluateCircleDia(oCavityStruct.GetDrillDia())
-        Dim dTempOrgDepth As Double = oUtil.EvaluateCircleDia(oCavityStruct.GetDrillDepth())
+        Dim dTempOrgDepth As Double = oUtil.ChangeValueInInternalUnit(oUtil.EvaluateCircleDia(oCavityStruct.GetDrillDepth()), LengthUnit)
         ' The template needs a positive drill depth that is at least port 1 depth plus circle 0
         ' depth. Otherwise the method stops before moving the center or refreshing graphics.
         Dim dMinDepth As Double = oUtil.ChangeValueInInternalUnit(oUtil.EvaluateCircleDia(oCavityStruct.GetPortDepth(1)) + oUtil.EvaluateCircleDia(oCavityStruct.GetCircleDepth(0)), LengthUnit)
