@@ -223,8 +223,8 @@ Partial Public Class frmSpecifyLocation
         If Not oGraphics Is Nothing Then
             oGraphics.CleanUP()
             oGraphics = Nothing
-            oGraphics = New VESTCavityGraphics975.CreateGraphics(swApp, partDoc, LengthUnit)
         End If
+        oGraphics = New VESTCavityGraphics975.CreateGraphics(swApp, partDoc, LengthUnit)
         oGraphics.CreateGraphicsFromData(Nothing, oCavityStruct, oCavityStructColl, mdlInsertCavity.oPointToInsert, mdlInsertCavity.oFaceToInsert, False, False)
         ' The transform has identity axes, scale 1 and translation (insert point - new centre).
         ' Its Inverse moves the preview by (centre - insert point). Example: insert x 0.01 and
