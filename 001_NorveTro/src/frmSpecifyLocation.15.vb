@@ -138,6 +138,8 @@ Partial Public Class frmSpecifyLocation
             End If
 
 
+            If Not (IsNumeric(txtXVal.Text) And IsNumeric(txtYVal.Text)) Then Exit Sub
+
             ' -- Dispose local variables
             Try
                 If Not swDragHdlr Is Nothing Then
@@ -169,6 +171,9 @@ Partial Public Class frmSpecifyLocation
                     'SS-936 : Ends
                 End If
             Catch ex As Exception
+                MsgBox(ex.Message, MsgBoxStyle.Critical, "MDTools")
+                CreateManipulator()
+                Exit Sub
             End Try
 
             If (chkSlectface.Checked = True) Then chkSlectface.Checked = False
@@ -328,6 +333,8 @@ Partial Public Class frmSpecifyLocation
                                     If dConnectingNetPressure1 > dTempPressure Then
 
                                         If MessageBox.Show(resManager.GetString("ConstructionPortRatedPressure") & " (" & dTempPressure & " " & sPressureUnit & ") " & resManager.GetString("IsLessThanTheNetOperatingPressure") & " (" & dConnectingNetPressure1 & " " & sPressureUnit & ")." & vbCrLf & resManager.GetString("DoYouWantToContinue"), "MDTools", MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = DialogResult.No Then
+                                            If strCommandName <> "Insert Cavity" Then partDoc.Extension.FinishRecordingUndoObject(strCommandName)
+                                            oPartDoc = swApp.ActiveDoc : StopSelection = False : CreateManipulator()
                                             ' Answering No puts the buttons back and keeps the
                                             ' dialog open without changing the model.
                                             cmdOK.Enabled = True
@@ -338,6 +345,8 @@ Partial Public Class frmSpecifyLocation
                                 Else
                                     If dConnectingNetPressure > dTempPressure Then
                                         If MessageBox.Show(resManager.GetString("ConstructionPortRatedPressure") & " (" & dTempPressure & " " & sPressureUnit & ") " & resManager.GetString("IsLessThanTheNetOperatingPressure") & " (" & dConnectingNetPressure & " " & sPressureUnit & ")." & vbCrLf & resManager.GetString("DoYouWantToContinue"), "MDTools", MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = DialogResult.No Then
+                                            If strCommandName <> "Insert Cavity" Then partDoc.Extension.FinishRecordingUndoObject(strCommandName)
+                                            oPartDoc = swApp.ActiveDoc : StopSelection = False : CreateManipulator()
                                             cmdOK.Enabled = True
                                             cmdCancel.Enabled = True
                                             Exit Sub
@@ -354,6 +363,8 @@ Partial Public Class frmSpecifyLocation
                                     If dConnectingNetPressure > dTempPressure Then
 
                                         If MessageBox.Show(resManager.GetString("ConstructionPortRatedPressure") & " (" & dTempPressure & " " & sPressureUnit & ") " & resManager.GetString("IsLessThanTheNetOperatingPressure") & " (" & dConnectingNetPressure & " " & sPressureUnit & ")." & vbCrLf & resManager.GetString("DoYouWantToContinue"), "MDTools", MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = DialogResult.No Then
+                                            If strCommandName <> "Insert Cavity" Then partDoc.Extension.FinishRecordingUndoObject(strCommandName)
+                                            oPartDoc = swApp.ActiveDoc : StopSelection = False : CreateManipulator()
                                             cmdOK.Enabled = True
                                             cmdCancel.Enabled = True
                                             Exit Sub
@@ -370,6 +381,8 @@ Partial Public Class frmSpecifyLocation
                                     If dConnectingNetPressure1 > dTempPressure Then
 
                                         If MessageBox.Show(resManager.GetString("ConstructionPortRatedPressure") & " (" & dTempPressure & " " & sPressureUnit & ") " & resManager.GetString("IsLessThanTheNetOperatingPressure") & " (" & dConnectingNetPressure1 & " " & sPressureUnit & ")." & vbCrLf & resManager.GetString("DoYouWantToContinue"), "MDTools", MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = DialogResult.No Then
+                                            If strCommandName <> "Insert Cavity" Then partDoc.Extension.FinishRecordingUndoObject(strCommandName)
+                                            oPartDoc = swApp.ActiveDoc : StopSelection = False : CreateManipulator()
                                             cmdOK.Enabled = True
                                             cmdCancel.Enabled = True
                                             Exit Sub
