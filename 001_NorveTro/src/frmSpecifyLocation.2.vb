@@ -385,7 +385,7 @@ Partial Public Class frmSpecifyLocation
                             PopulatePortNumberList(myface, True)
                             myface = Nothing
                         End If
-                    ElseIf ConnectingCavity2.GetTypeName = "RevCut" Or ConnectingCavity2.GetTypeName2.ToUpperInvariant = "AdvHoleWzd".ToUpperInvariant Then
+                    ElseIf ConnectingCavity2.GetTypeName = "RevCut" Or ConnectingCavity2.GetTypeName = "Cut" Or ConnectingCavity2.GetTypeName2.ToUpperInvariant = "AdvHoleWzd".ToUpperInvariant Then
                         PopulatePortNumberList(myface, True)
                         chkConnectingCavity2.CheckState = System.Windows.Forms.CheckState.Unchecked
                         myface = Nothing
