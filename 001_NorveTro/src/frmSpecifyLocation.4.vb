@@ -43,7 +43,7 @@ Partial Public Class frmSpecifyLocation
 
                     ' The cross product is perpendicular to both cavity axes. The side-to-side
                     ' shift is taken along it.
-                    oVector = oCavityAxis.Cross(oCav1Axis)
+                    oVector = oCavityAxis.Cross(oCav1Axis).Normalise
 
                     ' This is a second point dFinalDepth along the new cavity axis, so the new
                     ' cavity is given as a segment from its center point.
