@@ -248,7 +248,7 @@ Partial Public Class frmSpecifyLocation
                 chkRef2Direction.Enabled = True
                 Label3.Enabled = True
                 Label9.Enabled = True
-                frmWallThicknesswith.Enabled = True
+                If Not oCavityStruct.AngleBeta > 0 Then frmWallThicknesswith.Enabled = True
                 cmdOK.Enabled = True
                 '******************************************************************
                 txtXVal.Focus()
@@ -414,7 +414,7 @@ Partial Public Class frmSpecifyLocation
             If Not WallThickCavity Is Nothing Then
                 ' The hole wizard name is compared in upper case, so any casing matches.
                 If WallThickCavity.GetTypeName = "RevCut" Or WallThickCavity.GetTypeName = "BaseBody" _
-                    Or WallThickCavity.GetTypeName.ToUpperInvariant = "AdvHoleWzd".ToUpperInvariant Then
+                    Or WallThickCavity.GetTypeName2.ToUpperInvariant = "AdvHoleWzd".ToUpperInvariant Then
                     ' A parallel cavity is rejected and the box stays checked so another can be
                     ' picked; any other accepted cavity unchecks the box to end picking.
                     If CheckWallThkForParallelCavities() Then
