@@ -418,10 +418,9 @@ Partial Public Class frmSpecifyLocation
         'color the cavities that are not adv hole start and not dummy ..
 
         Try
-            ' And does not short-circuit, so GetTypeName runs even for virtual cavities. If
-            ' ConnectingCavity1 is Nothing, the call throws and is swallowed, and neither cavity
-            ' is recoloured.
-            If Not IsVirtualCavity And ConnectingCavity1.GetTypeName.ToUpperInvariant <> "AdvHoleWzd".ToUpperInvariant Then
+            ' GetTypeName is read only for a non-virtual cavity with ConnectingCavity1 set. If
+            ' ConnectingCavity1 is Nothing, the set second cavity is still recoloured.
+            If Not IsVirtualCavity AndAlso (ConnectingCavity1 Is Nothing OrElse ConnectingCavity1.GetTypeName.ToUpperInvariant <> "AdvHoleWzd".ToUpperInvariant) Then
                 Dim oColoring As New Coloring(swApp, partDoc, LengthUnit)
                 If Not ConnectingCavity1 Is Nothing Then oColoring.ColorCavityWithCavityObject(ConnectingCavity1, "")
                 If Not ConnectingCavity2 Is Nothing Then oColoring.ColorCavityWithCavityObject(ConnectingCavity2, "")
