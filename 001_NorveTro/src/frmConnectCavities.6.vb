@@ -152,7 +152,7 @@ Partial Friend Class frmConnectCavities
             If (ComboConnectingCavity1Port.Text <> "" Or ComboConnectingCavity2Port.Text <> "") Then
                 ' Centre placement clears and disables the flip because the flip applies only to
                 ' quadrant placement.
-                IsFirstTime = False
+                IsFirstTime = True
                 isCCClicked = True
                 chkQdFlip.CheckState = System.Windows.Forms.CheckState.Unchecked  'Added for removing the previous status of flip
                 chkQdFlip.Enabled = False
@@ -183,18 +183,18 @@ Partial Friend Class frmConnectCavities
                     End If
                     If Not ConnectingCavity1 Is Nothing Then
 
-                        Dim oCavAxis As SolidWorks.Interop.sldworks.MathVector = oCavityAxis.Cross(oCav1Axis)
+                        Dim oCavAxis As SolidWorks.Interop.sldworks.MathVector = oCavityAxis.Cross(oCav1Axis).Normalise
 
                         Dim oTmpPt As SolidWorks.Interop.sldworks.MathPoint = mdlUCS.CreatePoint(swMathUtil, oNewCavityCenterPt.ArrayData(0) + (dFinalDepth * oCavityAxis.ArrayData(0)), oNewCavityCenterPt.ArrayData(1) + (dFinalDepth * oCavityAxis.ArrayData(1)), oNewCavityCenterPt.ArrayData(2) + (dFinalDepth * oCavityAxis.ArrayData(2)))
                         Dim oCavPt As SolidWorks.Interop.sldworks.MathPoint = mdlUCS.CreatePoint(swMathUtil, oCav1CPt.ArrayData(0) + (dCavity1Depth * oCav1Axis.ArrayData(0)), oCav1CPt.ArrayData(1) + (dCavity1Depth * oCav1Axis.ArrayData(1)), oCav1CPt.ArrayData(2) + (dCavity1Depth * oCav1Axis.ArrayData(2)))
                         Call EnumAndConst.GetIntersectionPoints(swMathUtil, oNewCavityCenterPt, oTmpPt, oCav1CPt, oCavPt, oPoint1, oPoint2, dVal, dVal2)
                         oNewPoint = EnumAndConst.GetNearestPointOnFace(swMathUtil, oFaceForCavity, oPoint2.ArrayData(0), oPoint2.ArrayData(1), oPoint2.ArrayData(2))
                         If Not FlipDirect Then
-                            ' The first QD selection shifts the centre sideways along the cross
+                            ' The first QD selection shifts the face point sideways along the cross
                             ' product of the new and first cavity axes by the port radius less
                             ' 0.0001 (for a port diameter of 0.01 that is 0.0049), so the new
                             ' cavity stays just inside the port edge.
-                            oNewPoint = mdlUCS.CreatePoint(swMathUtil, oNewCavityCenterPt.ArrayData(0) + (oCavAxis.ArrayData(0) * ((Cav1CavityDiaAtPort / 2) - 0.0001)), oNewCavityCenterPt.ArrayData(1) + (oCavAxis.ArrayData(1) * ((Cav1CavityDiaAtPort / 2) - 0.0001)), oNewCavityCenterPt.ArrayData(2) + (oCavAxis.ArrayData(2) * ((Cav1CavityDiaAtPort / 2) - 0.0001)))
+                            oNewPoint = mdlUCS.CreatePoint(swMathUtil, oNewPoint.ArrayData(0) + (oCavAxis.ArrayData(0) * ((Cav1CavityDiaAtPort / 2) - 0.0001)), oNewPoint.ArrayData(1) + (oCavAxis.ArrayData(1) * ((Cav1CavityDiaAtPort / 2) - 0.0001)), oNewPoint.ArrayData(2) + (oCavAxis.ArrayData(2) * ((Cav1CavityDiaAtPort / 2) - 0.0001)))
                             FlipDirect = True
                         Else
                             ' Every other selection starts from the point projected onto

@@ -134,7 +134,7 @@ Partial Public Class frmSpecifyLocation
         ' a port is chosen.
         If eventSender.Checked Then
             If ComboConnectingCavity1Port.Text <> "" Or ComboConnectingCavity2Port.Text <> "" Then
-                IsFirstTime = False
+                IsFirstTime = True
                 isCCClicked = True
                 ' Flip applies only to QD placement, so it is reset and locked for CC.
                 chkQdFlip.CheckState = System.Windows.Forms.CheckState.Unchecked
@@ -170,7 +170,7 @@ Partial Public Class frmSpecifyLocation
                     If Not ConnectingCavity1 Is Nothing Then
                         ' The cross product is perpendicular to both the new cavity axis and the
                         ' Cavity 1 axis. The QD offset is applied along it.
-                        ConnectingCavity1Axis = oCavityAxis.Cross(oCav1Axis)
+                        ConnectingCavity1Axis = oCavityAxis.Cross(oCav1Axis).Normalise
                         ' Cpt1 and ConnectingCavity1Point give each axis a second point, so both
                         ' lines can be intersected.
                         Cpt1 = mdlUCS.CreatePoint(swMathUtil, oNewCavityCenterPt.ArrayData(0) + dFinalDepth * oCavityAxis.ArrayData(0), oNewCavityCenterPt.ArrayData(1) + dFinalDepth * oCavityAxis.ArrayData(1), oNewCavityCenterPt.ArrayData(2) + dFinalDepth * oCavityAxis.ArrayData(2))
@@ -181,12 +181,12 @@ Partial Public Class frmSpecifyLocation
                         ' The closest-approach point is snapped onto the insertion face.
                         oIntersectionPt = GetNearestPointOnFace(swMathUtil, oFaceToInsert, oIntersectionPt2.ArrayData(0), oIntersectionPt2.ArrayData(1), oIntersectionPt2.ArrayData(2))
                         If Not (FlipDirect) Then
-                            ' Each QD pass alternates on FlipDirect. One pass offsets from the new
-                            ' centre along +ConnectingCavity1Axis, and the next offsets from the
-                            ' nearest face point along -ConnectingCavity1Axis. The offset is the
+                            ' Each QD pass alternates on FlipDirect. One pass offsets from the
+                            ' nearest face point along +ConnectingCavity1Axis, and the next offsets
+                            ' from it along -ConnectingCavity1Axis. The offset is the
                             ' port radius minus 0.0001, so the new cavity stays just inside the
                             ' connecting cavity. A port diameter of 0.01 gives 0.0049.
-                            oIntersectionPt = mdlUCS.CreatePoint(swMathUtil, oNewCavityCenterPt.ArrayData(0) + ConnectingCavity1Axis.ArrayData(0) * (Cav1CavityDiaAtPort / 2 - 0.0001), oNewCavityCenterPt.ArrayData(1) + ConnectingCavity1Axis.ArrayData(1) * (Cav1CavityDiaAtPort / 2 - 0.0001), oNewCavityCenterPt.ArrayData(2) + ConnectingCavity1Axis.ArrayData(2) * (Cav1CavityDiaAtPort / 2 - 0.0001))
+                            oIntersectionPt = mdlUCS.CreatePoint(swMathUtil, oIntersectionPt.ArrayData(0) + ConnectingCavity1Axis.ArrayData(0) * (Cav1CavityDiaAtPort / 2 - 0.0001), oIntersectionPt.ArrayData(1) + ConnectingCavity1Axis.ArrayData(1) * (Cav1CavityDiaAtPort / 2 - 0.0001), oIntersectionPt.ArrayData(2) + ConnectingCavity1Axis.ArrayData(2) * (Cav1CavityDiaAtPort / 2 - 0.0001))
                             FlipDirect = True
                         Else
                             oIntersectionPt = mdlUCS.CreatePoint(swMathUtil, oIntersectionPt.ArrayData(0) - ConnectingCavity1Axis.ArrayData(0) * (Cav1CavityDiaAtPort / 2 - 0.0001), oIntersectionPt.ArrayData(1) - ConnectingCavity1Axis.ArrayData(1) * (Cav1CavityDiaAtPort / 2 - 0.0001), oIntersectionPt.ArrayData(2) - ConnectingCavity1Axis.ArrayData(2) * (Cav1CavityDiaAtPort / 2 - 0.0001))
