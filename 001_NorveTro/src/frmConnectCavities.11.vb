@@ -32,9 +32,11 @@ Partial Class frmConnectCavities
 
         If WallThickCavity Is Nothing = False Then
             Dim dWallThickNess As Double
-            ' An empty box means zero wall thickness. Non-numeric text makes CDbl throw.
+            ' An empty box means zero wall thickness. Non-numeric text changes nothing.
             If txtWallThickness.Text = "" Then
                 dWallThickNess = 0
+            ElseIf Not IsNumeric(txtWallThickness.Text) Then
+                Exit Sub
             Else
                 dWallThickNess = CDbl(txtWallThickness.Text) * UnitConverter
             End If

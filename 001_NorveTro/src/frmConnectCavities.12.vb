@@ -24,6 +24,8 @@ Partial Friend Class frmConnectCavities
         Dim dOffsetLength As Double
         If txtWallThickness.Text = "" Then
             dOffsetLength = 0
+        ElseIf Not IsNumeric(txtWallThickness.Text) Then
+            Exit Sub
         Else
             ' The entry is in display units, and UnitConverter turns it into model units. An empty
             ' box means no extra wall.

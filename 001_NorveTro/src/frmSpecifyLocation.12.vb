@@ -191,10 +191,11 @@ Partial Public Class frmSpecifyLocation
         If WallThickCavity IsNot Nothing Then
 
             Dim wallthickness As Double
-            ' An empty box means zero wall thickness. Text that is not numeric makes CDbl
-            ' throw.
+            ' An empty box means zero wall thickness. Text that is not numeric changes nothing.
             If txtWallThickness.Text = "" Then
                 wallthickness = 0
+            ElseIf Not IsNumeric(txtWallThickness.Text) Then
+                Exit Sub
             Else
                 wallthickness = CDbl(Me.txtWallThickness.Text) * UnitConverter
             End If

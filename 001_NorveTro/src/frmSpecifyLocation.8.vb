@@ -18,9 +18,11 @@ Partial Public Class frmSpecifyLocation
             Dim oWallThicknessCavity As classes.CavityData
             Dim dWallThick As Double
             ' An empty wall thickness means the hole is placed touching the tip. Non-numeric text
-            ' makes CDbl throw.
+            ' leaves the cavity where it is.
             If txtWallThickness.Text = "" Then
                 dWallThick = 0
+            ElseIf Not IsNumeric(txtWallThickness.Text) Then
+                Exit Sub
             Else
                 dWallThick = CDbl(txtWallThickness.Text) * UnitConverter
             End If
