@@ -334,6 +334,7 @@ Partial Public Class frmSpecifySlotLocation
 
         If Not oGraphics Is Nothing Then oGraphics.CleanUP()
         oGraphics = Nothing
+        If Not oSlotGraphics Is Nothing Then oSlotGraphics.CleanUP()
         oSlotGraphics = Nothing
 
         ' isCancel makes a selection event arriving during closing exit before any cavity is read.
