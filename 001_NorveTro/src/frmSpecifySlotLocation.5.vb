@@ -235,7 +235,7 @@ Partial Public Class frmSpecifySlotLocation
             End If
         End If
         If Me.ActiveControl Is cmdCancel Then Exit Sub
-        If (EvaluateToDouble(TxtSlDia.Text) <= 0) Then
+        If (EvaluateToDouble(TxtSlDepth.Text) <= 0) Then
             MsgBox(resManager.GetString("DiameterShouldBeNumericValueGreaterThanZero"), MsgBoxStyle.Information, "MDTools")
             eventArgs.Cancel = True
             TxtSlDepth.Focus()
