@@ -217,7 +217,7 @@ Partial Public Class frmSpecifySlotLocation
 
         If Not (Math.Round(EvaluateToDouble(oCavityData.GetCircleAngle(12)), 1) = 90) Then
             dEndDepth = EvaluateToDouble(oCavityData.GetCircleDepth(12)) + _
-                        (dStepDia / 2 / Math.Tan(EvaluateToDouble(oCavityData.GetCircleAngle(12)) * Math.PI / 180))
+                        (EvaluateToDouble(oCavityData.GetCircleDia(12)) / 2 / Math.Tan(EvaluateToDouble(oCavityData.GetCircleAngle(12)) * Math.PI / 180))
         Else
             dEndDepth = EvaluateToDouble(oCavityData.GetCircleDepth(12))
         End If
@@ -275,10 +275,6 @@ Partial Public Class frmSpecifySlotLocation
                         NextStepDia = GetNextStepDia(nStepIndex, oCavityData)
                         dEndDepth = dStepDepth + _
                                     ((dStepDia - NextStepDia) / 2 / Math.Tan(EvaluateToDouble(oCavityData.GetCircleAngle(nStepIndex)) * Math.PI / 180))
-
-                        If oCavityData.IsSunCavity = True Then
-                            dEndDepth = dEndDepth - EvaluateToDouble(oCavityData.OffsetDistance)
-                        End If
 
                         If Depth <= dEndDepth Then
                             StepIndex = nStepIndex
