@@ -99,6 +99,8 @@ Partial Public Class frmSpecifySlotLocation
         ' Screen updates are suspended while the boxes and cavity change. Every exception below is
         ' caught, so updates are always re-enabled.
         partDoc.ActiveView.EnableGraphicsUpdate = False
+        Dim strOldXVal As String = txtXVal.Text
+        Dim strOldYVal As String = txtYVal.Text
         Try
             ' Multiplying by the inverse of the coordinate system's transform turns the dragged
             ' model-space point into that system's local coordinates, so the X/Y boxes show local
@@ -115,6 +117,8 @@ Partial Public Class frmSpecifySlotLocation
             Catch ex As System.Exception
             End Try
         Catch ex As System.Exception
+            txtXVal.Text = strOldXVal
+            txtYVal.Text = strOldYVal
         End Try
         partDoc.ActiveView.EnableGraphicsUpdate = True
         partDoc.GraphicsRedraw2()
