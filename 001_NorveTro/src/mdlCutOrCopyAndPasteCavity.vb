@@ -214,9 +214,9 @@ Module mdlCutOrCopyAndPasteCavity
 
         Catch ex As Exception
         Finally
-            oCavityLibrary.CloseConn()
+            If Not oCavityLibrary Is Nothing Then oCavityLibrary.CloseConn()
             oCavityLibrary = Nothing
-            oCavityLibAddOns.CloseConn()
+            If Not oCavityLibAddOns Is Nothing Then oCavityLibAddOns.CloseConn()
             oCavityLibAddOns = Nothing
         End Try
     End Sub
@@ -414,9 +414,9 @@ Module mdlCutOrCopyAndPasteCavity
         Catch ex As Exception
             MsgBox(ex.Message)
         Finally
-            oCavityLibrary.CloseConn()
+            If Not oCavityLibrary Is Nothing Then oCavityLibrary.CloseConn()
             oCavityLibrary = Nothing
-            oCavityAddon.CloseConn()
+            If Not oCavityAddon Is Nothing Then oCavityAddon.CloseConn()
             oCavityAddon = Nothing
         End Try
     End Sub
