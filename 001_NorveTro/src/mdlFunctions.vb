@@ -526,7 +526,7 @@ Module mdlFunctions
         ' rather than an error. Example: plane z = 5 with normal (0,0,1), line from the origin
         ' along (0,0,1) gives (0,0,5).
         scaleFactor = nominator / denomintor
-        IntersectionofPlaneandLine = LinePoint.AddVector(LineVector.Normalise.Scale(scaleFactor))
+        IntersectionofPlaneandLine = LinePoint.AddVector(LineVector.Scale(scaleFactor))
     End Function
 
     ' Returns 0 if the Value is less than 0
@@ -565,7 +565,7 @@ Module mdlFunctions
                         '  The Depth is within the UDR.
                         ' comapring the dia of the cavity with that of the UDR
                         If Diameter < MOrificePlug.evaluateCircleDia(UDCol.Diameter) Then
-                            GetDiaIncludingMandatoryUCDia = UDCol.Diameter
+                            GetDiaIncludingMandatoryUCDia = MOrificePlug.evaluateCircleDia(UDCol.Diameter)
                             Exit Function
                         End If
                     End If

@@ -87,7 +87,7 @@ Public Class swTriadManipHdlrMoveCavity : Implements SolidWorks.Interop.swpublis
         ' parallel to the plane makes the divisor zero.
         Dim k As Double = PlanePoint.Subtract(LinePoint).Dot(PlaneNormal)
         k /= LineVector.Dot(PlaneNormal)
-        IntersectionofPlaneandLine = LinePoint.AddVector(LineVector.Normalise.Scale(k))
+        IntersectionofPlaneandLine = LinePoint.AddVector(LineVector.Scale(k))
     End Function
 
     Private Sub ISwManipulatorHandler_OnUpdateDrag(pManipulator As Object, handleIndex As Integer, newPosMathPt As Object) Implements ISwManipulatorHandler.OnUpdateDrag
