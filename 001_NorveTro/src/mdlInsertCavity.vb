@@ -228,6 +228,7 @@ Module mdlInsertCavity
                 End If
 
                 If UCaseN(oCavity2.CavityType) = "CV" Or UCaseN(oCavity2.CavityType) = "PORT" Then
+                    tempDepth = 0
                     Dim i As Int16 = 11
                     Do While i >= 1
                         If Not (oCavity2.GetCircleDepth(CShort(i)) = "") Then
