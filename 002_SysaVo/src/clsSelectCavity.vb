@@ -196,6 +196,7 @@ Friend Class clsSelectCavity
                 oFrmSelectCavity.cmdCancel.Top = CInt(1770 * oGraphics.DpiY / 1440)
                 oFrmSelectCavity.cmdOK.Top = CInt(1770 * oGraphics.DpiY / 1440)
                 oFrmSelectCavity.Height = CInt(2745 * oGraphics.DpiY / 1440)
+                oGraphics.Dispose()
                 oGraphics = Nothing
                 oFrmSelectCavity.IsRotateFPCommand = True
                 oFrmSelectCavity.ShowForm()
