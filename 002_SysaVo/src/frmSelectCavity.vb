@@ -199,6 +199,7 @@ Friend Class frmSelectCavity
 
             GC.Collect()
         Catch ex As Exception
+            myInstance = Nothing
             GC.Collect()
         End Try
     End Sub
