@@ -450,7 +450,7 @@ Public Class frmSelectMultipleCavities
     End Sub
 
     Private Sub lblCavity_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblCavity.Click
-        chkCavity.Checked = Not chkCavity.CheckState
+        chkCavity.Checked = Not chkCavity.Checked
     End Sub
 
     Public Sub deleteCavity(Optional ByVal oCavityObjectCollection As Collection = Nothing, Optional ByVal isCommandForWholeFootprint As Boolean = False)

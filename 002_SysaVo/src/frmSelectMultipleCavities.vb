@@ -71,9 +71,9 @@ Friend Class frmSelectMultipleCavities
     End Sub
 
     Private Sub chkCavity_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles chkCavity.CheckStateChanged
-        ' A failing API call does not stop the pick loop; execution carries on at the next
-        ' statement.
-        On Error Resume Next
+        ' A failing API call does not stop the pick loop; the current pick is dropped and the
+        ' loop waits for the next one.
+        On Error GoTo PickFailed
 
         ' Two elements, indices 0 and 1: faces and body features.
         Dim FilterArray(1) As Integer
@@ -217,6 +217,7 @@ Friend Class frmSelectMultipleCavities
                     End If
                     ' Emptying the selection brings the count back to zero, so the inner loop
                     ' waits for a fresh pick.
+NextPick:
                     Model.ClearSelection2(True)
                 End If
             Loop
@@ -224,6 +225,9 @@ Friend Class frmSelectMultipleCavities
             oCavity = Nothing
             oSelectedFace = Nothing
         End If
+        Exit Sub
+PickFailed:
+        Resume NextPick
     End Sub
 
     Public Sub SelectCavity(ByRef strCommandName As String, ByRef swApp As SolidWorks.Interop.sldworks.SldWorks)
@@ -296,7 +300,6 @@ Friend Class frmSelectMultipleCavities
                     cmdCancel_Click(sender, Nothing)
                 End If
             End If
-            Me.Dispose()
         Catch ex As Exception
 
         End Try
@@ -351,7 +354,7 @@ Friend Class frmSelectMultipleCavities
     End Sub
     Private Sub lblCavity_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles lblCavity.Click
         ' Clicking the label toggles the cavity button as if it were clicked.
-        chkCavity.Checked = Not chkCavity.CheckState
+        chkCavity.Checked = Not chkCavity.Checked
     End Sub
     ''' <summary>
     ''' Must be called before the constructor runs, since the constructor localizes controls through
