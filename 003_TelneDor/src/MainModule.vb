@@ -144,6 +144,7 @@ Module MainModule
                                 ' treated as planar.
                                 If swFace.GetSurface.IsPlane = False Then
                                     oDoc.ClearSelection2(True)
+                                    oApp.SetApplySelectionFilter(False)
                                     MsgBox(resManager.GetString("SelectAPlanarFace"), MsgBoxStyle.OkOnly, DIALOGBOXCAPTION)
                                     Exit Function
                                 End If
@@ -292,6 +293,7 @@ Module MainModule
                             Try
                                 If swFace.GetSurface.IsCylinder() = False Then
                                     oDoc.ClearSelection2(True)
+                                    oApp.SetApplySelectionFilter(False)
                                     MsgBox(resManager.GetString("SelectACylindricalFace"), MsgBoxStyle.OkOnly, DIALOGBOXCAPTION)
                                     Exit Function
                                 End If
@@ -306,6 +308,7 @@ Module MainModule
                                 swAxis2 = swAxis.GetSpecificFeature2
                             Else
                                 oDoc.ClearSelection2(True)
+                                oApp.SetApplySelectionFilter(False)
                                 MsgBox(resManager.GetString("SelectACylindricalFace"), MsgBoxStyle.OkOnly, DIALOGBOXCAPTION)
                                 Exit Function
 
@@ -319,6 +322,7 @@ Module MainModule
                                 swAxis2 = swAxis.GetSpecificFeature2
                             Else
                                 oDoc.ClearSelection2(True)
+                                oApp.SetApplySelectionFilter(False)
                                 MsgBox(resManager.GetString("SelectACylindricalFace"), MsgBoxStyle.OkOnly, DIALOGBOXCAPTION)
                                 Exit Function
                             End If
@@ -332,6 +336,7 @@ Module MainModule
                             bIsSelected = True
                         Else
                             oDoc.ClearSelection2(True)
+                            oApp.SetApplySelectionFilter(False)
                             MsgBox(resManager.GetString("SelectACylindricalFace"), MsgBoxStyle.OkOnly, DIALOGBOXCAPTION)
                             Exit Function
                         End If
