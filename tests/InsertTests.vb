@@ -69,6 +69,8 @@ Public Class InsertTests
         frm.txtComponentID.Text = "D2"
         frm.txtLibraryPath.Text = ""
         Assert.Equal({"Please select the Library Path."}, Messages(Sub() frm.cmdOK.PerformClick()))
+        ' Enter is the dialog's OK.
+        Assert.Equal({"Please select the Library Path."}, Messages(Sub() frm.AcceptButton.PerformClick()))
         Assert.Equal({"Select the Library Path."}, Messages(Sub() frm.cmdApply.PerformClick()))
         frm.txtLibraryPath.Text = IO.Path.GetTempPath()
         Assert.Equal({"Library database does not exist."}, Messages(Sub() frm.cmdApply.PerformClick()))

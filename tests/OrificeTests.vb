@@ -109,12 +109,12 @@ Public Class OrificeTests
         Assert.Equal(2, Holes(doc).Count)
     End Sub
     ''' <summary>The offset-hole form on the picked cavity: drill, offsets, OK.</summary>
-    Private Shared Function Offset(app As SldWorksClass, doc As ModelDoc2, unit As swLengthUnit_e, drill As String, x As String, y As String) As List(Of String)
+    Private Shared Function Offset(app As SldWorksClass, doc As ModelDoc2, unit As swLengthUnit_e, drill As String, x As String, y As String, Optional libName As String = "Drill Holes") As List(Of String)
         Return Messages(Sub()
                             FInsertOffsetHole.SetResourceManager(Res)
                             Dim frm As FInsertOffsetHole = FInsertOffsetHole.GetInstance(app, doc, unit)
                             frm.showForm()
-                            frm.lstLibraryName.SelectedItem = "Drill Holes"
+                            frm.lstLibraryName.SelectedItem = libName
                             frm.lstCavityName.SelectedItem = drill
                             frm.txtXVal.Text = x
                             frm.txtYVal.Text = y
@@ -153,7 +153,7 @@ Public Class OrificeTests
     End Sub
 
     <Fact>
-    Public Sub AnOffsetThatIsNoNumberOrAHoleAsWideAsTheCavityIsRefused()
+    Public Sub AnOffsetThatIsNoNumberAHoleAsWideAsTheCavityOrAFootprintIsRefused()
         Dim app As SldWorksClass = Nothing
         Dim doc As ModelDoc2 = NewPart(app)
         Dim host As Feature = Insert(app, doc, swLengthUnit_e.swMM, "Drill Holes", "DH 8", "D1", 0.05, -0.03)
@@ -161,6 +161,9 @@ Public Class OrificeTests
         Assert.Equal({Res.GetString("PleaseEnterAValidNumberForXOffset")}, Offset(app, doc, swLengthUnit_e.swMM, "DH 6", "1o", "0"))
         Pick(app, doc, host, swLengthUnit_e.swMM)
         Assert.Equal({Res.GetString("OffsetHoleDiaIsGreaterThanMaxDiaOfTheFirstCavity")}, Offset(app, doc, swLengthUnit_e.swMM, "DH 8", "3", "0"))
+        Pick(app, doc, host, swLengthUnit_e.swMM)
+        Assert.Equal({Res.GetString("CannotInsertAFootprintAsOffsetHole"), Res.GetString("NoCavitySelected") & " " & Res.GetString("PleaseSelectACavityToInsert")},
+                     Offset(app, doc, swLengthUnit_e.swMM, "D03 Footprint", "3", "0", "Cartridge Valves (Metric)"))
         Assert.Single(Holes(doc))
     End Sub
 

@@ -168,6 +168,15 @@ Public Class SlotTests
         ' Reaching past the parent's largest drill is refused (14 mm: 2.5 + 3 + 2 > 7 from the centre).
         Assert.Equal({Text("SlotIsOutsideTheParentCavityMaximumDrillDiameter")}, MoveSlot(app, doc, "2.5", "0", opened))
         Assert.Equal({0.0315, -0.021, 0}, Centre(Slots(app, doc, swLengthUnit_e.swMM).Single()))
+        ' A slot whose parent has been deleted is refused as the dialog opens.
+        CType(CObj(doc).FindFeature("V1-CV"), Feature).Select2(False, 0)
+        doc.DeleteSelection(False)
+        Dim frm As frmMove = Nothing
+        Assert.Equal({Text("ErrorInAccessingParentCavity")}, Messages(Sub()
+                                                                         frm = New frmMove(CType(app, SldWorks), doc, CType(CObj(doc).FindFeature("S1-SLOT"), Feature), swLengthUnit_e.swMM)
+                                                                         frm.ShowForm()
+                                                                     End Sub))
+        Assert.False(frm.Visible)
     End Sub
     <Fact>
     Public Sub SwapCarriesTheSlotWithItsCavity()
