@@ -127,7 +127,7 @@ Partial Public Class CavityByRevolution
 
         oSkPtrecent = swSkeSegAbove.GetStartPoint2()
         swptrecent = swSkeSegAbove.GetEndPoint2()
-        'Modified CR125 Label Placed across Port
+        'Label Placed across Port
         dYoffset = (swptrecent.Y + oSkPtrecent.Y) / 2
         ' The label sits 0.0127 left of the line's end, half way up. A Nothing result is retried
         ' once with the same arguments before the function gives up.
@@ -267,7 +267,6 @@ Partial Public Class CavityByRevolution
 
                             oSkPtrecent = oSSegArc.GetStartPoint2()
                             swptrecent = oSSegArc.GetEndPoint2()
-                            'Modified CR125 DimText for Dia was not Placed In Center.
                             dYoffset = (swptrecent.Y + oSkPtrecent.Y) / 2
                             swDisplayDimension = CreateDimensionNew(oSkPtrecent, swptrecent, swptrecent.X - 0.0127, dYoffset, 0, InvTransform)
                             If swDisplayDimension Is Nothing Then
@@ -354,7 +353,6 @@ Partial Public Class CavityByRevolution
                                     If oSSegArc1 Is Nothing = False Then
                                         oSkPtrecent = oSSegArc1.GetStartPoint2()
                                         swptrecent = oSSegArc1.GetEndPoint2()
-                                        'Modified CR125 DimText for Dia was not Placed In Center.
                                         dYoffset = (swptrecent.Y + oSkPtrecent.Y) / 2
                                         swDisplayDimension = CreateDimensionNew(oSkPtrecent, swptrecent, swptrecent.X - 0.0127, dYoffset, 0, InvTransform)
                                         If swDisplayDimension Is Nothing Then
@@ -432,7 +430,6 @@ Partial Public Class CavityByRevolution
 
                                         oSkPtrecent = oSSegArc2.GetStartPoint2()
                                         swptrecent = oSSegArc2.GetEndPoint2()
-                                        'Modified CR125 DimText for Dia was not Placed In Center.
                                         dYoffset = (swptrecent.Y + oSkPtrecent.Y) / 2
                                         swDisplayDimension = CreateDimensionNew(oSkPtrecent, swptrecent, swptrecent.X - 0.0127, dYoffset, 0, InvTransform)
                                         If swDisplayDimension Is Nothing Then
@@ -510,7 +507,6 @@ Partial Public Class CavityByRevolution
                                         swSSegArc = partDoc.CreateArc2(swptrecent.X + vartemp12 * 10, -cibeArcHt, 0, swptrecent.X, -cibeArcHt + vartemp12, 0, swptrecent.X, -cibeArcHt - vartemp12, 0, 1)
                                         oSkPtrecent = swSSegArc.GetStartPoint2()
                                         swptrecent = swSSegArc.GetEndPoint2()
-                                        'Modified CR125 DimText for Dia was not Placed In Center.
                                         dYoffset = (swptrecent.Y + oSkPtrecent.Y) / 2
                                         swDisplayDimension = CreateDimensionNew(oSkPtrecent, swptrecent, swptrecent.X - 0.0127, dYoffset, 0, InvTransform)
                                         If swDisplayDimension Is Nothing Then

@@ -374,8 +374,8 @@ Partial Public Class CavityByRevolution
 
                                 'Note :- In SW v>9xx, the sketch origin remains invariable i.e at 0,0,0. Thus while identifying a point to create orifice
                                 ' on, no data check is required(with CurveData for Orifice point coordinate) as orifice points are derived implicitly
-                                ' from selected points on centre line.(ET929600 in concern with this.)
-                                'The above principle is  no longer applied with v9.4.0 due to Alternation in Centreline Datum changes NEE26862
+                                ' from selected points on centre line.
+                                'The above principle is  no longer applied with v9.4.0 due to Alternation in Centreline Datum changes
                                 If IsTendsToZero(oPoint.ArrayData(0) - osk0Point.X) And IsTendsToZero(oPoint.ArrayData(1) - osk0Point.Y) And IsTendsToZero(oPoint.ArrayData(2) - osk0Point.Z) Then
                                     ' Setting the index past UBound ends the loop with osk0Point
                                     ' on the matching point. If no point matches, no constraint is added.

@@ -191,7 +191,7 @@ Partial Public Class CavityByRevolution
                 cutCircles(0, 0) = 1.001 * utility.EvaluateCircleDia(Trim(MOrificePlug.selectedCavityData.GetCircleDia(0)))
                 cutCircles(0, 1) = 0
                 cutCircles(0, 2) = 90
-                If MOrificePlug.selectedCavityData.GetCircleDia(12) = "" Then 'PDSDR3256
+                If MOrificePlug.selectedCavityData.GetCircleDia(12) = "" Then
                     cutCircles(1, 0) = MOrificePlug.selectedCavityData.GetCircleDia(0)
                     cutCircles(1, 1) = MOrificePlug.selectedCavityData.GetCircleDepth(0)
                     cutCircles(1, 2) = MOrificePlug.selectedCavityData.GetCircleAngle(0)
@@ -302,7 +302,7 @@ Partial Public Class CavityByRevolution
                 orificePlugCavity.FootPrintOEMName = MOrificePlug.selectedCavityData.FootPrintOEMName
             End If
             orificePlugCavity.CavityType = "CV"
-            orificePlugCavity.PortApplicationName = "CV" 'PDSDR3898
+            orificePlugCavity.PortApplicationName = "CV"
             ' The merged cavity takes over the parent's IDs and footprint ID, so it replaces
             ' the parent rather than adding a new cavity.
             orificePlugCavity.ComponentID = MOrificePlug.selectedCavityData.ComponentID
@@ -438,7 +438,6 @@ Partial Public Class CavityByRevolution
             ' confirmed.
             selectedCavityFace = CType(newCavSelectedEntity, Face2)
 
-            'SWCSSUP-2988
             newCavSelectedEntity = Nothing
 
             ''''****************************************  end of the copy ************************************

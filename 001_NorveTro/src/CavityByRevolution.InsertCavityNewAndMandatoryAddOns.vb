@@ -47,7 +47,6 @@ Partial Public Class CavityByRevolution
 
         strComponentFootprintID = oCavityStruct.ComponentID
         strCavName = strCavityName
-        'CORE Issue 1002 - Issue 1 - Start
         If NewCavityDepth > 0 Then
             If oCavityStruct.Circle1Dia = "" And oCavityStruct.Circle12Dia = "" Then
                 oCavityStruct.Circle0Depth = NewCavityDepth
@@ -87,7 +86,6 @@ Partial Public Class CavityByRevolution
                 End If
             End If
         End If
-        'CORE Issue 1002 - Issue 1 - End
 
         Dim i As Int32
 
@@ -354,7 +352,6 @@ Partial Public Class CavityByRevolution
                             For iterator As Int16 = 0 To slideFeatureIds.Length - 1
                                 oSelectedPortUnderCutProperty.UnderCutIndex = slideFeatureIds(iterator)
 
-                                'igv110 - 23 sep 2016 - ED7405000631002
                                 undercutProperty = New VESTDatabaseutility975.UnderCutProperty
                                 undercutProperty = oCavityAddon.GetUnderCutInfo(oSelectedPortUnderCutProperty.UnderCutIndex)
                                 slideFeatX = undercutProperty.UnderCutCenterOffset

@@ -44,7 +44,7 @@ Partial Public Class CavityByRevolution
 
                 oCavityFeatMgr.EnableFeatureTree = False
                 oCavityFeatMgr.EnableFeatureTreeWindow = False
-                ' //PR#23986 avoid re-draw before putting back cavity in case of ST
+                ' Avoid re-draw before putting back cavity in case of ST
                 oModelView.EnableGraphicsUpdate = False
 
 
@@ -101,7 +101,7 @@ Partial Public Class CavityByRevolution
                     Dim IsCavityCreated As Boolean
                     IsCavityCreated = False
 
-                    ' //PR#24995 check beta value when changing cavity type
+                    ' Check beta value when changing cavity type
                     isBaseLooked = False
                     ' Only a beta above zero counts as lapped, and the cavity's own beta is
                     ' checked before the collection's.
@@ -149,7 +149,7 @@ Partial Public Class CavityByRevolution
                     If IsCavityCreated = False Then
                         oCavityFeatMgr.EnableFeatureTree = True
                         oCavityFeatMgr.EnableFeatureTreeWindow = True
-                        ' //PR#23986 avoid re-draw before putting back cavity in case of ST
+                        ' Avoid re-draw before putting back cavity in case of ST
                         oModelView.EnableGraphicsUpdate = True
 
                         partDoc.SetDisplayWhenAdded(True)
@@ -172,7 +172,7 @@ Partial Public Class CavityByRevolution
                 partDoc.SetAddToDB(False)
                 oCavityFeatMgr.EnableFeatureTree = True
                 oCavityFeatMgr.EnableFeatureTreeWindow = True
-                ' //PR#23986 avoid re-draw before putting back cavity in case of ST
+                ' Avoid re-draw before putting back cavity in case of ST
                 oModelView.EnableGraphicsUpdate = True
                 oModelView.SuppressWaitCursorDuringRedraw = True
                 partDoc.UnLock()
@@ -188,7 +188,6 @@ Partial Public Class CavityByRevolution
 
     End Function
 
-    ' //PR#18064 removed unwanted function
     ' This function gets back the parameters saved in Instance file.
     Private Function GetBackCavityParameterFromOldcavityToNewcavity(ByVal oOldCavityStruct As CCavityStructure, ByRef newCavStructure As CCavityStructure _
                                                        , ByVal RetainSpotFace As Boolean, ByVal RetainDrillDia As Boolean, ByVal RetainDrillDepth As Boolean) As Boolean
@@ -199,8 +198,6 @@ Partial Public Class CavityByRevolution
 
 
                 newCavStructure.CavityIDMachining = oOldCavityStruct.CavityIDMachining
-                ' //PR#18145
-                ' //PR#22318 modified condition
 
                 newCavStructure.AngleAlpha = oOldCavityStruct.AngleAlpha
                 newCavStructure.AngleBeta = oOldCavityStruct.AngleBeta
@@ -236,7 +233,6 @@ Partial Public Class CavityByRevolution
                 ' Modify mode 
 
                 If RetainSpotFace Then
-                    ' Updated as part of PR#20956
                     If (UCaseN(oOldCavityStruct.CavityType) = "CV" Or UCaseN(oOldCavityStruct.CavityType) = "PORT") Then
                         If (UCaseN(newCavStructure.CavityType) = "CV" Or UCaseN(newCavStructure.CavityType) = "PORT") Then
                             ' The spot face depth is kept only when both types are CV or PORT and
@@ -288,8 +284,8 @@ Partial Public Class CavityByRevolution
                             ' depth 5 and Free3 2 leaves 30 - 13 = 17.
                             OlddrillDepth = OlddrillDepth - oldSunCavityDepth
                         End If
-                        ' // PR#23907 remove limiting the depth to max depth while retaining value during modify mode
-                        ' // PR#23927 added condition that new cavity is not Sun Cavity.
+                        ' Remove limiting the depth to max depth while retaining value during modify mode
+                        ' Added condition that new cavity is not Sun Cavity.
                         If Not newCavStructure.IsSunCavity Then
                             ' The old depth is kept only if it is strictly above the minimum drill
                             ' depth. Otherwise the minimum is used.
@@ -371,7 +367,7 @@ Partial Public Class CavityByRevolution
             newCavStructure.Port2NetName = oOldCavityData.Port2NetName
             newCavStructure.Port3NetName = oOldCavityData.Port3NetName
             newCavStructure.Port4NetName = oOldCavityData.Port4NetName
-            ' //PR#20124 to retain net names
+            ' To retain net names
             newCavStructure.Port5NetName = oOldCavityData.Port5NetName
             newCavStructure.Port6NetName = oOldCavityData.Port6NetName
 
@@ -467,7 +463,7 @@ Partial Public Class CavityByRevolution
                 ' ArrayData indices 0, 1 and 2 are X, Y and Z.
                 dblPositionArry = {oPoint.ArrayData(0) + StrPosition1, oPoint.ArrayData(1) + StrPosition2, oPoint.ArrayData(2) + StrPosition3}
 
-                ' // PR#25885 Aligning Middle of emboss text with center of cavity while elongating cavity towards left when facing onto the cavity with Y positive upwards
+                ' Aligning Middle of emboss text with center of cavity while elongating cavity towards left when facing onto the cavity with Y positive upwards
                 ' // Changes in function DecideFaceSide
                 If MoveXToCircle0Dia Then
                     ' Only the axes that were offset are rounded, to nDecimalLocation places in

@@ -145,7 +145,7 @@ Partial Public Module CommonFunctions
     Public Function IntFeild_onkeyPress(ByRef KeyAscii As Char, ByVal textBoxFeild As TextBox) As Boolean
         ' Inside the character class, \b means backspace and the doubled quote is a literal double
         ' quote. The hyphen at the end is literal, not a range.
-        Dim Pattern As New Regex("^[a-zA-Z0-9#*()_+=[\]{}|\\\/""\b, . -]*$") ')MIS0053273-Manage Rules-Restrict Alphabets
+        Dim Pattern As New Regex("^[a-zA-Z0-9#*()_+=[\]{}|\\\/""\b, . -]*$")
         Dim match As Match = Pattern.Match(KeyAscii)
         If (Not match.Success) Then
             Return True

@@ -233,10 +233,8 @@ Partial Public Class EditCavity
             oFootPrintSketch = oCavityFeature
 
             bRef = oCavityFeature.Select2(False, 0)
-            'this calling done for BUG-7392
             strTempCavitySketchName = oCavityFeature.Name
 
-            'BUG- 9975
             If Not oCavity.AddRefIDToFeature(oCavityFeature, "Cavity-ID-" & strComponentFootprintID & "-" & cavityStructure.PortApplicationName, cavityStructure.CavityID) Then
                 bCreateCavitySuccess = False
                 Return bCreateCavitySuccess
@@ -246,10 +244,8 @@ Partial Public Class EditCavity
 
             bRef = CType(oSelectionFace, SolidWorks.Interop.sldworks.Entity).Select4(False, oSelData_1)
 
-            'BUG- 9974
             oTriadPlane = oPartDoc.CreatePlaneAtOffset3(oUtility.ChangeValueInInternalUnit(0.0, LengthUnit), False, False)
 
-            'This calling is done for BUG-7392
             oOffsetPlaneFeature = oPartDoc.Extension.GetLastFeatureAdded
             oDim = oOffsetPlaneFeature.Parameter("D1")
             oOffsplaneDimID = oDim.Name
@@ -396,14 +392,12 @@ Partial Public Class EditCavity
                     Return bCreateCavitySuccess
                 End If
 
-                'BUG-13238
                 swRelation = oCavity.AddRelationOfType(oPoint, oSketchPoint, swConstraintType_e.swConstraintType_COINCIDENT)
                 oLine = oPartDoc.CreateLine2(oPoint.X, oPoint.Y, 0, _
                                          oSketchPoint.X + dCircle1_0Dia * Math.Cos(3.14159265358979 / 2.0 + dPlaneAngle) / 2.0, oSketchPoint.Y + dCircle1_0Dia * Math.Sin(3.14159265358979 / 2.0 + dPlaneAngle) / 2.0, 0)
                 oCircleSkSeg2 = oPartDoc.CreateLine2(oPoint.X, oPoint.Y, 0, oCenterpoint.X + dCircle1_0Dia / 2, oCenterpoint.Y, 0)
                 oCircle2 = oPartDoc.CreateLine2(oPoint.X, oPoint.Y, 0, oPoint.X + dCircle1_0Dia * Math.Cos(dPlaneAngle + 3.14159265358979 / 3) / 2.0, _
                                                      oPoint.Y + dCircle1_0Dia * Math.Sin(dPlaneAngle + 3.14159265358979 / 3) / 2.0, 0)
-                'end BUG-13238
 
                 oPoint = CObj(oLine).GetStartPoint2
                 oCenterpoint = CObj(oLine).GetEndPoint2
@@ -532,11 +526,9 @@ Partial Public Class EditCavity
                     Return bCreateCavitySuccess
                 End If
 
-                'BUG-13266
                 oFootprintAngleDim = oDispDim.GetDimension
                 oFootprintAngleText = oFootprintAngleDim.Name
                 oFootprintAngleDim.Value = 0
-                'end BUG-13266
 
                 mdlInsertCavity.FootPrintRotation = MOrificePlug.evaluateCircleDia(cavityStructure.FPEnvelopeAngle)
 
@@ -655,7 +647,6 @@ Partial Public Class EditCavity
 
                 'transform the selection point and the point into the sketch
                 swModelPoint = oInputModelCord.MultiplyTransform(oSketchTransMathPnt)
-                'BUG-8331
                 oLineStartModelPoint = oLineStartModelPoint.MultiplyTransform(oSketchTransMathPnt)
                 oLineEndModelPoint = oLineEndModelPoint.MultiplyTransform(oSketchTransMathPnt)
 
@@ -729,7 +720,6 @@ Partial Public Class EditCavity
 
             Else
 
-                'added for bug-10229
                 If Not bSuppressMessages Then
                     MsgBox(resManager.GetString("WorkPlaneDoesNotExist"), vbCritical, "MDTools")
                 End If
@@ -743,7 +733,6 @@ Partial Public Class EditCavity
             StrcavityName = oCavityFeature.Name
 
             oActSketch = oCavityFeature.GetSpecificFeature2
-            'BUG- 9975
             If (oActSketch.CheckFeatureUse(13, lFeatureUseCount, lwSketchusage) = 0) Then
 
                 iFeatureMgr = oPartDoc.FeatureManager
@@ -795,7 +784,6 @@ Partial Public Class EditCavity
                 sPortApplicationName = CommonFunctions.UCaseN(cavityStructure.CavityType)
             End If
 
-            'BUG- 9975
             If Not oCavity.NameCavity(strComponentFootprintID, sPortApplicationName, oFeat, bFlatFoot) Then
 
                 If Not bSuppressMessages Then
@@ -842,7 +830,6 @@ Partial Public Class EditCavity
                     End If
 
                 Else
-                    'it is added for BUG-10335
                     'clipdiametertext and oOffsplaneDimID comes as nothing in parameter oSWParamBeta
                     oSWParamBeta = oCavityAtt.GetParameter("CavityID")
                     If (oSWParamBeta Is Nothing) Then
@@ -983,7 +970,7 @@ Partial Public Class EditCavity
                 bRef = oCavityFeature.Select2(False, 0)
                 oPartDoc.EditSketch() ' entering sketch
 
-                'select point and Add Relation WIth EId point for BUG-7326
+                'select point and Add Relation WIth EId point
                 oPoint = oTargetSketchPoint
                 bRef = oPoint.Select4(False, oSelData_1)
                 bRef = oCornerpoint.Select4(True, oSelData_1)

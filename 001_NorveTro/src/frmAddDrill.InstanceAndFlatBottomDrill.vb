@@ -238,7 +238,6 @@ Partial Public Class frmAddDrill
                     If drillDia > lastCircleDia Then
                         MinDrillDepth = 0
                         'CHANGED MOST IMPORTANT FOR FIRST CIRCLE ONLY
-                        'BUG #5235
                         MaxDrillDepth = lastCircleDepth - (drillDia - lastCircleDia) / (2 * System.Math.Tan(drillAngle * AngleConverter / 180))
                         drillCircle = 0
                     Else

@@ -240,7 +240,7 @@ Partial Public Class frmAddModifyCavity
         Dim lstCirText As String
         frmTool.SetResourceManager(Me.resManager)
         ' With no step 12 diameter on the cavity data, the drill dialog is never shown.
-        If CavityDataToEdit.Circle12Dia <> "" Then 'PT46116-D Drill hole automatic insertion of minimum diameter tool in drill step12
+        If CavityDataToEdit.Circle12Dia <> "" Then 'Drill hole automatic insertion of minimum diameter tool in drill step12
             Dim toolType As Short 'TLAssembly.enumMDToolType
             toolType = 2
             frmTool.SetResourceManager(Me.resManager)
@@ -249,7 +249,7 @@ Partial Public Class frmAddModifyCavity
             ' LP cavities with a non-empty max-drill label use MaxCircle12Dia, and every other
             ' case uses Circle12Dia.
             If lblMaxDrillDia.Text.Trim <> "" And CavityDataToEdit.CavityType.ToUpperInvariant <> "BH" And CavityDataToEdit.CavityType.ToUpperInvariant = "LP" Then
-                ''pt 61838- invoking the drill tool with maxcicle12 as the minimum teh min dia 6.25- For lost pin hole the max circ12dia will be set to circle12 dia that is the case in form load
+                ''Invoking the drill tool with maxcicle12 as the minimum teh min dia 6.25- For lost pin hole the max circ12dia will be set to circle12 dia that is the case in form load
                 toolDia = oUtility.EvaluateCircleDia(CavityDataToEdit.MaxCircle12Dia)
             Else
                 toolDia = oUtility.EvaluateCircleDia(CavityDataToEdit.Circle12Dia)
@@ -675,8 +675,8 @@ Partial Public Class frmAddModifyCavity
 				' Step 12 is only checked against the step before it. Step 0 is only checked
 				' against the step after it.
 				If i <> 0 Then
-					'PT 66810D Added to include the validation msg.PT66810 H was taken as 7/16 and the drill tool diameter is taken as same, R&M 6 is selected when the dia of R & M 6 is selected and clicked on apply there will be an error
-					If inputValue >= inputLowerlimit Then 'pt 47228-using evaluatediaFunction
+					'Added to include the validation msg. H was taken as 7/16 and the drill tool diameter is taken as same, R&M 6 is selected when the dia of R & M 6 is selected and clicked on apply there will be an error
+					If inputValue >= inputLowerlimit Then
 						MsgBox(resManager.GetString("kStep") & i & " " & resManager.GetString("DiameterShouldBeLessThan") & " " & inputLowerlimit & resManager.GetString("AS4"), MsgBoxStyle.Information, "MDTools")
 						ValidateDiaValue = False
 						Exit Function

@@ -385,7 +385,6 @@ Partial Friend Class frmConnectCavities
                 Next inc
             End If
 
-            'For GR-49888
             If oCavity.IsSunCavity = True Then
 
                 PortDepthFormSurface = PortDepthFormSurface - SP2DDepth

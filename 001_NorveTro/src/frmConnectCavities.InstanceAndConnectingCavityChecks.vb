@@ -133,7 +133,6 @@ Partial Friend Class frmConnectCavities
                     End If
                     If (ConnectingCavity2 IsNot Nothing) Then
                         If IsVirtualCavity Then
-                            ' Issue 382 
                             If ConnectingCavity2.GetTypeName() = "BaseBody" Then
                                 PopulatePortNumberList(ConnectingCavityFace)
                                 'set checkstate to unchecked..Issue no 599

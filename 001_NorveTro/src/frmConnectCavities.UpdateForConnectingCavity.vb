@@ -60,7 +60,6 @@ Partial Friend Class frmConnectCavities
         dFinalDia = 0
 
 
-        'Fix for PTMD-114
         txtDrillDiameter.Text = txtDrillDiameter.Tag
 
         chkQdFlip.CheckState = System.Windows.Forms.CheckState.Unchecked
@@ -325,7 +324,6 @@ Partial Friend Class frmConnectCavities
                     CC1offset = 0
                 End If
 
-                'Fix for PTMD-11 - Incorrect CC2Offset
                 objCav.CavityCenterModelCord(CavPtCx)
                 oCav2CPt = CavPtCx
                 objCav.CavityAxis(CavAxisPR)
@@ -346,7 +344,7 @@ Partial Friend Class frmConnectCavities
                 CircleIndex = CShort(ComboConnectingCavity2Port.Text)
                 sNetNameCavity2 = objCav.GetPortNetName(CircleIndex)
 
-                GetPortDiaAndDepth(CircleIndex, Cav2PortDia, Cav2PortDepth, Cav2CavityDiaAtPort, Cav2isBottomPort, objCav, LengthUnit) 'Fix for PTMD-12
+                GetPortDiaAndDepth(CircleIndex, Cav2PortDia, Cav2PortDepth, Cav2CavityDiaAtPort, Cav2isBottomPort, objCav, LengthUnit)
 
                 Cav2CavityDiaAtPort = GetDiaIncludingMandatoryUCDia(objCav, Cav2PortDepth / UnitConverter, Cav2CavityDiaAtPort / UnitConverter) * UnitConverter
 
@@ -408,11 +406,10 @@ Partial Friend Class frmConnectCavities
                     iNewIndex -= 1
                 Loop
 
-                'Define depth of bottom port 2 body. This fix is for PTMD-418
+                'Define depth of bottom port 2 body.
                 If iNewIndex = 0 Or iNewIndex = 12 Then
                     maxPortDepth = MOrificePlug.evaluateCircleDia(objCav.GetCircleDepth(iNewIndex)) * UnitConverter
                 Else
-                    'Fix for PTM-365 - Wrong values are being calculated for the cavity shows while connecting two cavities using EE option.
                     maxPortDepth = (MOrificePlug.evaluateCircleDia(objCav.GetCircleDepth(iNewIndex)) + MOrificePlug.evaluateCircleDia(objCav.GetCircleDepth(0))) * UnitConverter
                 End If
 
@@ -883,7 +880,7 @@ Partial Friend Class frmConnectCavities
                     'center point of the closest ordinate and then determine which cavity can
                     'connect with the other
                     If ParReturnPt1 > 0 And ParReturnPt1 < 1 And ParReturnPt2 > 0 And ParReturnPt2 < 1 Then
-                        'Fix for PTMD-83 - Least distance considers the depth of cavity in direction of cavity axis for jumper if the drill dia is bigger or smaller than the parent cavity
+                        'Least distance considers the depth of cavity in direction of cavity axis for jumper if the drill dia is bigger or smaller than the parent cavity
                         GetIntersectionPoints(swMathUtil, oCavPtWRTCav1, _
                                               CreatePoint(swMathUtil, oCavPtWRTCav1.ArrayData(0) + dFinalDepth * oCavityAxis.ArrayData(0), _
                                                                       oCavPtWRTCav1.ArrayData(1) + dFinalDepth * oCavityAxis.ArrayData(1), _
@@ -903,7 +900,7 @@ Partial Friend Class frmConnectCavities
                         If tempDistOffset < LeastDist1 Then
                             LeastDist1 = tempDistOffset
                         End If
-                        'Fix for PTMD-83 - Least distance considers the depth of cavity in direction of cavity axis for jumper if the drill dia is bigger or smaller than the parent cavity
+                        'Least distance considers the depth of cavity in direction of cavity axis for jumper if the drill dia is bigger or smaller than the parent cavity
                         GetIntersectionPoints(swMathUtil, oCavPtWRTCav2, _
                                               CreatePoint(swMathUtil, oCavPtWRTCav2.ArrayData(0) + dFinalDepth * oCavityAxis.ArrayData(0), _
                                                                       oCavPtWRTCav2.ArrayData(1) + dFinalDepth * oCavityAxis.ArrayData(1), _
@@ -1054,7 +1051,7 @@ Partial Friend Class frmConnectCavities
 
             ' If parsing the text boxes fails, the exception is swallowed and the point keeps its
             ' unrounded coordinates.
-            Try 'Fix for PTMD-26
+            Try
                 Dim arrLocalArray As Double() = oNewCavityCenterPt.ArrayData
                 arrLocalArray(0) = CommonFunctions.CDouble(txtXVal.Text) * UnitConverter
                 arrLocalArray(1) = CommonFunctions.CDouble(txtYVal.Text) * UnitConverter
@@ -1126,7 +1123,7 @@ Partial Friend Class frmConnectCavities
                             ' The optimiser's MaxEEOrificeDia is an upper cap. The tool is picked
                             ' again after capping.
                             If dOptimumDia > MaxEEOrificeDia Then
-                                'this fix is for PTMD-1337 While insert cavity with max optimum dia can produce orifice with dia 0.0754 for the scenario  where more than 5 cavity connect by cc1 lines.
+                                'While insert cavity with max optimum dia can produce orifice with dia 0.0754 for the scenario  where more than 5 cavity connect by cc1 lines.
                                 dOptimumDia = MaxEEOrificeDia
                                 strDrillDia = Math.Round(dOptimumDia, 4)
                                 If oLayoutVariables.UseStandardDiameter Then
@@ -1172,7 +1169,7 @@ Partial Friend Class frmConnectCavities
 SetDia:
             ' The same LastStepDia cap applies on every path, including a skipped or failed
             ' optimisation.
-            If LastStepDia < CDbl(strDrillDia) And LastStepDia > 0 Then 'Fix for PTMD-92 - Cavity Connected to another sway cavity iexcorrectly using max cap
+            If LastStepDia < CDbl(strDrillDia) And LastStepDia > 0 Then
                 strDrillDia = LastStepDia - 0.0001
             End If
             ' Skipped when the optimum path already picked a standard tool.
@@ -1260,7 +1257,7 @@ SetDia:
                             objCavData = Nothing
                             cpt = Nothing
                         Else
-                            PopulateFPDataNew(swApp, partDoc, oCavDataConnCavity, objCavds, LengthUnit, False, False) ' PTMD-450
+                            PopulateFPDataNew(swApp, partDoc, oCavDataConnCavity, objCavds, LengthUnit, False, False)
                             CopyDataInStructureFromCavity(oCavDataConnCavity, oCavityStruct1, False, True)
                             oCavityStruct1.FPEnvelopeAngle = oCavDataConnCavity.GetFootprintRotationAngle
                             oGraphics.CreateGraphicsFromData(Nothing, oCavityStruct1, objCavds, oCenterpoint, oFaceForCavity, False, False)

@@ -200,7 +200,6 @@ Partial Friend Class frmConnectCavities
         oGraphics = New CreateGraphics(swApp, partDoc, LengthUnit)
         oUtil = New Utility
         oLayoutVariables = New LayoutVariables(swApp, partDoc)
-        'CGL-238
         objEEOpt = oLayoutVariables.GetEnergyEfficiencyOptionsFromPart(swApp, partDoc)
         ' Precision is read once here, so changes made to the document while the dialog is open
         ' are not picked up.

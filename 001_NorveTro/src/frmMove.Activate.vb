@@ -164,7 +164,6 @@ Partial Public Class frmMove
         ' write these finer values back.
         Dim strMoveXdistance As String = Math.Round(oUtil.GetValueFromInternalUnit(oNewCavityCenter.ArrayData(0), LengthUnit), 5)
         Dim strMoveYdistance As String = Math.Round(oUtil.GetValueFromInternalUnit(oNewCavityCenter.ArrayData(1), LengthUnit), 5)
-        '#1578 : provided decimal location in move dialog
         txtDistX.Text = Math.Round(oUtil.GetValueFromInternalUnit(oNewCavityCenter.ArrayData(0), LengthUnit), mdlFunctions.nDecimalLocation)
         txtDistY.Text = Math.Round(oUtil.GetValueFromInternalUnit(oNewCavityCenter.ArrayData(1), LengthUnit), mdlFunctions.nDecimalLocation)
 

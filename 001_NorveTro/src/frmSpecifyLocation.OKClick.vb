@@ -116,7 +116,6 @@ Partial Public Class frmSpecifyLocation
 
         Else
 
-            ' MD-662 : Starts
             If evaluateCircleDia(oCavityStruct.MaxCircle12Dia) > 0 Then
                 ' The upper limit applies only when MaxCircle12Dia evaluates above zero. A
                 ' diameter equal to it is accepted.
@@ -125,7 +124,6 @@ Partial Public Class frmSpecifyLocation
                     txtDrillDiameter.Focus() : Exit Sub
                 End If
             End If
-            ' MD-662 : Ends
 
             If LastStepDia > 0 And LastStepDia <= evaluateCircleDia(txtDrillDiameter.Text) Then
 
@@ -160,7 +158,6 @@ Partial Public Class frmSpecifyLocation
             End Try
 
             Try
-                'SS-936 : Starts
                 If IsNumeric(txtXVal.Text) = True And IsNumeric(txtYVal.Text) = True Then
                     ' The location is applied only when X and Y are both numeric. Otherwise the
                     ' method returns with the buttons still enabled, so the values can be
@@ -168,7 +165,6 @@ Partial Public Class frmSpecifyLocation
                     ChangeCavityLocation(True, False, False, False)
                 Else
                     Exit Sub
-                    'SS-936 : Ends
                 End If
             Catch ex As Exception
                 MsgBox(ex.Message, MsgBoxStyle.Critical, "MDTools")
@@ -204,9 +200,7 @@ Partial Public Class frmSpecifyLocation
                 Dim objFtMgr As SolidWorks.Interop.sldworks.FeatureManager
                 Dim oMathUtil As SolidWorks.Interop.sldworks.MathUtility
 
-                ' -- Start code : bug 1141260
                 If strCommandName <> "Insert Cavity" Then partDoc.Extension.StartRecordingUndoObject()
-                ' -- End code : bug 1141260
 
                 If Not ConnectingCavity1 Is Nothing Then
 
@@ -466,7 +460,7 @@ Partial Public Class frmSpecifyLocation
                             objVirtualFeat.InsertCavity(oFaceToInsert, oPointToInsert, FootPrintRotation, True, True)
                         End If
 
-                        ' SS-1964 : force insert the mandatory items of the newly created virtual part
+                        ' Force insert the mandatory items of the newly created virtual part
                         Try
                             Call InsertMandatoryORingIfExistForVirtualCavity(swApp, oCavityStruct, oCavityStructColl)
                             Call InsertMandatoryUnderCutIfExistForVirtualCavity(swApp, oCavityStruct, oCavityStructColl)
@@ -517,7 +511,6 @@ Partial Public Class frmSpecifyLocation
 
                 End If
 
-                'SS-1018
                 '------------------------------
                 Try
                     ' If ConnectingCavity1 is Nothing, the type name call throws and the catch
@@ -593,7 +586,7 @@ Partial Public Class frmSpecifyLocation
                     If (IsVirtualCavity = True) Then partDoc.ClearUndoList()
                 End If
 
-                ' MD1080175: activate the browser
+                ' Activate the browser
                 Dim objBrowser
                 Try
                     ' The add-in is looked up by its registered name and called late-bound. Any
