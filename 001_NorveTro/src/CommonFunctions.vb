@@ -247,8 +247,7 @@ Partial Public Module CommonFunctions
         swAppObj.SetSelectionFilters(vCurrentSelectionFilter, False)
 
         Dim aSelectFilter(0) As Integer
-        ' Value 2 is the face filter, as marked in SetCavityAndSketchSelectionFilters.
-        aSelectFilter(0) = 2
+        aSelectFilter(0) = swSelectType_e.swSelFACES
         swAppObj.SetUserPreferenceToggle(204, True)
         swAppObj.SetSelectionFilters(aSelectFilter, True)
         swAppObj.SetApplySelectionFilter(True)
@@ -261,7 +260,7 @@ Partial Public Module CommonFunctions
         swAppObj.SetSelectionFilters(vCurrentSelectionFilter, False)
 
         Dim aSelectFilter(0) As Integer
-        aSelectFilter(0) = CInt(swSelectType_e.swSelVERTICES)
+        aSelectFilter(0) = swSelectType_e.swSelVERTICES
         swAppObj.SetUserPreferenceToggle(204, True)
         swAppObj.SetSelectionFilters(aSelectFilter, True)
         swAppObj.SetApplySelectionFilter(True)
@@ -274,8 +273,8 @@ Partial Public Module CommonFunctions
         bCurrentSelectionFilterStatus = swAppObj.GetApplySelectionFilter()
         swAppObj.SetSelectionFilters(vCurrentSelectionFilter, False)
         Dim aSelectFilter(1) As Integer
-        aSelectFilter(0) = 2
-        aSelectFilter(1) = 22
+        aSelectFilter(0) = swSelectType_e.swSelFACES
+        aSelectFilter(1) = swSelectType_e.swSelBODYFEATURES
         swAppObj.SetUserPreferenceToggle(204, True)
         swAppObj.SetSelectionFilters(aSelectFilter, True)
         swAppObj.SetApplySelectionFilter(True)
@@ -289,7 +288,7 @@ Partial Public Module CommonFunctions
         If swAppObj Is Nothing Then Exit Sub
         swAppObj.SetSelectionFilters(swAppObj.GetSelectionFilters(), False)
         Dim aSelectFilter(0) As Integer
-        aSelectFilter(0) = 2
+        aSelectFilter(0) = swSelectType_e.swSelFACES
         swAppObj.SetUserPreferenceToggle(204, True)
         swAppObj.SetSelectionFilters(aSelectFilter, True)
         swAppObj.SetApplySelectionFilter(True)
@@ -303,7 +302,7 @@ Partial Public Module CommonFunctions
         bEnableSelectionThruTransparency = swAppObj.GetUserPreferenceToggle(204)
         swAppObj.SetSelectionFilters(swAppObj.GetSelectionFilters(), False)
         Dim aSelectFilter(0) As Integer
-        aSelectFilter(0) = 1
+        aSelectFilter(0) = swSelectType_e.swSelEDGES
         ' Unlike the face and cavity setters, this one turns toggle 204 off.
         swAppObj.SetUserPreferenceToggle(204, False)
         swAppObj.SetSelectionFilters(aSelectFilter, True)
@@ -315,8 +314,8 @@ Partial Public Module CommonFunctions
         bEnableSelectionThruTransparency = swAppObj.GetUserPreferenceToggle(204)
         swAppObj.SetSelectionFilters(swAppObj.GetSelectionFilters(), False)
         Dim aSelectFilter(1) As Integer
-        aSelectFilter(0) = 1
-        aSelectFilter(1) = 2
+        aSelectFilter(0) = swSelectType_e.swSelEDGES
+        aSelectFilter(1) = swSelectType_e.swSelFACES
         swAppObj.SetUserPreferenceToggle(204, True)
         swAppObj.SetSelectionFilters(aSelectFilter, True)
         swAppObj.SetApplySelectionFilter(True)
@@ -329,12 +328,11 @@ Partial Public Module CommonFunctions
             bCurrentSelectionFilterStatus = swAppObj.GetApplySelectionFilter()
             swAppObj.SetSelectionFilters(vCurrentSelectionFilter, False)
             Dim arrSelectFilter(0) As Integer
-            arrSelectFilter(0) = 2
+            arrSelectFilter(0) = swSelectType_e.swSelFACES
             If AllowSketch Then
-                ' Grows the array from one to two entries, so sketches (9) are added next to faces
-                ' (2).
+                ' Grows the array from one to two entries, so sketches are added next to faces.
                 ReDim Preserve arrSelectFilter(arrSelectFilter.Length)
-                arrSelectFilter(1) = 9 'sketches
+                arrSelectFilter(1) = swSelectType_e.swSelSKETCHES
             End If
             swAppObj.SetUserPreferenceToggle(204, False)
             swAppObj.SetSelectionFilters(arrSelectFilter, True)
@@ -347,7 +345,7 @@ Partial Public Module CommonFunctions
         bEnableSelectionThruTransparency = swAppObj.GetUserPreferenceToggle(204)
         swAppObj.SetSelectionFilters(swAppObj.GetSelectionFilters(), False)
         Dim aSelectFilter(0) As Integer
-        aSelectFilter(0) = 9
+        aSelectFilter(0) = swSelectType_e.swSelSKETCHES
         swAppObj.SetUserPreferenceToggle(204, True)
         swAppObj.SetSelectionFilters(aSelectFilter, True)
         swAppObj.SetApplySelectionFilter(True)
@@ -358,8 +356,8 @@ Partial Public Module CommonFunctions
         bEnableSelectionThruTransparency = swAppObj.GetUserPreferenceToggle(204)
         swAppObj.SetSelectionFilters(swAppObj.GetSelectionFilters(), False)
         Dim aSelectFilter(1) As Integer
-        aSelectFilter(0) = 9 'sketches
-        aSelectFilter(1) = 2 'face
+        aSelectFilter(0) = swSelectType_e.swSelSKETCHES
+        aSelectFilter(1) = swSelectType_e.swSelFACES
         swAppObj.SetUserPreferenceToggle(204, True)
         swAppObj.SetSelectionFilters(aSelectFilter, True)
         swAppObj.SetApplySelectionFilter(True)

@@ -174,12 +174,12 @@ Partial Public Class frmAllignCavity
                         ' Index GetSelectedObjectCount is the newest item; a face resolves to its
                         ' owning feature, a tree item is taken as the feature itself, and anything
                         ' else is ignored.
-                        If swSelMgr.GetSelectedObjectType2(swSelMgr.GetSelectedObjectCount) = 2 Then   ' Get the selection
+                        If swSelMgr.GetSelectedObjectType2(swSelMgr.GetSelectedObjectCount) = swSelectType_e.swSelFACES Then   ' Get the selection
 
                             oface = swSelMgr.GetSelectedObject5(swSelMgr.GetSelectedObjectCount)
                             oChildFeat = oface.GetFeature
 
-                        ElseIf swSelMgr.GetSelectedObjectType2(swSelMgr.GetSelectedObjectCount) = 22 Then    ' swTreeControl=22
+                        ElseIf swSelMgr.GetSelectedObjectType2(swSelMgr.GetSelectedObjectCount) = swSelectType_e.swSelBODYFEATURES Then
                             oChildFeat = swSelMgr.GetSelectedObject5(swSelMgr.GetSelectedObjectCount)
 
                         Else
@@ -344,13 +344,13 @@ ExitSub:
                         If isCancel Then GoTo ExitSub
 
 
-                        If swSelMgr.GetSelectedObjectType2(swSelMgr.GetSelectedObjectCount) = 2 Then   ' Get the selection
+                        If swSelMgr.GetSelectedObjectType2(swSelMgr.GetSelectedObjectCount) = swSelectType_e.swSelFACES Then   ' Get the selection
 
                             oface = swSelMgr.GetSelectedObject5(swSelMgr.GetSelectedObjectCount)
 
                             oCavWith = oface.GetFeature
 
-                        ElseIf swSelMgr.GetSelectedObjectType2(swSelMgr.GetSelectedObjectCount) = 22 Then
+                        ElseIf swSelMgr.GetSelectedObjectType2(swSelMgr.GetSelectedObjectCount) = swSelectType_e.swSelBODYFEATURES Then
                             oCavWith = swSelMgr.GetSelectedObject5(swSelMgr.GetSelectedObjectCount)
 
                         End If

@@ -393,7 +393,7 @@ Public Class frmCutPaste
                 If Not isCancel Then
                     ' The last selected item is used. Selection type 2 is a face, which is
                     ' resolved to its owning feature.
-                    If swSelMgr.GetSelectedObjectType2(swSelMgr.GetSelectedObjectCount) = 2 Then
+                    If swSelMgr.GetSelectedObjectType2(swSelMgr.GetSelectedObjectCount) = swSelectType_e.swSelFACES Then
                         oFace = swSelMgr.GetSelectedObject5(swSelMgr.GetSelectedObjectCount)
                         ofeat = oFace.GetFeature
                     Else

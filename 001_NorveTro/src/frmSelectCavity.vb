@@ -419,10 +419,10 @@ ExitFunction:
                     ' Selection indexes are 1-based, so GetSelectedObjectCount is the index of the
                     ' most recent pick. A picked face is turned into its owning feature, type 22
                     ' is used as the feature directly, and any other type is ignored.
-                    If swSelMgr.GetSelectedObjectType2(swSelMgr.GetSelectedObjectCount) = 2 Then
+                    If swSelMgr.GetSelectedObjectType2(swSelMgr.GetSelectedObjectCount) = swSelectType_e.swSelFACES Then
                         oFace2 = swSelMgr.GetSelectedObject5(swSelMgr.GetSelectedObjectCount)
                         oFeat = oFace2.GetFeature
-                    ElseIf swSelMgr.GetSelectedObjectType2(swSelMgr.GetSelectedObjectCount) = 22 Then
+                    ElseIf swSelMgr.GetSelectedObjectType2(swSelMgr.GetSelectedObjectCount) = swSelectType_e.swSelBODYFEATURES Then
                         oFeat = swSelMgr.GetSelectedObject5(swSelMgr.GetSelectedObjectCount)
                     Else
                         oFeat = Nothing
