@@ -136,6 +136,8 @@ Partial Public Class frmSpecifyLocation
             End If
 
 
+            ' The location is applied only when X and Y are both numeric. Otherwise the method
+            ' returns with the buttons and the manipulator kept, so the values can be corrected.
             If Not (IsNumeric(txtXVal.Text) And IsNumeric(txtYVal.Text)) Then Exit Sub
 
             ' -- Dispose local variables
@@ -158,14 +160,7 @@ Partial Public Class frmSpecifyLocation
             End Try
 
             Try
-                If IsNumeric(txtXVal.Text) = True And IsNumeric(txtYVal.Text) = True Then
-                    ' The location is applied only when X and Y are both numeric. Otherwise the
-                    ' method returns with the buttons still enabled, so the values can be
-                    ' corrected.
-                    ChangeCavityLocation(True, False, False, False)
-                Else
-                    Exit Sub
-                End If
+                ChangeCavityLocation(True, False, False, False)
             Catch ex As Exception
                 MsgBox(ex.Message, MsgBoxStyle.Critical, "MDTools")
                 CreateManipulator()

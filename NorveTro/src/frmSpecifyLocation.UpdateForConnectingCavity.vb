@@ -525,14 +525,8 @@ Partial Public Class frmSpecifyLocation
                                 dPoint2ToBottomPort2 = GetDistanceBetweenPoints(oCav2CPt, oEndPt1)
                                 ' Temporary bodies preview the bottom-port drilling of both
                                 ' cavities in the net color.
-                                If Not oBottomPrtCav1 Is Nothing Then
-                                    oBottomPrtCav1.Hide(partDoc)
-                                    oBottomPrtCav1 = Nothing
-                                End If
-                                If Not oBottomPrtCav2 Is Nothing Then
-                                    oBottomPrtCav2.Hide(partDoc)
-                                    oBottomPrtCav2 = Nothing
-                                End If
+                                If Not oBottomPrtCav1 Is Nothing Then oBottomPrtCav1.Hide(partDoc)
+                                If Not oBottomPrtCav2 Is Nothing Then oBottomPrtCav2.Hide(partDoc)
                                 oBottomPrtCav1 = CreateBodyForBottomPort(swApp.GetModeler, oCav1P1Pt, dCav1BottomCircleDia, dCavity1Depth, Cav1TipDepth, oCav1Axis)
                                 oBottomPrtCav2 = CreateBodyForBottomPort(swApp.GetModeler, oCav2P1Pt, dCav2BottomCircleDia, dCavity2Depth, Cav2TipDepth, oCav2Axis)
 
