@@ -212,6 +212,19 @@ Public Class FootprintJobsTests
     End Sub
 
     <Fact>
+    Public Sub ShowIDLabelsFootprintMembersWhoseSelectionSketchIsGone()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = TwoFootprints(app)
+        Feat(doc, "FOOTPRINTREFFEATUREID-F1-P").Select2(False, 0)
+        doc.EditDelete()
+        Dim frm As frmShowID = frmShowID.GetInstance(app, doc, swLengthUnit_e.swMM)
+        frm.ShowForm()
+        Assert.Empty(Messages(Sub() frm.butShow.PerformClick()))
+        Assert.Contains("F1-A", CType(CObj(doc).Notes, List(Of NoteClass)).Select(Function(n) n.Text))
+        frm.Close()
+    End Sub
+
+    <Fact>
     Public Sub LocatingABoltHoleGroupHighlightsOnlyItAndOKClearsIt()
         Dim app As SldWorksClass = Nothing
         Dim doc As ModelDoc2 = TwoFootprints(app)

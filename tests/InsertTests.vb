@@ -54,6 +54,24 @@ Public Class InsertTests
     End Sub
 
     <Fact>
+    Public Sub AnEdgeAsSecondReferenceWithNoFirstReferenceSaysWhatWentWrong()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = NewPart(app)
+        Dim top As Face2 = FaceWithNormal(doc, 0, 0, 1)
+        Dim frm As New frmInsertCavity(app, doc, swLengthUnit_e.swMM)
+        Assert.Empty(Messages(Sub() frm.ShowForm()))
+        frm.lstLibraryName.SelectedItem = "Drill Holes"
+        frm.lstCavityName.SelectedItem = "DH 8"
+        frm.txtComponentID.Text = "D1"
+        Assert.Empty(Messages(Sub() frm.cmdOK.PerformClick()))
+        Dim loc As frmSpecifyLocation = Application.OpenForms.OfType(Of frmSpecifyLocation)().Single()
+        Assert.Empty(Messages(Sub() CObj(doc).HostSelect(top, 0.03, -0.02, 0)))
+        loc.chkSelectReferenceY.Checked = True
+        Assert.Single(Messages(Sub() CObj(doc).HostSelect(top.GetEdges()(0), 0, 0, 0)))
+        loc.cmdCancel.PerformClick()
+    End Sub
+
+    <Fact>
     Public Sub CheckedMistakesStopTheInsertWithTheirMessage()
         Dim app As SldWorksClass = Nothing
         Dim doc As ModelDoc2 = NewPart(app)

@@ -42,4 +42,31 @@ Public Class PickerTests
         Dim picked As Collection = New SysaVo.Utility(app, doc, swLengthUnit_e.swMM).SelectObject(SysaVo.Utility.SelectionObject.Cavity, Nothing, False, False, False, "", 3, Nothing, Nothing)
         Assert.Equal({"S2-DH", "D1-DH"}, picked.Cast(Of Feature).Select(Function(f) f.Name))
     End Sub
+
+    <Fact>
+    Public Sub FacePickerKeepsThePlanarFaceWhenACurvedOneIsPickedAfterIt()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As PartDocClass = Part(app)
+        Dim top As Face2 = FaceWithNormal(doc, 0, 0, 1)
+        Later(Sub()
+                  doc.HostSelect(top, 0.05, -0.04, 0)
+                  Later(Sub()
+                            doc.HostSelect(doc.FindFeature("S2-DH").Faces.First(Function(f) Not f.IsPlanar))
+                            Later(Sub() Application.OpenForms.OfType(Of SysaVo.frmSelectFace)().Single().cmdOK.PerformClick())
+                        End Sub)
+              End Sub)
+        Dim picked As Collection = New SysaVo.Utility(app, doc, swLengthUnit_e.swMM).SelectObject(SysaVo.Utility.SelectionObject.Face, Nothing, False, False, False, "", 0, Nothing, Nothing)
+        For Each picker In Application.OpenForms.OfType(Of SysaVo.frmSelectFace)().ToList() : picker.Dispose() : Next
+        Assert.Same(top, picked(1))
+    End Sub
+
+    <Fact>
+    Public Sub FacePickerClosedByTheUserPutsTheTransparencyPreferenceBack()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = NewPart(app)
+        Later(Sub() Application.OpenForms.OfType(Of SysaVo.frmSelectFace)().Single().Close())
+        Dim picked As Collection = New SysaVo.Utility(app, doc, swLengthUnit_e.swMM).SelectObject(SysaVo.Utility.SelectionObject.Face, Nothing, False, False, False, "", 0, Nothing, Nothing)
+        Assert.Equal(0, picked.Count)
+        Assert.False(app.GetUserPreferenceToggle(swUserPreferenceToggle_e.swSelectionThroughTransparent))
+    End Sub
 End Class

@@ -206,7 +206,7 @@ ForSlotLoop:
                 If CAxis Is Nothing Then
                     oCavity.CavityAxis(CAxis)
                 End If
-                DrawSlot(CP, attachedToCavityID, oSlotCavityColl(oSlotIndexInColl).Circle0Dia, oSlotCavityColl(oSlotIndexInColl).Circle0Depth, oSlotCavityColl(oSlotIndexInColl).Circle0Angle, oSlotCavityColl(oSlotIndexInColl).AngleAlpha, oSlotCavityColl(oSlotIndexInColl).Port1NetName, SlotCompID, GetMachiInfoInArray(oSlotCavityColl(oSlotIndexInColl)), oSlotCavityColl(oSlotIndexInColl).CavityIDMachining, oSlotCavityColl(oSlotIndexInColl).CavityID)
+                DrawSlot(CP, attachedToCavityID, oSlotCavityColl(oSlotIndexInColl).Circle0Dia, oSlotCavityColl(oSlotIndexInColl).Circle0Depth, oSlotCavityColl(oSlotIndexInColl).Circle0Angle, oSlotCavityColl(oSlotIndexInColl).AngleAlpha, oSlotCavityColl(oSlotIndexInColl).Port1NetName, SlotCompID, GetMachiInfoInArray(oSlotCavityColl(oSlotIndexInColl)), oSlotCavityColl(oSlotIndexInColl).CavityIDMachining, SlotCavID)
 
             End If
         Catch ex As Exception

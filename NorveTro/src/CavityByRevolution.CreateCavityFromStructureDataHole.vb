@@ -273,6 +273,7 @@ Partial Public Class CavityByRevolution
                 blnIsCavIsFP = True
                 If Not CreateIntoRevolveIfAdvancefailed(oSelectionFace, oSelectionPoint, cavityStructure, strComponentFootprintID, Attname, swConPoint, swRefPlane, oOffsetPlaneFeature, ObjectPoint3, autoAxisLine, PortApplicationName, x1, oRevolveFPSketchFeat, oWorkPlaneFeature, strClickWas, blnIsFootPrint, oCavityStructColl, False, Nothing, "", False, False) Then
                     CreateCavityFromStructureDataHole = False
+                    Exit Function
                 End If
             Else
                 If CreateCavityWithParamHole(cavityStructure, oSelectionPoint, autoAxisLine, oConAxisLine, oOffsetPlaneFeature, ObjectPoint4, False, Nothing, dimCount, Nothing) Then
@@ -1149,6 +1150,7 @@ Partial Public Class CavityByRevolution
                         ' this footprint point, converted back to model space, and the
                         ' sketches below are placed from it.
                         ConvertSketchPointtoMathPoint(swSketchPoint, oSelectionPoint)
+                        Transform = FootPrintSketchFeat.GetSpecificFeature2.ModelToSketchTransform
                         oSelectionPoint = oSelectionPoint.MultiplyTransform(Transform.Inverse())
 
                         PartDoc.InsertSketch2(True)

@@ -659,6 +659,7 @@ Partial Public Class CavityByRevolution
 
                 ' Virtual mode ends here. Envelope creation, the final feature error check and the
                 ' change identifier recording below are not reached on this path.
+                CreateCopyofCavity = True
                 Exit Function
             Else
 
@@ -985,6 +986,7 @@ Partial Public Class CavityByRevolution
 
                 End Try
 
+                CreateCopyofCavity = True
                 Exit Function
             Else
 
@@ -1237,6 +1239,7 @@ Partial Public Class CavityByRevolution
         End Try
 
         oFeat = Nothing
+        CreateCopyofCavity = True
 
     End Function
 

@@ -7,10 +7,10 @@ Partial Public Class CavityByRevolution
     ''' the plug included. Either way the work is recorded as one undo step.
     ''' </summary>
     Private Sub CreateOrificePlugOnCavity(ByRef oOrificePlugFormObj As FInsertOrificePlugOnCavity, ByRef orificePlugCavity As VESTManifold975.Cavity, ByRef oface As SolidWorks.Interop.sldworks.Face2, ByRef oPoint As SolidWorks.Interop.sldworks.MathPoint, Optional ByRef dAngleBeta As Double = 0.0#, Optional ByRef dAngleAlpha As Double = 0.0#, Optional ByRef oFPColl As VESTCavityStructure975.CCavityStructs = Nothing, Optional ByRef parentCavityStructure As VESTCavityStructure975.CCavityStructure = Nothing, Optional ByRef CavityXDim As Double = 0.0#, Optional ByRef CavityYDim As Double = 0.0#)
+        Dim revResult As Boolean = swApp.GetUserPreferenceToggle(196)
         Try
 
 
-            Dim revResult As Boolean
             Dim twoSketchBlock As Boolean
             Dim oSketches As Object
             Dim vNewArray As Object
@@ -781,8 +781,17 @@ NEXTDIMENSION:
             FootSwsketch = Nothing
             DsketchXform = Nothing
         Catch ex As Exception
-            ' Any failure is reported in a message box and is not rethrown.
+            ' Any failure is reported in a message box and is not rethrown. The suspended state,
+            ' the preference toggle and the undo record are then restored and closed.
             MsgBox(Err.Description, MsgBoxStyle.Critical, "MDTools")
+            partDoc.SetDisplayWhenAdded(True)
+            partDoc.SetAddToDB(False)
+            partDoc.FeatureManager.EnableFeatureTree = True
+            partDoc.FeatureManager.EnableFeatureTreeWindow = True
+            oModelView.EnableGraphicsUpdate = True
+            oModelView.SuppressWaitCursorDuringRedraw = True
+            swApp.SetUserPreferenceToggle(196, revResult)
+            partDoc.Extension.FinishRecordingUndoObject(resManager.GetString("InsertOrificePlug"))
         End Try
     End Sub
 End Class

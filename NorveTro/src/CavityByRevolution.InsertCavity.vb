@@ -20,10 +20,9 @@ Partial Public Class CavityByRevolution
     ''' <remarks></remarks>
     Friend Function InsertCavity(ByRef oCavityStruct As CCavityStructure, ByRef oFootPrintStructure As CCavityStructs, ByRef strCavityName As String, Optional ByRef dAngleBeta As Double = 0, Optional ByRef dAngleAlpha As Double = 0, Optional ByVal EmbossText As VESTManifold975.EmbossText = Nothing) As Boolean
 
-        ' Any failing statement is skipped and execution continues, so later steps still run
-        ' after an earlier one fails. Every exit sets the result to True, so the return value
-        ' does not report success.
-        On Error Resume Next
+        ' Any failing statement ends the insert at InsertFailed below, which restores the
+        ' settings and returns False. A cavity that is not created also returns False.
+        On Error GoTo InsertFailed
         ' These are class fields, so they are cleared on each call and an earlier insert's
         ' values do not carry over.
         strP1Name = ""
@@ -130,8 +129,8 @@ Partial Public Class CavityByRevolution
             Exit Function
         End If
 
-        ' The lock, the undo record and the UI settings changed below must be undone on both
-        ' exit paths. Otherwise the part stays locked and the tree and graphics stay off.
+        ' The lock, the undo record and the UI settings changed below must be undone on every
+        ' exit path. Otherwise the part stays locked and the tree and graphics stay off.
         partDoc.Lock()
         FeatMgr = partDoc.FeatureManager
         partDoc.Extension.StartRecordingUndoObject()
@@ -148,8 +147,8 @@ Partial Public Class CavityByRevolution
 
         partDoc.SetDisplayWhenAdded(False)
 
-        ' Browser updates stay deferred for the whole insert and are re-enabled on both exit
-        ' paths, before the refresh.
+        ' Browser updates stay deferred for the whole insert and are re-enabled on every exit
+        ' path.
         If Not objMDToolsBrowser Is Nothing Then
             objMDToolsBrowser.differUpdate = True
         End If
@@ -187,7 +186,7 @@ Partial Public Class CavityByRevolution
         ' The failure path restores each setting and closes the undo record, just as the
         ' normal end does.
         If bCavityCreated = False Then
-            InsertCavity = True
+            InsertCavity = False
             FeatMgr.EnableFeatureTree = True
             FeatMgr.EnableFeatureTreeWindow = True
             oModelView.EnableGraphicsUpdate = True
@@ -417,6 +416,19 @@ Partial Public Class CavityByRevolution
 
         lFeat = Nothing
         InsertCavity = True
+        Exit Function
+
+InsertFailed:
+        partDoc.FeatureManager.EnableFeatureTree = True
+        partDoc.FeatureManager.EnableFeatureTreeWindow = True
+        oModelView.EnableGraphicsUpdate = True
+        partDoc.SetDisplayWhenAdded(True)
+        partDoc.SetAddToDB(False)
+        oModelView.SuppressWaitCursorDuringRedraw = True
+        partDoc.Extension.FinishRecordingUndoObject(resManager.GetString("InsertCavity"))
+        partDoc.UnLock()
+        If Not objMDToolsBrowser Is Nothing Then objMDToolsBrowser.differUpdate = False
+        InsertCavity = False
 
     End Function
 

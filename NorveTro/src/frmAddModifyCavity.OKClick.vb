@@ -189,6 +189,8 @@ Partial Public Class frmAddModifyCavity
             End If
 
         Catch ex As Exception
+            MsgBox(Err.Description, MsgBoxStyle.Critical, msgTitle)
+            Exit Sub
         End Try
 
 

@@ -843,7 +843,7 @@ ExitSub:
                         oSketchFeat = oSketch
                         oSketchFeat.Select2(False, 0)
                         partDoc.EditSketch()
-                        partDoc.SketchModifyTranslate(vPnt1.X, vPnt1.Y, vPoint.ArrayData(0), vPoint.ArrayData(1))
+                        partDoc.SketchModifyTranslate(vPnt1.X, vPnt1.Y, vPnt1.X + vPoint.ArrayData(0), vPnt1.Y + vPoint.ArrayData(1))
 
                     Else
 

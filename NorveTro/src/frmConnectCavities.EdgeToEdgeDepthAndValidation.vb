@@ -386,7 +386,7 @@ Partial Friend Class frmConnectCavities
             End If
 
             If oCavity.IsSunCavity = True Then
-
+                SP2DDepth = evaluateCircleDia(oCavity.OffsetDistance) * UnitConverter
                 PortDepthFormSurface = PortDepthFormSurface - SP2DDepth
 
             End If

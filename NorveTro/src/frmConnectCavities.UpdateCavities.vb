@@ -279,6 +279,9 @@ Partial Friend Class frmConnectCavities
                 partDoc.FeatureManager.EnableFeatureTree = True
                 partDoc.FeatureManager.EnableFeatureTreeWindow = True
                 partDoc.ActiveView.EnableGraphicsUpdate = True
+                partDoc.SetDisplayWhenAdded(True)
+                partDoc.SetAddToDB(False)
+                partDoc.ActiveView.SuppressWaitCursorDuringRedraw = True
                 Return
             End If
         Else
@@ -287,6 +290,9 @@ Partial Friend Class frmConnectCavities
                 partDoc.FeatureManager.EnableFeatureTree = True
                 partDoc.FeatureManager.EnableFeatureTreeWindow = True
                 partDoc.ActiveView.EnableGraphicsUpdate = True
+                partDoc.SetDisplayWhenAdded(True)
+                partDoc.SetAddToDB(False)
+                partDoc.ActiveView.SuppressWaitCursorDuringRedraw = True
                 Return
             End If
         End If

@@ -235,6 +235,7 @@ Partial Public Class frmInsertMountingHole
 
             Dim libNameArr() As String
             cavityLibrary.PopulateLibraryName(libNameArr)
+            lstLibraryName.Items.Clear()
 
             If Not libNameArr Is Nothing Then
                 'Populate the library name to listbox

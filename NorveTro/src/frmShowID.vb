@@ -261,7 +261,7 @@ Public Class frmShowID
                 End If
             ElseIf par.CavityType.ToUpperInvariant = "ORing".ToUpperInvariant And IsSeprateOringID Then
                 Dim parentPar As CavityData = GetParentCavityData(par.Free1)
-                If parentPar.ApparentFaceLocation.ToUpperInvariant = faceName Then
+                If parentPar IsNot Nothing AndAlso parentPar.ApparentFaceLocation.ToUpperInvariant = faceName Then
                     selectedCavities.Add(cavities.Item(aIndex))
                 End If
             End If
@@ -540,8 +540,10 @@ ErrHandler:
                                     modelDoc.Extension.SelectByID2(cavitySelectionList(i).Name, "SKETCH", cavityCenter.ArrayData(0), cavityCenter.ArrayData(1), cavityCenter.ArrayData(2), False, Nothing, Nothing, Nothing)
                                     modelDoc.UnblankSketch()
                                 Next
-                                modelDoc.Extension.SelectByID2(CObj(cavitySketch).Name, "SKETCH", cavityCenter.ArrayData(0), cavityCenter.ArrayData(1), cavityCenter.ArrayData(2), False, Nothing, Nothing, Nothing)
-                                modelDoc.UnblankSketch()
+                                If Not (cavitySketch Is Nothing) Then
+                                    modelDoc.Extension.SelectByID2(CObj(cavitySketch).Name, "SKETCH", cavityCenter.ArrayData(0), cavityCenter.ArrayData(1), cavityCenter.ArrayData(2), False, Nothing, Nothing, Nothing)
+                                    modelDoc.UnblankSketch()
+                                End If
 
                             End If
                         End If

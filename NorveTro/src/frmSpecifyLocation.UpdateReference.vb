@@ -226,7 +226,7 @@ Partial Public Class frmSpecifyLocation
 
                 If Math.Abs(oCavityCenterPtLocal.ArrayData(0) - oPointOnAxis.ArrayData(0)) < 0.001 Then
                     ' The other coordinate is read from oSelectedFaceOrigin2d, so an origin must
-                    ' already be set. If it is Nothing, the exception lands in the empty Catch and
+                    ' already be set. If it is Nothing, the exception is shown by the Catch and
                     ' the triad and text fields are not refreshed.
                     oSelectedFaceOrigin2d = CreatePoint(swMathUtil, oCavityCenterPtLocal.ArrayData(0), oSelectedFaceOrigin2d.ArrayData(1), oCavityCenterPtLocal.ArrayData(2))
                 ElseIf Math.Abs(oCavityCenterPtLocal.ArrayData(1) - oPointOnAxis.ArrayData(1)) < 0.001 Then
@@ -272,11 +272,11 @@ RefreshFrame:
 
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "MDTools")
 
         End Try
 
-        ' This runs after the empty Catch too, but not after the Exit Sub paths above.
+        ' This runs after the Catch too, but not after the Exit Sub paths above.
         CreateManipulator()
 
         oCurve = Nothing

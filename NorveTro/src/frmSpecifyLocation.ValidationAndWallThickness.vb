@@ -150,6 +150,7 @@ Partial Public Class frmSpecifyLocation
                 Next
             End If
             If oCavity.IsSunCavity Then
+                dBossHeight = evaluateCircleDia(oCavity.OffsetDistance) * Unitconverter
                 PortDepthFormSurface = PortDepthFormSurface - dBossHeight
             End If
         Else    ''for venturi and orifice''

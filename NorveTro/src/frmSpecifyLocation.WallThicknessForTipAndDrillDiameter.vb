@@ -226,8 +226,9 @@ Partial Public Class frmSpecifyLocation
 
     Private Sub UpdateDepthAsPerDiaEE()
         If chkEEDepthOpt.Checked And evaluateCircleDia(txtDrillDiameter.Text) > 0 Then
-            ' The deltas are reset so that a cavity that is no longer connected leaves no stale
-            ' offset.
+            ' The delta already in dFinalDepth is taken out, and the deltas are reset so that a
+            ' cavity that is no longer connected leaves no stale offset.
+            dFinalDepth = dFinalDepth - (deltaDepthEE * UnitConverter)
             deltaDepthEE = 0
             deltaDepthEE1 = 0
             deltaDepthEE2 = 0
@@ -266,8 +267,8 @@ Partial Public Class frmSpecifyLocation
                     oConnectingCavity2CavStruct = Nothing
                 End If
             End If
-            ' The delta is in display units, so it is scaled to model units. It is added to
-            ' dFinalDepth, not assigned, so every call shifts the depth further.
+            ' The delta is in display units, so it is scaled to model units. It replaces the
+            ' delta taken out above, so repeated calls do not shift the depth further.
             dFinalDepth = dFinalDepth + (deltaDepthEE * UnitConverter)
         End If
     End Sub

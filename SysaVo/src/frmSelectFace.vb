@@ -72,7 +72,7 @@ Friend Class frmSelectFace
                 If swSelMgr.GetSelectedObjectCount > 0 Then
                     ' The most recent pick is the one at index GetSelectedObjectCount, so only the
                     ' last picked item is examined.
-                    If swSelMgr.GetSelectedObjectType2(swSelMgr.GetSelectedObjectCount) = swSelectType_e.swSelFACES Then
+                    If swSelMgr.GetSelectedObjectType2(swSelMgr.GetSelectedObjectCount) = swSelectType_e.swSelFACES AndAlso swSelMgr.GetSelectedObject5(swSelMgr.GetSelectedObjectCount).GetSurface.IsPlane Then
                         oSelFace = swSelMgr.GetSelectedObject5(swSelMgr.GetSelectedObjectCount)
                         oSelPt = swMathUtil.CreatePoint(swSelMgr.GetSelectionPoint(swSelMgr.GetSelectedObjectCount))
                     End If
@@ -182,6 +182,7 @@ Friend Class frmSelectFace
                 e.Cancel = True
                 cmdCancel_Click(sender, Nothing)
             End If
+            frmSelectFace_FormClosed(sender, Nothing)
             Dispose()
         Catch ex As Exception
         End Try
