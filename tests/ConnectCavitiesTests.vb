@@ -167,6 +167,15 @@ Public Class ConnectCavitiesTests
     End Sub
 
     <Fact>
+    Public Sub DiameterAtADepthBelowTheCavityIsZero()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = NewPart(app)
+        Dim cv As CavityData = Data(app, doc, Insert(app, doc, swLengthUnit_e.swMM, "Cartridge Valves (Metric)", "CV 2-Way M20x1.5", "V1", FaceWithNormal(doc, 0, 0, 1), 0.03, -0.02, 0))
+        Assert.True(EnumAndConst.GetCavityDiaAtDepth(cv, 1) > 0)
+        Assert.Equal(0.0, EnumAndConst.GetCavityDiaAtDepth(cv, 55))
+    End Sub
+
+    <Fact>
     Public Sub PicksOfTheSameCavityTwiceOrAParallelOneAreRefused()
         Dim app As SldWorksClass = Nothing
         Dim doc As ModelDoc2 = NewPart(app)

@@ -61,6 +61,29 @@ Public Class PickerTests
     End Sub
 
     <Fact>
+    Public Sub FacePickerKeepsOkWhenTheUserComesBackToItAfterThePick()
+        Dim app As SldWorksClass = Nothing
+        Dim doc As ModelDoc2 = NewPart(app)
+        Dim top As Face2 = FaceWithNormal(doc, 0, 0, 1)
+        Dim activated As Reflection.MethodInfo = GetType(Form).GetMethod("OnActivated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Dim okOnReturn As Boolean
+        Later(Sub()
+                  Dim picker As SysaVo.frmSelectFace = Application.OpenForms.OfType(Of SysaVo.frmSelectFace)().Single()
+                  activated.Invoke(picker, {EventArgs.Empty})
+                  CObj(doc).HostSelect(top, 0.05, -0.04, 0)
+                  Later(Sub()
+                            activated.Invoke(picker, {EventArgs.Empty})
+                            okOnReturn = picker.cmdOK.Enabled
+                            If okOnReturn Then picker.cmdOK.PerformClick() Else picker.Close()
+                        End Sub)
+              End Sub)
+        Dim picked As Collection = New SysaVo.Utility(app, doc, swLengthUnit_e.swMM).SelectObject(SysaVo.Utility.SelectionObject.Face, Nothing, False, False, False, "", 0, Nothing, Nothing)
+        For Each picker In Application.OpenForms.OfType(Of SysaVo.frmSelectFace)().ToList() : picker.Dispose() : Next
+        Assert.True(okOnReturn)
+        Assert.Same(top, picked(1))
+    End Sub
+
+    <Fact>
     Public Sub FacePickerClosedByTheUserPutsTheTransparencyPreferenceBack()
         Dim app As SldWorksClass = Nothing
         Dim doc As ModelDoc2 = NewPart(app)

@@ -135,7 +135,7 @@ Partial Public Class CavityByRevolution
         If swDisplayDimension Is Nothing Then
             swDisplayDimension = CreateDimensionNew(oSkPtrecent, swptrecent, swptrecent.X - 0.0127, dYoffset, 0, InvTransform)
         End If
-        If swDisplayDimension Is Nothing Then Return False
+        If swDisplayDimension Is Nothing Then GoTo DimensionMissing
         ofirstDim = swDisplayDimension.GetDimension
 
         ' This line runs half the first width to the right, so its length is the first radius. Its
@@ -256,7 +256,7 @@ Partial Public Class CavityByRevolution
                             If oDisp Is Nothing Then
                                 oDisp = CreateDimensionNew(If(swSkeSegAbove1Up, swSkeSegVert), swptrecent, nIndex * 0.0254, (oSkPtrecent1.Y + swptrecent.Y) / 2, 0, InvTransform)
                             End If
-                            If oDisp Is Nothing Then Return False
+                            If oDisp Is Nothing Then GoTo DimensionMissing
                             oDimDep1 = oDisp.GetDimension
                             ' Column 2 of the range row picks the slot in oPortDimParametersName,
                             ' so it must lie in 0 to 6. Column 1 of the slot takes the start-depth
@@ -294,7 +294,7 @@ Partial Public Class CavityByRevolution
                             If oDisp Is Nothing Then
                                 oDisp = CreateDimensionNew(If(swSkeSegAbove1Up, swSkeSegVert), swptrecent, nIndex * 0.0254, (oSkPtrecent1.Y + swptrecent.Y) / 2, 0, InvTransform)
                             End If
-                            If oDisp Is Nothing Then Return False
+                            If oDisp Is Nothing Then GoTo DimensionMissing
 
                             oDimDep2 = oDisp.GetDimension
                             oPortDimParametersName(CInt(PortRangeData(nPos, 2)), 2) = oDimDep2.Name
@@ -343,7 +343,7 @@ Partial Public Class CavityByRevolution
                                     If oDisp Is Nothing Then
                                         oDisp = CreateDimensionNew(swSkeSegAbove1Up, swptrecent, nIndex * 0.0254, (oSkPtrecent1.Y + swptrecent.Y) / 2, 0, InvTransform)
                                     End If
-                                    If oDisp Is Nothing Then Return False
+                                    If oDisp Is Nothing Then GoTo DimensionMissing
                                     oDimDep1 = oDisp.GetDimension
                                     oPortDimParametersName(CInt(PortRangeData(nPos, 2)), 1) = oDimDep1.Name
 
@@ -395,7 +395,7 @@ Partial Public Class CavityByRevolution
                                             oDisp = CreateDimensionNew(swSkeSegAbove1Up, swptrecent, nIndex * 0.0254, (oSkPtrecent1.Y + swptrecent.Y) / 2, 0, InvTransform)
                                         End If
                                     End If
-                                    If oDisp Is Nothing Then Return False
+                                    If oDisp Is Nothing Then GoTo DimensionMissing
                                     swDim = oDisp.GetDimension
 
                                     'CR - 160 For Deletion of Properties. 
@@ -421,7 +421,7 @@ Partial Public Class CavityByRevolution
                                         If oDisp Is Nothing Then
                                             oDisp = CreateDimensionNew(swSkeSegAbove1Up, swptrecent, nIndex * 0.0254, (oSkPtrecent1.Y + swptrecent.Y) / 2, 0, InvTransform)
                                         End If
-                                        If oDisp Is Nothing Then Return False
+                                        If oDisp Is Nothing Then GoTo DimensionMissing
                                         oDimDep1 = oDisp.GetDimension
                                         oPortDimParametersName(CInt(PortRangeData(nPos, 2)), 1) = oDimDep1.Name
 
@@ -470,7 +470,7 @@ Partial Public Class CavityByRevolution
 
                                         End If
 
-                                        If oDisp Is Nothing Then Return False
+                                        If oDisp Is Nothing Then GoTo DimensionMissing
 
                                         swDim = oDisp.GetDimension
 
@@ -549,7 +549,7 @@ Partial Public Class CavityByRevolution
                                     If oDisp Is Nothing Then
                                         oDisp = CreateDimensionNew(swSkeSegAbove1Up, swptrecent, nIndex * 0.0254, (oSkPtrecent1.Y + swptrecent.Y) / 2, 0, InvTransform)
                                     End If
-                                    If oDisp Is Nothing Then Return False
+                                    If oDisp Is Nothing Then GoTo DimensionMissing
                                     oDimDep2 = oDisp.GetDimension
                                     oPortDimParametersName(CInt(PortRangeData(nPos, 2)), 2) = oDimDep2.Name
                                     If IsTendsToZero(PortAngle - PortRangeData(nPos, 1)) Then
@@ -607,7 +607,7 @@ Partial Public Class CavityByRevolution
                                 oDisp = CreateDimensionNew(swptrecent, swSkeSegAbove1Up, nIndex * 0.0254, (oSkPtrecent1.Y + swptrecent.Y) / 2, 0, InvTransform)
                             End If
                         End If
-                        If oDisp Is Nothing Then Return False
+                        If oDisp Is Nothing Then GoTo DimensionMissing
                         swDim = oDisp.GetDimension
                         oParametersName.Add(swDim.Name & ";CircleDepth_" & CInt(i))
                     Else
@@ -643,7 +643,7 @@ Partial Public Class CavityByRevolution
                     If oNewDim Is Nothing Then
                         oNewDim = CreateAngularDimension(swSkeSeg, swSkeSegAbove, InvTransform)
                     End If
-                    If oNewDim Is Nothing Then Return False
+                    If oNewDim Is Nothing Then GoTo DimensionMissing
                     oParametersName.Add(oNewDim.Name & ";CircleAngle_" & CInt(i))
 
                     oSkPtrecent = swSkeSegAbove.GetStartPoint2()
@@ -654,7 +654,7 @@ Partial Public Class CavityByRevolution
                         If swDisplayDimension Is Nothing Then
                             swDisplayDimension = CreateDimensionNew(swptrecent, swSkeSeg, 0.0127, oSkPtrecent.Y, 0.0, InvTransform, True)
                         End If
-                        If swDisplayDimension Is Nothing Then Return False
+                        If swDisplayDimension Is Nothing Then GoTo DimensionMissing
 
                         SecondcircleDim = swDisplayDimension.GetDimension
                         ' The diameter of the following port is dimensioned while this row's
@@ -688,7 +688,7 @@ Partial Public Class CavityByRevolution
                             If oDisp Is Nothing Then
                                 oDisp = CreateDimensionNew(swSkeSegAbove1Up, swptrecent, nIndex * 0.0254, (oSkPtrecent.Y + swptrecent.Y) / 2, 0, InvTransform)
                             End If
-                            If oDisp Is Nothing Then Return False
+                            If oDisp Is Nothing Then GoTo DimensionMissing
 
                             oDimDep1 = oDisp.GetDimension
                             oPortDimParametersName(CInt(PortRangeData(nPos, 2)), 1) = oDimDep1.Name
@@ -697,7 +697,7 @@ Partial Public Class CavityByRevolution
                             If swDisplayDimension Is Nothing Then
                                 swDisplayDimension = CreateDimensionNew(swptrecent, swSkeSeg, 0.0127, oSkPtrecent.Y, 0.0, InvTransform, True)
                             End If
-                            If swDisplayDimension Is Nothing Then Return False
+                            If swDisplayDimension Is Nothing Then GoTo DimensionMissing
 
                             cibeHorArcHt1 = cibeHorHt + 2 * (nModifiedFte - dEndHt) * Math.Tan(PortData(i, 2))
                             swSkeSegAbove = partDoc.CreateLine2(swptrecent.X, swptrecent.Y, 0.0, FteDim + cibeHorArcHt1 / 2 + 0.0, -dEndHt, 0.0)
@@ -710,7 +710,7 @@ Partial Public Class CavityByRevolution
                             If oDisp Is Nothing Then
                                 oDisp = CreateDimensionNew(swSkeSegAbove1Up, swptrecent, nIndex * 0.0254, (oSkPtrecent.Y + swptrecent.Y) / 2, 0, InvTransform)
                             End If
-                            If oDisp Is Nothing Then Return False
+                            If oDisp Is Nothing Then GoTo DimensionMissing
 
                             oDimDep2 = oDisp.GetDimension
                             oPortDimParametersName(CInt(PortRangeData(nPos, 2)), 2) = oDimDep2.Name
@@ -719,7 +719,7 @@ Partial Public Class CavityByRevolution
                             If swDisplayDimension Is Nothing Then
                                 swDisplayDimension = CreateDimensionNew(swptrecent, swSkeSeg, 0.0127, oSkPtrecent.Y, 0.0, InvTransform, True)
                             End If
-                            If swDisplayDimension Is Nothing Then Return False
+                            If swDisplayDimension Is Nothing Then GoTo DimensionMissing
 
                             otherEdgeHeight = swDisplayDimension.GetDimension
 
@@ -740,7 +740,7 @@ Partial Public Class CavityByRevolution
                                 If oDisp Is Nothing Then
                                     oDisp = CreateDimensionNew(swSkeSegAbove1Up, swptrecent, nIndex * 0.0254, (oSkPtrecent.Y + swptrecent.Y) / 2, 0, InvTransform)
                                 End If
-                                If oDisp Is Nothing Then Return False
+                                If oDisp Is Nothing Then GoTo DimensionMissing
                                 oDimDep1 = oDisp.GetDimension
                                 oPortDimParametersName(CInt(PortRangeData(nPos, 2)), 1) = oDimDep1.Name
                                 FirstPointY = Math.Abs(swptrecent.Y)
@@ -749,7 +749,7 @@ Partial Public Class CavityByRevolution
                                 If swDisplayDimension Is Nothing Then
                                     swDisplayDimension = CreateDimensionNew(swptrecent, swSkeSeg, 0.0127, oSkPtrecent.Y, 0.0, InvTransform, True)
                                 End If
-                                If swDisplayDimension Is Nothing Then Return False
+                                If swDisplayDimension Is Nothing Then GoTo DimensionMissing
 
                                 otherEdgeHeight = swDisplayDimension.GetDimension
                             Else
@@ -768,7 +768,7 @@ Partial Public Class CavityByRevolution
                                     If oDisp Is Nothing Then
                                         oDisp = CreateDimensionNew(swSkeSegAbove1Up, swptrecent, nIndex * 0.0254, (oSkPtrecent.Y + swptrecent.Y) / 2, 0, InvTransform)
                                     End If
-                                    If oDisp Is Nothing Then Return False
+                                    If oDisp Is Nothing Then GoTo DimensionMissing
                                     oDimDep2 = oDisp.GetDimension
                                     oPortDimParametersName(CInt(PortRangeData(nPos, 2)), 2) = oDimDep2.Name
 
@@ -776,7 +776,7 @@ Partial Public Class CavityByRevolution
                                     If swDisplayDimension Is Nothing Then
                                         swDisplayDimension = CreateDimensionNew(swptrecent, swSkeSeg, 0.0127, oSkPtrecent.Y, 0.0, InvTransform, True)
                                     End If
-                                    If swDisplayDimension Is Nothing Then Return False
+                                    If swDisplayDimension Is Nothing Then GoTo DimensionMissing
 
                                     otherEdgeHeight = swDisplayDimension.GetDimension
                                 End If
@@ -795,7 +795,7 @@ Partial Public Class CavityByRevolution
                         If oNewDim Is Nothing Then
                             oNewDim = CreateAngularDimension(swSkeSeg, swSkeSegAbove, InvTransform)
                         End If
-                        If oNewDim Is Nothing Then Return False
+                        If oNewDim Is Nothing Then GoTo DimensionMissing
                         oParametersName.Add(oNewDim.Name & ";CircleAngle_" & CInt(i))
                         oSkPtrecent = swSkeSegAbove.GetStartPoint2()
                         swptrecent = swSkeSegAbove.GetEndPoint2()
@@ -805,7 +805,7 @@ Partial Public Class CavityByRevolution
                             If swDisplayDimension Is Nothing Then
                                 swDisplayDimension = CreateDimensionNew(swptrecent, swSkeSeg, 0.0127, oSkPtrecent.Y, 0.0, InvTransform, True)
                             End If
-                            If swDisplayDimension Is Nothing Then Return False
+                            If swDisplayDimension Is Nothing Then GoTo DimensionMissing
 
                             SecondcircleDim = swDisplayDimension.GetDimension
                             oParametersName.Add(SecondcircleDim.Name & ";CircleDia_" & CInt(nPm))
@@ -863,6 +863,12 @@ Partial Public Class CavityByRevolution
         If VB.Err.Number <> 0 Then VB.Err.Clear()
 
         Exit Function
+
+        ' A required dimension that stays Nothing ends the sketch the same way, returning False.
+DimensionMissing:
+        partDoc.InsertSketch2(True)
+        swApp.SetUserPreferenceToggle(9, DoCreateConnected)
+        Return False
 
     End Function
 End Class

@@ -99,6 +99,7 @@ Partial Public Class CavityByRevolution
         Dim oLineEndPoint As SolidWorks.Interop.sldworks.SketchPoint
         Dim dimCount As Short = 0
         Dim ArrayofNewFPCavityCoordpoint As Microsoft.VisualBasic.Collection = Nothing
+        Dim ArrayofNewFPCavityIndex As New Microsoft.VisualBasic.Collection
         Dim PortApplicationName As String = cavityStructure.PortApplicationName
         Dim matProps(8) As Double
         Dim swConPointFirstMathPoint As SolidWorks.Interop.sldworks.MathPoint = Nothing
@@ -643,6 +644,7 @@ Partial Public Class CavityByRevolution
 
                 If (cavityStructure.AngleBeta > 0) Then
                     ArrayofNewFPCavityCoordpoint.Add(cavityStructure)
+                    ArrayofNewFPCavityIndex.Add(iCenterCoord)
                 Else
                     Dim neCavityCenterPoint As Double() = New Double(2) {}
                     Try
@@ -785,6 +787,7 @@ Partial Public Class CavityByRevolution
                     ' A member whose hole cannot be made is deferred to the revolve list.
                     If Not CreateCavityWithParamHole(cavityStructure, cavityCenterPoint, autoAxisLine, oConAxisLine, oWorkPlaneFeature, ObjectPoint4, False, Nothing, dimCount, strFaceSide) Then
                         ArrayofNewFPCavityCoordpoint.Add(cavityStructure)
+                        ArrayofNewFPCavityIndex.Add(iCenterCoord)
                     Else
                         cavityCenterPoint = Nothing
                         otempFeat = PartDoc.Extension.GetLastFeatureAdded
@@ -1086,9 +1089,10 @@ Partial Public Class CavityByRevolution
                 For iCenterCoord = 1 To ArrayofNewFPCavityCoordpoint.Count
                     cavityStructure = ArrayofNewFPCavityCoordpoint(iCenterCoord)
                     cavityStructure.FPEnvelopeAngle = MOrificePlug.evaluateCircleDia(oCavStructureData.FPEnvelopeAngle)
+                    ' The names array is read at the member's position in the collection.
                     If (IsDataFromXML) Then
-                        If (strFPcavitiesNames(iCenterCoord - 1) <> "") Then
-                            processingFPcavitieName = strFPcavitiesNames(iCenterCoord - 1)
+                        If (strFPcavitiesNames(ArrayofNewFPCavityIndex(iCenterCoord) - 1) <> "") Then
+                            processingFPcavitieName = strFPcavitiesNames(ArrayofNewFPCavityIndex(iCenterCoord) - 1)
                             strAttName = "Att" & processingFPcavitieName
                         Else
                             processingFPcavitieName = strComponentFootprintID & "-" & cavityStructure.PortApplicationName
@@ -1696,7 +1700,8 @@ Partial Public Class CavityByRevolution
                         oWorkPlaneFeature = Nothing
                         oConAxisLine = Nothing
                         autoAxisLine = Nothing
-                        Continue For
+                        CreateCavityFromStructureDataHole = False
+                        Exit Function
                     End Try
                     ' The placement sketch is hidden once the revolved cavity exists.
                     oPlacementSketchFeat.Select2(False, 0)
@@ -1774,7 +1779,7 @@ Partial Public Class CavityByRevolution
 
             ' The envelope sketch is turned by the same footprint rotation as the footprint
             ' sketch.
-            If mdlInsertCavity.FootPrintRotation <> 0 Then
+            If mdlInsertCavity.FootPrintRotation <> 0 And Not envelopeSketchFeat Is Nothing Then
                 blnstatus = envelopeSketchFeat.Select2(False, 0)
                 If strFaceSide = "C" Then
                     angle = angle + 3.14159265358979

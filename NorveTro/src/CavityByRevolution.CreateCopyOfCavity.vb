@@ -798,6 +798,9 @@ Partial Public Class CavityByRevolution
                 oModelView.SuppressWaitCursorDuringRedraw = True
 
                 oFeat = partDoc.FeatureByName(strComponentFootprintID & "-" & oCavityStruct.CavityType)
+                If oFeat Is Nothing Then
+                    oFeat = partDoc.FeatureByName(strComponentFootprintID)
+                End If
 
             End If
 
@@ -938,7 +941,11 @@ Partial Public Class CavityByRevolution
                 End Try
 
                 If BCutCavity = True Then
-                    CopyEngravings(oFeat, oface, mEmbText)
+                    Try
+                        CopyEngravings(oFeat, oface, mEmbText)
+                    Catch ex As Exception
+
+                    End Try
                 End If
 
                 If BCutCavity = True Then
@@ -1122,7 +1129,11 @@ Partial Public Class CavityByRevolution
                 End If
 
                 If BCutCavity = True Then
-                    CopyEngravings(oFeat, oface, mEmbText)
+                    Try
+                        CopyEngravings(oFeat, oface, mEmbText)
+                    Catch ex As Exception
+
+                    End Try
                 End If
 
                 If BCutCavity = True Then

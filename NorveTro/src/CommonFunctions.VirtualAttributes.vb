@@ -471,6 +471,15 @@ Partial Public Module CommonFunctions
         Else
             SelectAttribute = SelectFeature.GetSpecificFeature2
             ATTBParamter = SelectAttribute.GetParameter(ATTBName)
+            ' A parameter the existing attribute lacks is added as in the branch above.
+            If ATTBParamter Is Nothing Then
+                oYNAttribute = SelectAttribute.Delete(True)
+                AttribiuteDefinition = SwApp.DefineAttribute(ATTB_SET_VESTMDTOOLSVIRTUALPART)
+                oYNAttribute = AttribiuteDefinition.AddParameter(ATTBName, swParamType_e.swParamTypeString, 0.0#, swAttributeBarType_e.swAttributeBarNone)
+                oYNAttribute = AttribiuteDefinition.Register
+                SelectAttribute = AttribiuteDefinition.CreateInstance5(oModel, oModel, ATTB_SET_VESTMDTOOLSVIRTUALPART, 1, swAttributeCreateOption_e.swAttributeCreate_AllowUndo + swAttributeCreateOption_e.swAttributeCreate_SkipInstanceValidation)
+                ATTBParamter = SelectAttribute.GetParameter(ATTBName)
+            End If
             oYNAttribute = ATTBParamter.SetStringValue2(ATTBVaule, swInConfigurationOpts_e.swThisConfiguration, "")
         End If
 

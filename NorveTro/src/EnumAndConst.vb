@@ -1944,10 +1944,11 @@ handler:
                     index = CirIdx + 1
                     ' index moves to the next circle with a non-zero diameter. Empty circles are
                     ' skipped, and CirIdx jumps straight to that circle at the end of the pass.
-                    Do While MOrificePlug.evaluateCircleDia(oCavData.GetCircleDia(index)) = 0
+                    ' Past circle 12 the walk ends, so a depth below the tip gives 0.
+                    Do While index <= 12 AndAlso MOrificePlug.evaluateCircleDia(oCavData.GetCircleDia(index)) = 0
                         index = index + 1
                     Loop
-                    If index > 12 Then index = 12
+                    If index > 12 And CirIdx < 12 Then index = 12
 
                     If CirIdx = 0 Or CirIdx = 12 Then
                         circleDepthFromSolid = MOrificePlug.evaluateCircleDia(oCavData.GetCircleDepth(CirIdx))

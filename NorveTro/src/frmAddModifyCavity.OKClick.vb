@@ -496,9 +496,10 @@ Partial Public Class frmAddModifyCavity
                         ZeroPointDepth = EvaluateToDoubleT(cavity.Circle0Depth)
                     End If
                     If (Not Trim(txtLSDepth.Text) = Trim(txtLSDepth.Tag)) Or (Not Trim(txtCircleDepth(0).Text) = Trim(txtCircleDepth(0).Tag)) Or (Not Trim(txtCircleDepth(cavity.LSCircleNumber).Text) = Trim(txtCircleDepth(cavity.LSCircleNumber).Tag)) Then
-                        ' Offset = circle 0 depth + LS circle depth - entered LS depth. For
+                        ' Offset = zero point depth - entered LS depth, where the zero point is
+                        ' circle 0 depth plus the LS circle's depth for an LS circle above 0. For
                         ' example, 20 + 5 - 12 = 13. Circle depth 13 stores the entered LS depth.
-                        CavityDataToEdit.OffsetDistance = (evaluateCircleDia(cavity.Circle0Depth) + evaluateCircleDia(cavity.GetCircleDepth(CShort(CDbl(cavity.LSCircleNumber))))) - evaluateCircleDia(txtLSDepth.Text)
+                        CavityDataToEdit.OffsetDistance = ZeroPointDepth - evaluateCircleDia(txtLSDepth.Text)
                         CavityDataToEdit.SetCircleDepth(13, txtLSDepth.Text)
                         ' LSDepth is written only for a virtual cavity, and only when the zero
                         ' location lies between the old LS depth and the zero point depth

@@ -646,6 +646,8 @@ ExitSub:
             End Try
 
             ''Save The translated Vector for both the type of Cavities
+            ' The shift is stored even when the preview could not be built, as OK moves by it.
+            If Not mvector Is Nothing Then TransVectColl.Add(mvector, ocavityData.swFeature.Name)
             If Not mvector Is Nothing And Not myCreateGraphics Is Nothing Then
                 ' Identity axes with mvector as the translation and a scale of 1 give a pure
                 ' translation of the preview.
@@ -653,8 +655,6 @@ ExitSub:
                 If Not transform Is Nothing Then
                     myCreateGraphics.TransformGraphics(transform)
                 End If
-                ' A target whose preview could not be built gets no stored shift.
-                TransVectColl.Add(mvector, ocavityData.swFeature.Name)
             End If
 
             oGraphicsColl.Add(myCreateGraphics)
@@ -768,8 +768,8 @@ ExitSub:
                     If oCavityData.CavityCenterModelCord(vPoint1) Then
                     End If
 
-                    ' TransVectColl must hold a shift under this feature name, and GetNewPosition
-                    ' stores one only for targets whose preview was built.
+                    ' TransVectColl holds the shift that GetNewPosition stored under this feature
+                    ' name.
                     Dim vTransVector As SolidWorks.Interop.sldworks.MathVector = TransVectColl(oCavityData.swFeature.Name)
                     vPoint1 = vPoint1.AddVector(vTransVector)
                     oCavityData.MoveCavity(vPoint1, oCavityData.IsSunCavity)
@@ -864,6 +864,7 @@ ExitSub:
                         ElseIf vPnt1.SetCoords(vPnt1.X + vPoint.ArrayData(0), vPnt1.Y + vPoint.ArrayData(1), vPnt1.Z + vPoint.ArrayData(2)) Then ' Move the point
                         Else
                             MsgBox(resManager.GetString("ErrorOccuredInMovingThePointForCavity") & oCavityData.ComponentID & resManager.GetString("AS4"), MsgBoxStyle.Critical, "MDTools")
+                            partDoc.InsertSketch2(True)
                             partDoc.FeatureManager.EnableFeatureTree = True
                             partDoc.FeatureManager.EnableFeatureTreeWindow = True
                             partDoc.ActiveView.EnableGraphicsUpdate = True

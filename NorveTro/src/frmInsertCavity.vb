@@ -999,10 +999,11 @@ Partial Public Class frmInsertCavity
                 cavityStruct.SetPortNetName(1, txtNetName(0).Text)
             Else
                 ' Only the first port whose diameter evaluates to 0 receives a net name, taken
-                ' from the field at the same position. A PORT or DH cavity always uses field 0 for
-                ' port 1.
+                ' from the field at the same position for a CV, whose rows follow its ports, and
+                ' from field 0, the only one shown, for other types. A PORT or DH cavity always
+                ' uses field 0 for port 1.
                 For cvIndex As Integer = 1 To cavityStruct.NumberofPorts
-                    If MOrificePlug.evaluateCircleDia(cavityStruct.GetPortDiameter(cvIndex)) = 0.0 Then cavityStruct.SetPortNetName(cvIndex, txtNetName(cvIndex - 1).Text) : Exit For
+                    If MOrificePlug.evaluateCircleDia(cavityStruct.GetPortDiameter(cvIndex)) = 0.0 Then cavityStruct.SetPortNetName(cvIndex, txtNetName(IIf(UCaseN(cavityStruct.CavityType.Trim) = "CV", cvIndex - 1, 0)).Text) : Exit For
                 Next
             End If
         Catch Exp As Exception

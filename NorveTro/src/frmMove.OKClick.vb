@@ -133,7 +133,8 @@ Partial Class frmMove
 				Exit Sub
 			End If
 			' From here runtime errors fall through to the next statement, so the tree, graphics
-			' and display settings below are still restored.
+			' and display settings below are still restored. The error is then shown, and the
+			' move is neither logged nor repaired.
 			On Error Resume Next
 			If oCavData.IsVirtual Then
 				' Virtual ports get their undo step opened here and closed after the unsuppress
@@ -263,6 +264,11 @@ Partial Class frmMove
 				partDoc.ActiveView.SuppressWaitCursorDuringRedraw = True
 				partDoc.Extension.FinishRecordingUndoObject2(resManager.GetString("MoveCavity"), 1)
 				partDoc.ClearUndoList()
+			End If
+			If Err.Number <> 0 Then
+				MsgBox(Err.Description, MsgBoxStyle.Critical, "MDTools")
+				Me.Close()
+				Exit Sub
 			End If
 			If oCavData.IsVirtual = False Then
 				Dim bIsFtprt, bIsIncDrill, bIsUnderCut, bIsCavHasEmbossText, bIsUndercutAttach As Boolean

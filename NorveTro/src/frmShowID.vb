@@ -209,7 +209,7 @@ Public Class frmShowID
 
 
         ' Tree and graphics updates are suspended and the whole batch is recorded as one undo
-        ' step. The block after the loop must restore every setting changed here.
+        ' step. The Finally after the loop restores every setting changed here.
         modelDoc.Extension.StartRecordingUndoObject()
         fm = modelDoc.FeatureManager
         modelView.SuppressWaitCursorDuringRedraw = False
@@ -219,6 +219,7 @@ Public Class frmShowID
         fm.EnableFeatureTreeWindow = False
         modelView.EnableGraphicsUpdate = False
 
+        Try
         For k = 1 To selectedCavities.Count
             cavityItem = selectedCavities.Item(k)
             'Show/Hide Boss remove Group cavities separately
@@ -235,6 +236,7 @@ Public Class frmShowID
             cavityItem = Nothing
         Next k
 
+        Finally
         fm.EnableFeatureTree = True
         fm.EnableFeatureTreeWindow = True
         modelView.EnableGraphicsUpdate = True
@@ -242,6 +244,7 @@ Public Class frmShowID
         modelDoc.SetAddToDB(False)
         modelView.SuppressWaitCursorDuringRedraw = True
         modelDoc.Extension.FinishRecordingUndoObject(resManager.GetString("ShowHideCavityID"))
+        End Try
 
         fm = Nothing
         myFeature = Nothing

@@ -727,7 +727,7 @@ Module mdlInsertCavity
                                            , ByVal objSWModel As ModelDoc2 _
                                            , ByVal swFace As Face2 _
                                            , ByVal oCenteP As MathPoint _
-                                           , ByVal objCSystem As VESTCavityGraphics975.CoordinateSystem)
+                                           , ByRef objCSystem As VESTCavityGraphics975.CoordinateSystem)
         ' Any earlier triad is cleaned up before a new one is built. Errors are swallowed, so a
         ' failure shows neither a triad nor a message.
         Try

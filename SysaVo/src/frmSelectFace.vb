@@ -127,6 +127,9 @@ Friend Class frmSelectFace
     End Sub
 
     Private Sub frmSelectFace_Activated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Activated
+        ' Only the first activation resets the form, so coming back to it after a pick in the
+        ' model keeps OK as the pick left it.
+        If IsLoaded Then Exit Sub
         IsLoaded = True
         ' OK stays disabled until a planar face is previewed. Clearing IsCancel lets the pick loop
         ' run again after an earlier cancel.
